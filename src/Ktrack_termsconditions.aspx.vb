@@ -1,0 +1,8 @@
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Public Class Ktrack_termsconditions
+    Inherits System.Web.UI.Page
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    End Sub
+
+End Class
