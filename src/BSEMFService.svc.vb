@@ -102,7 +102,7 @@ Partial Public Class GetData
                 ' Only the string "0" counts as success. Any other code still returns the DataSet,
                 ' but no confirmation mail is sent.
                 If (ds.Tables(0).Rows(0)("Return_Code").ToString() = "0") Then
-                    Confirmationmail_Empanelment_AgentRegistration(arncode, pan, email, Nom, bnk_name, bnk_accno, bnk_city, bnk_ifsc)
+                    Confirmationmail_Empanelment_AgentRegistration_04032022(arncode, pan, email, Nom, bnk_name, bnk_accno, bnk_city, bnk_ifsc)
                 End If
             Else
                 ' Without a Return_Code column the DataSet goes back untouched and no mail is

@@ -188,4 +188,13 @@ Public Class EncodingDecoding
     End Function
 
 
+    ''' <summary>
+    ''' The key the connection settings are TamperProof-encoded with.
+    ''' </summary>
+    Public ReadOnly KEY128 As String = "KBCONSTR"
+
+    Public Function TamperProofStringDecode(ByVal value As String, ByVal key As String) As String
+        Return CoreFunction.TamperProofStringDecode(value, key)
+    End Function
+
 End Class

@@ -21,7 +21,7 @@ Partial Public Class GetData
             Dim dtversn As New DataSet
             Dim cmd As New SqlCommand
             Dim constr1, apkVersn As String
-            constr1 = Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
+            constr1 = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
             Dim VersCon = New SqlConnection(TamperProofStringDecode(constr1, "CONSTR_DECODE_KEY"))
             Dim VersAdp = New SqlDataAdapter("ktrack_updateapkver_pk", VersCon)
             VersAdp.SelectCommand.Parameters.Add("@ver", SqlDbType.VarChar, 10).Value = Version
@@ -116,7 +116,7 @@ Partial Public Class GetData
         Dim Reqno As String = ""
 
         Try
-            Dim constr1 As String = Convert.ToString(Configuration.ConfigurationManager.AppSettings("MFDWEB"))
+            Dim constr1 As String = Convert.ToString(System.Configuration.ConfigurationManager.AppSettings("MFDWEB"))
             Using dscon = New SqlConnection(TamperProofStringDecode(constr1, "CONSTR_DECODE_KEY"))
                 Using dacon = New SqlDataAdapter("WB99_GetNextRefno_Cons", dscon)
                     dacon.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -263,7 +263,7 @@ Partial Public Class GetData
         Try
             Dim dtfolionodtls As New DataSet
             Dim cmdfolionodtls As New SqlCommand
-            Dim constr As String = Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim constr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
             Dim Cursql = New SqlConnection(TamperProofStringDecode(constr, "CONSTR_DECODE_KEY"))
             Dim actdep = New SqlDataAdapter("dbo.ktrack_Minordetails_delete", Cursql)
             actdep.SelectCommand.Parameters.Add("@pan ", SqlDbType.VarChar, 10).Value = pan
@@ -299,7 +299,7 @@ Partial Public Class GetData
 
             Dim dtfolionodtls As New DataSet
             Dim cmdfolionodtls As New SqlCommand
-            Dim constr As String = Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim constr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
 
             Dim Cursql = New SqlConnection(TamperProofStringDecode(constr, "CONSTR_DECODE_KEY"))
             Dim actdep = New SqlDataAdapter("ktrack_get_minordetailsbypan_V17", Cursql)
@@ -339,7 +339,7 @@ Partial Public Class GetData
             If System.Configuration.ConfigurationManager.AppSettings("providerMFDWEB").ToString = 1 Then
                 ' Fund names the appSettings key that holds the connection string. An unknown key
                 ' gives Nothing, and ToString on it throws into the catch.
-                Dim constr As String = Configuration.ConfigurationManager.AppSettings(Fund).ToString
+                Dim constr As String = System.Configuration.ConfigurationManager.AppSettings(Fund).ToString
                 Dim cursql_consol = New SqlConnection(TamperProofStringDecode(constr, "CONSTR_DECODE_KEY"))
                 Dim actdep1 = New SqlDataAdapter("WB99_RMFPOM_NEWNFO_PANValidNEW", cursql_consol)
                 actdep1.SelectCommand.Parameters.Add("@i_Acno ", SqlDbType.VarChar, 120).Value = Acno
@@ -372,7 +372,7 @@ Partial Public Class GetData
             Dim dsgetdata = New DataSet
             Dim cmdgetdata = New SqlCommand
             If System.Configuration.ConfigurationManager.AppSettings("providerMFDWEB").ToString = 1 Then
-                Dim constr As String = Configuration.ConfigurationManager.AppSettings(Fund).ToString
+                Dim constr As String = System.Configuration.ConfigurationManager.AppSettings(Fund).ToString
                 Dim cursql_consol = New SqlConnection(TamperProofStringDecode(constr, "CONSTR_DECODE_KEY"))
                 Dim actdep1 = New SqlDataAdapter("wb99_RMFPOM_validateBankAccountNumber", cursql_consol)
                 actdep1.SelectCommand.Parameters.Add("@i_Acno ", SqlDbType.VarChar, 120).Value = Acno
@@ -403,7 +403,7 @@ Partial Public Class GetData
 
             Dim dsgetdata = New DataSet
             Dim cmdgetdata = New SqlCommand
-            Dim constr As String = Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
+            Dim constr As String = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
             Dim Cursql = New SqlConnection(TamperProofStringDecode(constr, "CONSTR_DECODE_KEY"))
             Dim actdep1 = New SqlDataAdapter("ktrack_getcontactdet", Cursql)
             actdep1.SelectCommand.Parameters.Add("@invname", SqlDbType.VarChar, 100).Value = Invname

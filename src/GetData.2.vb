@@ -153,7 +153,7 @@ Partial Public Class GetData
                     ' A, W and G use the purchase templates. They get no OTP argument and no link
                     ' log.
                     If (UserType.ToUpper = "A" Or UserType.ToUpper = "W" Or UserType.ToUpper = "G") Then
-                        PrepareMail_Purchase_Distributor(Dstraninfo, dsoutput, "", "pk12354", Url, PAn, Os, UserType)
+                        PrepareMail_Purchase_SendToDistributor(Dstraninfo, dsoutput, "", "pk12354", Url, PAn, UserType)
                         Dim distributername As String = ""
                         Dim ententby As String = ""
                         If Dstraninfo.Tables(1).Columns.Contains("dd_Distributor") Then
@@ -260,7 +260,7 @@ Partial Public Class GetData
             End If
             ''''''''''''Mail Subsending To Distributer' Details and Following CC Address''''''''''''''''''
             If (UserType.ToUpper = "A" Or UserType.ToUpper = "W" Or UserType.ToUpper = "G") Then
-                PrepareMail_Purchase_Distributor(Dstraninfo, dsoutput, "", "pk12354", Url, PAn, Os, UserType)
+                PrepareMail_Purchase_SendToDistributor(Dstraninfo, dsoutput, "", "pk12354", Url, PAn, UserType)
                 If Dstraninfo.Tables(1).Columns.Contains("agentname") = True And Dstraninfo.Tables(1).Columns.Contains("agentemail") = True Then
                     PrepareMail_Purchase_SendToDistributor(Dstraninfo, dsoutput, "", "pk12354", "", PAn, UserType)
                 End If

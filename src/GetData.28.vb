@@ -224,7 +224,7 @@ Partial Public Class GetData
 
             Dim objCDOMail As Object
 
-            objCDOMail = CreateObject("CDO.Message")
+            objCDOMail = Microsoft.VisualBasic.Interaction.CreateObject("CDO.Message")
 
             With objCDOMail.Configuration.Fields
                 .Item("http://schemas.microsoft.com/cdo/configuration/smtpserver") = servername

@@ -1712,11 +1712,7 @@ Public Interface ISmartService
     <WebGet(BodyStyle:=WebMessageBodyStyle.WrappedRequest, ResponseFormat:=WebMessageFormat.Json)>
     Function Dashboard_Krackgo(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Frequency As String, ByVal UserId As String) As String
 
-    ''' <summary>
-    ''' There is no OperationContract attribute, so this method is not part of the service contract
-    ''' and is not reachable over HTTP. Implementers must still provide it because it is an
-    ''' interface member.
-    ''' </summary>
+    <OperationContract()>
     <WebGet(BodyStyle:=WebMessageBodyStyle.WrappedRequest, ResponseFormat:=WebMessageFormat.Json)>
     Function Dashboard_Krackgo_New(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal fund As String, ByVal trdate As String, ByVal branch As String, ByVal requid As String, ByVal reqsource As String, ByVal Frequency As String) As String
 

@@ -162,7 +162,7 @@ Partial Public Class SmartService
 
 #Region "BSEStar"
 
-    Public Function GetAccountStatement_ByACno(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, ACno As String, Scheme As String, Plan As String, [Option] As String, Userid As String, FrmDt As String, ToDt As String, Remarks As String, Detail As String, Refno As String, RequestedBy As String, IdProof As String, IDproofSubmitted As String, Source As String, MacId As String, MacIp As String, Branch As String, Language As String, SOAtype As String) As String
+    Public Function GetAccountStatement_ByACno(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, ACno As String, Scheme As String, Plan As String, [Option] As String, Userid As String, FrmDt As String, ToDt As String, Remarks As String, Detail As String, Refno As String, RequestedBy As String, IdProof As String, IDproofSubmitted As String, Source As String, MacId As String, MacIp As String, Branch As String, Language As String, SOAtype As String) As String Implements ISmartService.GetAccountStatement_ByACno
         Try
             Dim fundparamlist As String
             Dim param As String() = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, ACno, Scheme, Plan, [Option], Userid, FrmDt, ToDt, Remarks, Detail, Refno, RequestedBy, IdProof, IDproofSubmitted, Source, MacId, MacIp, Branch, Language, SOAtype}
@@ -188,8 +188,8 @@ Partial Public Class SmartService
                             If OK.Length > 0 Then
                                 Dim rndval As Integer = Rnd(1) * 10000
                                 Dim FilName As String = String.Concat(HostingEnvironment.ApplicationPhysicalPath.ToString() + "DStatement\", Trim(obj1.Decode(Fund))) & obj1.Decode(ACno) & Format(Now(), "ddMMyyyyHHmmss") & rndval & ".pdf"
-                                Dim StatementDir As String = Path.GetFullPath(HostingEnvironment.ApplicationPhysicalPath.ToString() + "DStatement\")
-                                If Not String.Equals(Path.GetDirectoryName(Path.GetFullPath(FilName)) + "\", StatementDir, StringComparison.OrdinalIgnoreCase) Then
+                                Dim StatementDir As String = System.IO.Path.GetFullPath(HostingEnvironment.ApplicationPhysicalPath.ToString() + "DStatement\")
+                                If Not String.Equals(System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(FilName)) + "\", StatementDir, StringComparison.OrdinalIgnoreCase) Then
                                     encDataset = PreparereturnDataSet("1", "File Not Found", "N", "File Not Found")
                                 Else
                                     If (System.IO.File.Exists(FilName)) Then

@@ -10,7 +10,7 @@ Imports System
 Imports System.Security.Cryptography
 Partial Public Class SmartService
     Implements ISmartService
-    Public Function PreparereturnDataSet(ByVal errcode As String, ByVal ermsg As String, ByVal EncryptionFlag As String, ByVal FileData As String) As DataSet Implements ISmartService.PreparereturnDataSet
+    Public Function PreparereturnDataSet(ByVal errcode As String, ByVal ermsg As String, ByVal EncryptionFlag As String, ByVal FileData As String) As DataSet
         'Retrun Dataset
         Dim ds As New DataSet
         Dim dt1 As New DataTable

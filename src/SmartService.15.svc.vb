@@ -133,7 +133,7 @@ Partial Public Class SmartService
             ShowpurchaseconfirmationData = response
         End Try
     End Function
-    Public Function SaveDTRWeb(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Trtype As String, ByVal Refno As String, ByVal PaymentType As String, ByVal Bankid As String, ByVal OrderId As String, customfund As String, ModuleName As String, ByVal umrn As String, ByVal neft_utrno As String, ByVal neft_amt As String, ByVal neft_date As String, ByVal neft_bnkname_sch As String, ByVal neft_invaccno As String, ByVal neft_invifsc As String, ByVal neft_bnkname As String) As String
+    Public Function SaveDTRWeb(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Trtype As String, ByVal Refno As String, ByVal PaymentType As String, ByVal Bankid As String, ByVal OrderId As String, customfund As String, ModuleName As String, ByVal umrn As String, ByVal neft_utrno As String, ByVal neft_amt As String, ByVal neft_date As String, ByVal neft_bnkname_sch As String, ByVal neft_invaccno As String, ByVal neft_invifsc As String, ByVal neft_bnkname As String) As String Implements ISmartService.SaveDTRWeb
         Try
 
             Dim Inputvalues() = {Adminusername, Adminpassword, IMEI, OS, APKVer, Trtype, Refno, OrderId, customfund, ModuleName, umrn, neft_utrno, neft_amt, neft_date, neft_bnkname_sch, neft_invaccno, neft_invifsc, neft_bnkname}

@@ -157,7 +157,7 @@ Partial Public Class SmartService
 
     End Function
 
-    Public Function GetConvertedLogin(ByVal Value1 As String) As String Implements ISmartService.GetConvertedLogin
+    Public Function GetConvertedLogin(ByVal Value1 As String) As String
         Dim retvalue As String = String.Empty
         Dim n As Object
         Dim Result As Object = ""

@@ -81,7 +81,7 @@ Partial Public Class SmartService
 
 #Region "*****************DIST_ChkpanexistsinKRA**************"
 #End Region
-    Public Function DIST_ChkpanexistsinKRA_bkp02092021(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal i_pan As String, ByVal fund As String, ByVal userid As String) As String
+    Public Function DIST_ChkpanexistsinKRA_bkp02092021(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal i_pan As String, ByVal fund As String, ByVal userid As String) As String Implements ISmartService.DIST_ChkpanexistsinKRA_bkp02092021
         Try
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 

@@ -289,7 +289,7 @@ Partial Public Class SmartService
         Next
         Return diff = 0
     End Function
-    Public Function ImageSave_test(ByVal str As String) As String
+    Public Function ImageSave_test(ByVal str As String) As String Implements ISmartService.ImageSave_test
         Return HttpContext.Current.Request.QueryString.ToString()
     End Function
 End Class

@@ -23,7 +23,7 @@ Partial Public Class SmartService
     ''' through Checkvalidadmin_imei, calls fn_minordtls with the decoded fields, then logs and
     ''' returns the result as JSON.
     ''' </summary>
-    Public Function Minordata(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, pan As String, name As String, dob As String, foliocreatdt As String, gender As String, slno As String, Customfund As String) As String
+    Public Function Minordata(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, pan As String, name As String, dob As String, foliocreatdt As String, gender As String, slno As String, Customfund As String) As String Implements ISmartService.Minordata
         Dim reqparams() As String = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, pan, name, dob, foliocreatdt, gender, slno, Customfund}
         Dim reqparamnames As String = "Adminusername, Adminpassword, IMEI, OS, APKVer,pan, name, dob, foliocreatdt, gender,slno, Customfund"
         ' Trim is called on slno and gender before Decode, and Trim on Nothing throws, so these
@@ -92,7 +92,7 @@ Partial Public Class SmartService
     ''' <summary>
     ''' Lists minor records for a PAN after the same logging and admin and device check.
     ''' </summary>
-    Public Function MinordetailsbyPAN(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, pan As String, Customfund As String) As String
+    Public Function MinordetailsbyPAN(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, pan As String, Customfund As String) As String Implements ISmartService.MinordetailsbyPAN
         Dim reqparams() As String = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, pan, Customfund}
         Dim reqparamnames As String = "Adminusername, Adminpassword, IMEI, OS, APKVer,pan, Customfund"
         methodname = "MinorDelete"
@@ -126,7 +126,7 @@ Partial Public Class SmartService
     ''' Deletes a minor record identified by PAN and slno after the same logging and admin and
     ''' device check.
     ''' </summary>
-    Public Function MinorDelete(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, pan As String, slno As String) As String
+    Public Function MinorDelete(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, pan As String, slno As String) As String Implements ISmartService.MinorDelete
         Dim reqparams() As String = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, pan, slno}
         Dim reqparamnames As String = "Adminusername, Adminpassword, IMEI, OS, APKVer,pan,slno"
         methodname = "MinorDelete"
@@ -154,7 +154,7 @@ Partial Public Class SmartService
     ''' Checks a PAN against a folio (Acno) in a fund. Fund and Acno reach verifypanByValues only
     ''' after decoding.
     ''' </summary>
-    Public Function verifypan(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Acno As String) As String
+    Public Function verifypan(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Acno As String) As String Implements ISmartService.verifypan
         Dim reqparams() As String = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno}
         Dim reqparamnames As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno"
         methodname = "verifypan"
@@ -188,7 +188,7 @@ Partial Public Class SmartService
     ''' Checks a bank account number against a folio in a fund, with the same flow and fallback as
     ''' verifypan.
     ''' </summary>
-    Public Function verifyAcno(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Acno As String, bnkacno As String) As String
+    Public Function verifyAcno(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Acno As String, bnkacno As String) As String Implements ISmartService.verifyAcno
         Dim reqparams() As String = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno, bnkacno}
         Dim reqparamnames As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno,bnkacno"
 
@@ -224,7 +224,7 @@ Partial Public Class SmartService
     ''' <summary>
     ''' Runs the transaction status procedure for one fund and returns every result set it produces.
     ''' </summary>
-    Public Function InsertMailBackSOARequestInvestorStatus(strfund As String, trtype As String, acno As Long, chqno As String, Amc As String, Pan As String, Applino As String) As DataSet
+    Public Function InsertMailBackSOARequestInvestorStatus(strfund As String, trtype As String, acno As Long, chqno As String, Amc As String, Pan As String, Applino As String) As DataSet Implements ISmartService.InsertMailBackSOARequestInvestorStatus
         Dim ds As DataSet
         Try
             ds = New DataSet()
@@ -268,7 +268,7 @@ Partial Public Class SmartService
     ''' Runs the email/PAN funds procedure on the "mfdweb1" connection. opt is passed through
     ''' unchanged.
     ''' </summary>
-    Public Function InsertMailBackSOARequestemailpan(opt As String, mailid As String, pan As String) As DataSet
+    Public Function InsertMailBackSOARequestemailpan(opt As String, mailid As String, pan As String) As DataSet Implements ISmartService.InsertMailBackSOARequestemailpan
         Dim ds As New DataSet()
         Try
             Dim constring As String = ConfigurationSettings.AppSettings("mfdweb1").ToString()
@@ -296,7 +296,7 @@ Partial Public Class SmartService
     ''' Runs the report request procedure on the "mfdweb" connection, unlike the "mfdweb1"
     ''' connection used by the other helpers.
     ''' </summary>
-    Public Function InsertMailBackSOARequesttranactionReport(refno As String, reqtype As String, reqname As String, funds As String, fdt As DateTime, tdt As DateTime, rdt As DateTime, pswd As String) As DataSet
+    Public Function InsertMailBackSOARequesttranactionReport(refno As String, reqtype As String, reqname As String, funds As String, fdt As DateTime, tdt As DateTime, rdt As DateTime, pswd As String) As DataSet Implements ISmartService.InsertMailBackSOARequesttranactionReport
         Dim ds As New DataSet()
         Try
             Dim constring As String = ConfigurationSettings.AppSettings("mfdweb").ToString()
@@ -330,7 +330,7 @@ Partial Public Class SmartService
     ''' <summary>
     ''' Fetches a reference number. The reference type is always "WITR".
     ''' </summary>
-    Public Function InsertMailBackSOARequestRefNo() As DataSet
+    Public Function InsertMailBackSOARequestRefNo() As DataSet Implements ISmartService.InsertMailBackSOARequestRefNo
         Dim ds As New DataSet()
         Try
             Dim constring As String = ConfigurationSettings.AppSettings("mfdweb1").ToString()
@@ -355,7 +355,7 @@ Partial Public Class SmartService
     ''' <summary>
     ''' Checks an email id for NAV subscription.
     ''' </summary>
-    Public Function InsertMailBackSOARequestNavSubsChkMailid(emailid As String) As DataSet
+    Public Function InsertMailBackSOARequestNavSubsChkMailid(emailid As String) As DataSet Implements ISmartService.InsertMailBackSOARequestNavSubsChkMailid
         Dim ds As New DataSet()
         Try
             Dim constring As String = ConfigurationSettings.AppSettings("mfdweb1").ToString()
@@ -377,7 +377,7 @@ Partial Public Class SmartService
             Throw ex
         End Try
     End Function
-    Public Function InsertMailBackSOARequestNavSubsMailidInsert(emailid As String) As DataSet
+    Public Function InsertMailBackSOARequestNavSubsMailidInsert(emailid As String) As DataSet Implements ISmartService.InsertMailBackSOARequestNavSubsMailidInsert
         Dim ds As New DataSet()
         Try
             Dim constring As String = ConfigurationSettings.AppSettings("mfdweb1").ToString()

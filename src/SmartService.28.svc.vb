@@ -275,7 +275,7 @@ Partial Public Class SmartService
     End Function
 
 
-    Public Function GetMailID(ByVal Fund As String, ByVal acno As String) As DataSet
+    Public Function GetMailID(ByVal Fund As String, ByVal acno As String) As DataSet Implements ISmartService.GetMailID
 
         Dim ds As New DataSet
         Try
@@ -340,7 +340,7 @@ Partial Public Class SmartService
     End Function
 
 
-    Public Function sendmail(ByVal Email As String) As DataSet
+    Public Function sendmail(ByVal Email As String) As DataSet Implements ISmartService.sendmail
         Try
             Dim conn As SqlConnection
             Dim MFDWEB As String

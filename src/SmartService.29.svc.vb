@@ -16,7 +16,7 @@ Partial Public Class SmartService
 #End Region
 
     Public Function InsertCanBaseAccountStmt(ByVal i_StatementType As String, ByVal i_can As String, ByVal i_fromdate As String, ByVal i_todate As String, _
-                                       ByVal i_password As String, ByVal i_reqip As String, ByVal i_TimePeriod As String) As DataSet
+                                       ByVal i_password As String, ByVal i_reqip As String, ByVal i_TimePeriod As String) As DataSet Implements ISmartService.InsertCanBaseAccountStmt
         Dim txtwritter1 As StreamWriter
         Dim context As HttpContext = HttpContext.Current
         Dim txtwritter As StreamWriter
@@ -220,7 +220,7 @@ Partial Public Class SmartService
         Return EncStr
     End Function
 
-    Public Function GetcontactDetails(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal InvName As String) As String
+    Public Function GetcontactDetails(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal InvName As String) As String Implements ISmartService.GetcontactDetails
 
         Dim inputvalues, strConnection As String
         Dim reqparam() As String
@@ -278,7 +278,7 @@ Partial Public Class SmartService
 
 
     End Function
-    Public Function GetPersonDetails(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Userid As String) As String
+    Public Function GetPersonDetails(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Userid As String) As String Implements ISmartService.GetPersonDetails
 
         Dim inputvalues, strConnection As String
         Dim reqparam() As String

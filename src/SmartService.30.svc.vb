@@ -127,7 +127,7 @@ Partial Public Class SmartService
     ''' This function is not part of ISmartService. It logs under the name "DistributorAddUser", so
     ''' its entries share that name with the method above.
     ''' </summary>
-    Public Function DistributorAddUserReg(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Username As String, funds As String, distCode As String, tpin As String) As String
+    Public Function DistributorAddUserReg(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Username As String, funds As String, distCode As String, tpin As String) As String Implements ISmartService.DistributorAddUserReg
         Dim reqarr() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Username, funds, distCode, tpin}
         Dim reqparam As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Username, funds, distCode, tpin"
         methodname = "DistributorAddUser"
@@ -163,7 +163,7 @@ Partial Public Class SmartService
             End If
         End If
     End Function
-    Public Function InstaRedemption(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, FolioNo As String, EligibleFlag As String, Output As String, Optional scheme As String = "", Optional pln As String = "") As String
+    Public Function InstaRedemption(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, FolioNo As String, EligibleFlag As String, Output As String, Optional scheme As String = "", Optional pln As String = "") As String Implements ISmartService.InstaRedemption
         Dim reqarr() As String
         Dim reqparam As String
         Try

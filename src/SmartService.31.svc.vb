@@ -66,7 +66,7 @@ Partial Public Class SmartService
         End Try
     End Function
 
-    Public Function GrandfthrNAVStmt(ByVal pan As String, ByVal email As String, ByVal pwd As String, ByVal ip As String) As String
+    Public Function GrandfthrNAVStmt(ByVal pan As String, ByVal email As String, ByVal pwd As String, ByVal ip As String) As String Implements ISmartService.GrandfthrNAVStmt
         Dim arr As New ArrayList
         Dim reader As SqlDataReader
         Dim dsNav As New DataSet
@@ -107,7 +107,7 @@ Partial Public Class SmartService
         End Try
     End Function
 
-    Public Function InsertMailBackSOARequestEmailPortfoliovaluation(ByVal emailid As String, ByVal Password As String) As DataSet
+    Public Function InsertMailBackSOARequestEmailPortfoliovaluation(ByVal emailid As String, ByVal Password As String) As DataSet Implements ISmartService.InsertMailBackSOARequestEmailPortfoliovaluation
         Dim dsError As New DataSet
         Dim XMLData As String = ""
         Dim IP As String = ""

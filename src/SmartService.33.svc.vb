@@ -32,7 +32,7 @@ Partial Public Class SmartService
     ''' as JSON. Every path serializes a DataSet through ToDictionary, so callers get the same
     ''' envelope shape for success and for errors.
     ''' </summary>
-    Public Function GetTransactionStatus(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal IhNo As String) As String
+    Public Function GetTransactionStatus(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal IhNo As String) As String Implements ISmartService.GetTransactionStatus
         Try
             ' Indexes run from 0 to 5, giving six slots. Their order must follow the names in
             ' Fields, because both are passed together to Preparereqrespstring and
@@ -115,7 +115,7 @@ Partial Public Class SmartService
     ''' Sends Msg to MobileNo for the given fund, after the same caller and device check. Fund,
     ''' MobileNo and Msg arrive encoded and are decoded before use.
     ''' </summary>
-    Public Function SendMessageSMS(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal MobileNo As String, ByVal Msg As String) As String
+    Public Function SendMessageSMS(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal MobileNo As String, ByVal Msg As String) As String Implements ISmartService.SendMessageSMS
         Try
             ' Indexes run from 0 to 7, giving eight slots, one for each name in Fields.
             Dim ar(7) As String ' first field value minus 1
@@ -182,7 +182,7 @@ Partial Public Class SmartService
     ''' Returns master data for a new purchase, filtered by Opt, Fund, SchemeType and plntype, each
     ''' decoded before use.
     ''' </summary>
-    Public Function GetMasterNewpur_All(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Opt As String, ByVal Fund As String, ByVal SchemeType As String, ByVal plntype As String) As String
+    Public Function GetMasterNewpur_All(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Opt As String, ByVal Fund As String, ByVal SchemeType As String, ByVal plntype As String) As String Implements ISmartService.GetMasterNewpur_All
         Try
             ' Indexes run from 0 to 8, giving nine slots.
             Dim ar(8) As String ' first field value minus 1
@@ -248,7 +248,7 @@ Partial Public Class SmartService
     ''' Returns NAV graph data for a fund and scheme as JSON, after the same caller and device
     ''' check.
     ''' </summary>
-    Public Function GetNAVGraph_PrisavoMFS(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Scheme As String, ByVal Plan As String, ByVal flag As String) As String
+    Public Function GetNAVGraph_PrisavoMFS(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Scheme As String, ByVal Plan As String, ByVal flag As String) As String Implements ISmartService.GetNAVGraph_PrisavoMFS
         Try
             Dim ar(8) As String ' first field value minus 1
             ar(0) = Adminusername
@@ -315,7 +315,7 @@ Partial Public Class SmartService
     ''' Looks up the guardian's tax ID for folio Acno in Fund, after the same caller and device
     ''' check.
     ''' </summary>
-    Public Function GetGuardianPanByFolio(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Acno As String) As String
+    Public Function GetGuardianPanByFolio(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Acno As String) As String Implements ISmartService.GetGuardianPanByFolio
         Try
             ' Indexes run from 0 to 6, giving seven slots.
             Dim ar(6) As String ' first field value minus 1

@@ -9,7 +9,7 @@ Imports Newtonsoft.Json
 Partial Public Class SmartService
     Implements ISmartService
 
-    Function InsertMailBackSOARequestByPanRpt_new(funds As String, pan As String, pswd As String, myIp As String, pagetype As String, emailid As String, fromdate As String, todate As String) As String
+    Function InsertMailBackSOARequestByPanRpt_new(funds As String, pan As String, pswd As String, myIp As String, pagetype As String, emailid As String, fromdate As String, todate As String) As String Implements ISmartService.InsertMailBackSOARequestByPanRpt_new
 
         Dim pan1 As String = ""
         Dim message As String = ""
@@ -57,7 +57,7 @@ Partial Public Class SmartService
 
 
     End Function
-    Function GetSipFundDetailsToday(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Pan As String) As String
+    Function GetSipFundDetailsToday(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Pan As String) As String Implements ISmartService.GetSipFundDetailsToday
 
         Try
             Dim inputs As String()
@@ -111,7 +111,7 @@ Partial Public Class SmartService
             Return response
         End Try
     End Function
-    Function SipDetailNotifications(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Ihno As String, DateNotification As String, NotificationFlag As String, onedayNotificationFlag As String, twodaysNotificationFlag As String, Timestamp As String, UserId As String) As String
+    Function SipDetailNotifications(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Ihno As String, DateNotification As String, NotificationFlag As String, onedayNotificationFlag As String, twodaysNotificationFlag As String, Timestamp As String, UserId As String) As String Implements ISmartService.SipDetailNotifications
 
         Try
             Dim inputs As String()
@@ -166,7 +166,7 @@ Partial Public Class SmartService
         End Try
     End Function
 
-    Function GetSipNotifications(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Ihno As String) As String
+    Function GetSipNotifications(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Ihno As String) As String Implements ISmartService.GetSipNotifications
 
         Try
             Dim inputs As String()
@@ -220,7 +220,7 @@ Partial Public Class SmartService
             Return response
         End Try
     End Function
-    Function TrackTransactionDetails(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Ihno As String, Status As String, SchemeDesc As String, TrDate As String) As String
+    Function TrackTransactionDetails(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Ihno As String, Status As String, SchemeDesc As String, TrDate As String) As String Implements ISmartService.TrackTransactionDetails
 
         Try
             Dim inputs As String()

@@ -101,7 +101,7 @@ Partial Public Class SmartService
             Return response
         End Try
     End Function
-    Public Function PennyDrop(ByVal IFSC As String, ByVal AccountNo As String, ByVal MobileNo As String, ByVal PAN As String, ByVal InvestorName As String) As String
+    Public Function PennyDrop(ByVal IFSC As String, ByVal AccountNo As String, ByVal MobileNo As String, ByVal PAN As String, ByVal InvestorName As String) As String Implements ISmartService.PennyDrop
         Return ""
     End Function
     ''' <summary>
@@ -221,7 +221,7 @@ Partial Public Class SmartService
     ''' Same request/validate/log flow as the WhatsApp check, for an agent-name lookup. Fund and
     ''' AgentCode are decoded only when passed to GetAgentName.
     ''' </summary>
-    Function ktrack_getAgentName(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal AgentCode As String) As String
+    Function ktrack_getAgentName(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal AgentCode As String) As String Implements ISmartService.ktrack_getAgentName
         Try
             Dim data() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, AgentCode}
             Dim paramname As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, AgentCode"
@@ -273,7 +273,7 @@ Partial Public Class SmartService
     ''' Same request/validate/log flow, for PAN validation. Pan, CustomFund, ModuleName and UserId
     ''' are decoded only when passed to validatePan.
     ''' </summary>
-    Function ValidatePAN(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Pan As String, ByVal CustomFund As String, ByVal ModuleName As String, ByVal UserId As String) As String
+    Function ValidatePAN(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Pan As String, ByVal CustomFund As String, ByVal ModuleName As String, ByVal UserId As String) As String Implements ISmartService.ValidatePAN
 
         Try
             Dim data() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Pan, CustomFund, ModuleName, UserId}

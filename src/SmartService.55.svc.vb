@@ -25,7 +25,7 @@ Partial Public Class SmartService
     Public Function SIPPause(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal oldscheme As String, ByVal oldplan As String, ByVal newscheme As String, ByVal newplan As String, ByVal oldoption As String, ByVal newoption As String, ByVal acno As String,
                                  ByVal trdate As String, ByVal branch As String, ByVal trtype As String, ByVal lname As String, ByVal entby As String, ByVal ihno As String, ByVal refno As String, ByVal batchno As String, ByVal rcpno As String, ByVal appldt As String, ByVal termdt As String,
                                  ByVal cycledtpart As String, ByVal cycleihno As String, ByVal amt As String, ByVal remarks As String, ByVal barcode As String, ByVal slno As String, ByVal mobile As String, ByVal subTrType As String, ByVal allotmentFlag As String,
-                                 ByVal dpid As String, ByVal clientid As String, ByVal cmlflag As String, ByVal distributorid As String, ByVal subBrokerCode As String, ByVal sipstdt As String, ByVal sipenddt As String, ByVal sipamt As String, ByVal sipfreq As String, ByVal chqtype As String, ByVal chqbank As String, ByVal noofinst As String, ByVal invdistflag As String, ByVal customfund As String) As String
+                                 ByVal dpid As String, ByVal clientid As String, ByVal cmlflag As String, ByVal distributorid As String, ByVal subBrokerCode As String, ByVal sipstdt As String, ByVal sipenddt As String, ByVal sipamt As String, ByVal sipfreq As String, ByVal chqtype As String, ByVal chqbank As String, ByVal noofinst As String, ByVal invdistflag As String, ByVal customfund As String) As String Implements ISmartService.SIPPause
 
         Dim validate As String
         Dim Ds As DataSet
@@ -171,7 +171,7 @@ Partial Public Class SmartService
     ''' Returns translation texts for a user, type and language as JSON, after the same admin check
     ''' and request logging as the other methods.
     ''' </summary>
-    Public Function GetTranslationData(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Userid As String, ByVal Type As String, ByVal Lang As String, ByVal CustomFund As String) As String
+    Public Function GetTranslationData(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Userid As String, ByVal Type As String, ByVal Lang As String, ByVal CustomFund As String) As String Implements ISmartService.GetTranslationData
         Dim validate As String
         Dim tempds As New DataSet
         Try
@@ -230,7 +230,7 @@ Partial Public Class SmartService
     ''' Returns the dates on which the plan identified by ihno can be paused, looked up by the
     ''' decoded fund and ihno.
     ''' </summary>
-    Public Function GetSIPPauseDate(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal ihno As String, ByVal customfund As String, ByVal uid As String) As String
+    Public Function GetSIPPauseDate(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal ihno As String, ByVal customfund As String, ByVal uid As String) As String Implements ISmartService.GetSIPPauseDate
 
         Dim validate As String
         Dim tr_string As String

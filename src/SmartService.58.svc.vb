@@ -95,7 +95,7 @@ Partial Public Class SmartService
     ''' Returns the dashboard for an agent as JSON. It uses the same validate, fetch and log
     ''' sequence as NCTNomineeSave, with agentcode and customfund as the only data inputs.
     ''' </summary>
-    Public Function KtrackgoDashboard(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal agentcode As String, ByVal customfund As String) As String
+    Public Function KtrackgoDashboard(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal agentcode As String, ByVal customfund As String) As String Implements ISmartService.KtrackgoDashboard
         Try
             ' The order here must match the names in responsestrparam. Both go to
             ' Preparereqrespstring and Checkvalidadmin_imei together.
@@ -154,7 +154,7 @@ Partial Public Class SmartService
     ''' Lists new fund offer schemes as JSON. It uses the same validate, fetch and log sequence as
     ''' KtrackgoDashboard.
     ''' </summary>
-    Public Function GetNFOSchemes(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal fund As String, ByVal customfund As String) As String
+    Public Function GetNFOSchemes(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal fund As String, ByVal customfund As String) As String Implements ISmartService.GetNFOSchemes
         Try
             ' fund is not in this array. It is therefore neither in the logged string nor passed
             ' to Checkvalidadmin_imei, and it reaches obj.GetNFOSchemes only after decoding.

@@ -69,7 +69,7 @@ Partial Public Class SmartService
     End Function
 #End Region
 #Region "Decrypt String"
-    Public Function DecryptString(ByVal input As String) As String
+    Public Function DecryptString(ByVal input As String) As String Implements ISmartService.DecryptString
         Try
 
             Dim strDecrypt As String = String.Empty

@@ -117,7 +117,7 @@ Partial Public Class SmartService
 #End Region
 
     'Check Pan exists / not in KRA second CONNECTION(CVL) for Distributor
-    Public Function DIST_ChkpanexistsinKRA(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal i_pan As String, ByVal fund As String, ByVal userid As String) As String
+    Public Function DIST_ChkpanexistsinKRA(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal i_pan As String, ByVal fund As String, ByVal userid As String) As String Implements ISmartService.DIST_ChkpanexistsinKRA
 
         Try
             ' Needed so the HTTPS call to the KRA endpoint can negotiate TLS 1.2. The setting is

@@ -202,7 +202,7 @@ Partial Public Class SmartService
     ''' Generates distributor links. Unlike the other methods, it passes Fundparam to the log
     ''' without Decode. Its reply logs also store the JSON reply instead of the request string.
     ''' </summary>
-    Public Function GenerateDistLinks(ByVal adminusername As String, ByVal adminpassword As String, ByVal imei As String, ByVal os As String, ByVal apkver As String, ByVal agentid As String, ByVal subbroker As String, ByVal euin As String, ByVal scheme As String, ByVal ipadd As String, ByVal customfund As String, ByVal plan As String, ByVal opt As String) As String
+    Public Function GenerateDistLinks(ByVal adminusername As String, ByVal adminpassword As String, ByVal imei As String, ByVal os As String, ByVal apkver As String, ByVal agentid As String, ByVal subbroker As String, ByVal euin As String, ByVal scheme As String, ByVal ipadd As String, ByVal customfund As String, ByVal plan As String, ByVal opt As String) As String Implements ISmartService.GenerateDistLinks
         Try
             ' The upper bound is 12, so there are thirteen values. Parametername has no spaces
             ' before plan and opt.

@@ -143,7 +143,7 @@ Partial Public Class SmartService
             Return response
         End Try
     End Function
-    Public Function centdrip(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal IFSC As String, ByVal AccountNo As String, ByVal MobileNo As String, ByVal PAN As String, ByVal InvestorName As String, ByVal RequestKey As String, ByVal RequestType As String, ByVal Fund As String, ByVal Consent As String, ByVal APPID As String, ByVal SessionID As String) As String
+    Public Function centdrip(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal IFSC As String, ByVal AccountNo As String, ByVal MobileNo As String, ByVal PAN As String, ByVal InvestorName As String, ByVal RequestKey As String, ByVal RequestType As String, ByVal Fund As String, ByVal Consent As String, ByVal APPID As String, ByVal SessionID As String) As String Implements ISmartService.centdrip
         Try
             Dim values = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, IFSC, AccountNo, MobileNo, PAN, InvestorName, RequestKey, RequestType, Fund, Consent, APPID}
             Dim Keys As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, IFSC, AccountNo, MobileNo, PAN, InvestorName, RequestKey,RequestType, Fund, Consent, APPID"

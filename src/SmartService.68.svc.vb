@@ -1,4 +1,3 @@
-Imports ValneTia.ISmartService
 Imports System.IO.Compression
 Imports System.Xml.Serialization
 Imports System.Security.Cryptography

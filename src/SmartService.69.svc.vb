@@ -14,7 +14,7 @@ Partial Public Class SmartService
     ''' response is logged against the request's KMR_Slno, and failures are also written with
     ''' WriteLog.
     ''' </summary>
-    Public Function Ktrack_GetKYCaddress(ByVal adminusername As String, ByVal adminpassword As String, ByVal imei As String, ByVal os As String, ByVal apkver As String, ByVal pan As String) As String
+    Public Function Ktrack_GetKYCaddress(ByVal adminusername As String, ByVal adminpassword As String, ByVal imei As String, ByVal os As String, ByVal apkver As String, ByVal pan As String) As String Implements ISmartService.Ktrack_GetKYCaddress
         Try
             ' This array keeps the real password for the admin check. The masked copy below is the
             ' one that gets logged.

@@ -137,7 +137,7 @@ Partial Public Class SmartService
 
     End Function
 #Region "Get Profile DB"
-    Function GetProfile(Adminusername As String, Adminpassword As String, Fund As String, IMEI As String, OS As String, APKVer As String, Acno As String) As String
+    Function GetProfile(Adminusername As String, Adminpassword As String, Fund As String, IMEI As String, OS As String, APKVer As String, Acno As String) As String Implements ISmartService.GetProfile
         Try
 
             Dim dschk As DataSet

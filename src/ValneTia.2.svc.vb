@@ -44,7 +44,7 @@ Partial Public Class SmartService
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12 'Unable to Connect to DotNetProxy error as they implemented TLS 1.2 
     End Sub
 #Region "Test Sample"
-    Public Function TestSave(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal id As String, ByVal name As String, ByVal sal As String, ByVal doj As String) As String
+    Public Function TestSave(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal id As String, ByVal name As String, ByVal sal As String, ByVal doj As String) As String Implements ISmartService.TestSave
         Dim objtest As New GetData
         Dim obj1 As New EncodingDecoding
         Dim ds As New DataSet
@@ -374,7 +374,7 @@ Partial Public Class SmartService
     End Sub
 #End Region
 #Region "GetUserLoginnew"
-    Public Function GetUserLoginnew(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal username As String, ByVal password As String, ByVal ReqBy As String, ByVal LoginMode As String) As String
+    Public Function GetUserLoginnew(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal username As String, ByVal password As String, ByVal ReqBy As String, ByVal LoginMode As String) As String Implements ISmartService.GetUserLoginnew
         Try
             Dim paramvalAry(7) As String
             paramvalAry(0) = Adminusername

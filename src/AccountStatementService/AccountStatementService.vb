@@ -364,4 +364,32 @@ Namespace AccountStatementService
         End Function
     End Class
     
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub Print_AccountStatementCompletedEventHandler(ByVal sender As Object, ByVal e As Print_AccountStatementCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub INLAND_PrintAccountStatementCompletedEventHandler(ByVal sender As Object, ByVal e As INLAND_PrintAccountStatementCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub Dormant_PrintAccountStatementCompletedEventHandler(ByVal sender As Object, ByVal e As Dormant_PrintAccountStatementCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub UTISpecialSOAs_PrintCompletedEventHandler(ByVal sender As Object, ByVal e As UTISpecialSOAs_PrintCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub SpecialSOAs_PrintAccountStatementCompletedEventHandler(ByVal sender As Object, ByVal e As SpecialSOAs_PrintAccountStatementCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub PANBAsed_PrintAccountStatementCompletedEventHandler(ByVal sender As Object, ByVal e As PANBAsed_PrintAccountStatementCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub RcinformationPrintAccountStatement_taskCompletedEventHandler(ByVal sender As Object, ByVal e As RcinformationPrintAccountStatement_taskCompletedEventArgs)
+    
 End Namespace

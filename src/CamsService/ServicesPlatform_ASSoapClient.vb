@@ -41,4 +41,13 @@ Namespace CamsService
             Return MyBase.Channel.AccountStatement(ApplicationID, Password, PANEmailFlag, PANno, Email, AMCCode, FromDate, ToDate, BrokerCode)
         End Function
     End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ServiceModel.ServiceContractAttribute([Namespace]:="http://tempuri.org/", ConfigurationName:="CamsService.ServicesPlatform_ASSoap")>  _
+    Public Interface ServicesPlatform_ASSoap
+        
+        <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/AccountStatement", ReplyAction:="*"),  _
+         System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults:=true)>  _
+        Function AccountStatement(ByVal ApplicationID As String, ByVal Password As String, ByVal PANEmailFlag As String, ByVal PANno As String, ByVal Email As String, ByVal AMCCode As String, ByVal FromDate As String, ByVal ToDate As String, ByVal BrokerCode As String) As System.Xml.XmlNode
+    End Interface
 End Namespace

@@ -450,4 +450,48 @@ Namespace CheckAdharKYC
         End Function
     End Class
     
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub checkBestFingerCompletedEventHandler(ByVal sender As Object, ByVal e As checkBestFingerCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub validatewithUIDandNameCompletedEventHandler(ByVal sender As Object, ByVal e As validatewithUIDandNameCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub geteKYCInfowithIRISCompletedEventHandler(ByVal sender As Object, ByVal e As geteKYCInfowithIRISCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub geteKYCInfowithOTPCompletedEventHandler(ByVal sender As Object, ByVal e As geteKYCInfowithOTPCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub validateFPCompletedEventHandler(ByVal sender As Object, ByVal e As validateFPCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub validatewithAllCompletedEventHandler(ByVal sender As Object, ByVal e As validatewithAllCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub validateIRISCompletedEventHandler(ByVal sender As Object, ByVal e As validateIRISCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub validateOTPCompletedEventHandler(ByVal sender As Object, ByVal e As validateOTPCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub validateUIDCompletedEventHandler(ByVal sender As Object, ByVal e As validateUIDCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub geteKYCInfowithFPCompletedEventHandler(ByVal sender As Object, ByVal e As geteKYCInfowithFPCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub generateOTPCompletedEventHandler(ByVal sender As Object, ByVal e As generateOTPCompletedEventArgs)
+    
 End Namespace

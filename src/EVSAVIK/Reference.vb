@@ -149,6 +149,14 @@ Namespace EVSAVIK
         End Function
     End Class
 
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.4084.0")> _
+    Public Delegate Sub GetARNDetailsCompletedEventHandler(ByVal sender As Object, ByVal e As GetARNDetailsCompletedEventArgs)
+
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.4084.0")> _
+    Public Delegate Sub GetARNDetailsNewCompletedEventHandler(ByVal sender As Object, ByVal e As GetARNDetailsNewCompletedEventArgs)
+
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.4084.0"), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _
      System.ComponentModel.DesignerCategoryAttribute("code")> _

@@ -43,4 +43,18 @@ Namespace PrisavoKycService
             Return MyBase.Channel.Encrypt(value, Appid, Apppwd, AppIden)
         End Function
     End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ServiceModel.ServiceContractAttribute([Namespace]:="http://tempuri.org/", ConfigurationName:="PrisavoKycService.IPrisavoKYCService")>  _
+    Public Interface IPrisavoKYCService
+        
+        <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IPrisavoKYCService/DoWork", ReplyAction:="http://tempuri.org/IPrisavoKYCService/DoWorkResponse")>  _
+        Sub DoWork()
+        
+        <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IPrisavoKYCService/ValidatePAN", ReplyAction:="http://tempuri.org/IPrisavoKYCService/ValidatePANResponse")>  _
+        Function ValidatePAN(ByVal pan As String, ByVal Appid As String, ByVal Apppwd As String, ByVal AppIden As String) As String
+        
+        <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IPrisavoKYCService/Encrypt", ReplyAction:="http://tempuri.org/IPrisavoKYCService/EncryptResponse")>  _
+        Function Encrypt(ByVal value As String, ByVal Appid As String, ByVal Apppwd As String, ByVal AppIden As String) As String
+    End Interface
 End Namespace

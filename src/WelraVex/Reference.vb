@@ -169,6 +169,14 @@ Namespace WelraVex
         End Function
     End Class
 
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub PrintAccountStatementCompletedEventHandler(ByVal sender As Object, ByVal e As PrintAccountStatementCompletedEventArgs)
+
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1038.0")>  _
+    Public Delegate Sub PrintAccountStatementwithpasswordCompletedEventHandler(ByVal sender As Object, ByVal e As PrintAccountStatementwithpasswordCompletedEventArgs)
+
     ''' <summary>
     ''' Completion data for PrintAccountStatement. Result checks for an error or cancellation before
     ''' returning the bytes.
