@@ -1,0 +1,51 @@
+Imports System.ServiceModel.Configuration
+Imports System.ServiceModel.Description
+Imports System.ServiceModel.Dispatcher
+
+''' <summary>
+''' The webHttp endpoint behaviour of SmartService with one addition: a Byte() parameter
+''' (UploadToTempFolder's pFileBytes) binds from its query value as Base64; a value that is not
+''' Base64 binds Nothing, as a missing key does (a fault raised while binding would end Mono's
+''' host process). Registered in
+''' web.config as the endpoint behaviour "smartServiceHttp".
+''' </summary>
+Public Class SmartServiceHttpBehavior
+    Inherits WebHttpBehavior
+
+    Protected Overrides Function GetQueryStringConverter(ByVal operationDescription As OperationDescription) As QueryStringConverter
+        Return New Base64QueryStringConverter()
+    End Function
+
+    Private Class Base64QueryStringConverter
+        Inherits QueryStringConverter
+
+        Public Overrides Function CanConvert(ByVal type As Type) As Boolean
+            Return type Is GetType(Byte()) OrElse MyBase.CanConvert(type)
+        End Function
+
+        Public Overrides Function ConvertStringToValue(ByVal parameter As String, ByVal parameterType As Type) As Object
+            If parameterType Is GetType(Byte()) Then
+                Try
+                    Return Convert.FromBase64String(parameter)
+                Catch ex As Exception
+                    Return Nothing
+                End Try
+            End If
+            Return MyBase.ConvertStringToValue(parameter, parameterType)
+        End Function
+    End Class
+End Class
+
+Public Class SmartServiceHttpBehaviorElement
+    Inherits BehaviorExtensionElement
+
+    Public Overrides ReadOnly Property BehaviorType As Type
+        Get
+            Return GetType(SmartServiceHttpBehavior)
+        End Get
+    End Property
+
+    Protected Overrides Function CreateBehavior() As Object
+        Return New SmartServiceHttpBehavior()
+    End Function
+End Class

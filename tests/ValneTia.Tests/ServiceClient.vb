@@ -1,0 +1,46 @@
+Imports System.Data.SqlClient
+Imports System.Net
+Imports System.Web.Script.Serialization
+
+''' <summary>
+''' Calls the running SmartService (started by tests/run.sh) as the apps do: every value encoded
+''' with the project's EncodingDecoding, the JSON string answer read back into tables of rows.
+''' </summary>
+Public Module ServiceClient
+    Public Const BaseUrl As String = "http://127.0.0.1:8080/SmartService.svc/"
+    Public Const AdminUser As String = "apiadmin"
+    Public Const AdminPassword As String = "Adm1n!pass"
+
+    ''' <summary>The admin and device keys most operations start with.</summary>
+    Public Function Admin(Optional ByVal user As String = AdminUser) As String()
+        Return {"Adminusername", user, "Adminpassword", AdminPassword, "IMEI", "imei-test", "OS", "ANDROID", "APKVer", "17"}
+    End Function
+
+    Public Function CallService(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As Dictionary(Of String, Object)
+        Dim codec As New EncodingDecoding
+        Dim query As New List(Of String)
+        For i As Integer = 0 To namesAndValues.Length - 2 Step 2
+            query.Add(namesAndValues(i) & "=" & Uri.EscapeDataString(CStr(codec.Encode(namesAndValues(i + 1)))))
+        Next
+        Using client As New WebClient()
+            client.Encoding = Text.Encoding.UTF8
+            Dim body As String = client.DownloadString(BaseUrl & operation & "?" & String.Join("&", query))
+            Dim serializer As New JavaScriptSerializer()
+            Return serializer.Deserialize(Of Dictionary(Of String, Object))(serializer.Deserialize(Of String)(body))
+        End Using
+    End Function
+
+    ''' <summary>A column of a row of a table in an answer, as text.</summary>
+    Public Function Cell(ByVal answer As Dictionary(Of String, Object), ByVal table As String, ByVal column As String, Optional ByVal row As Integer = 0) As String
+        Return CStr(answer(table)(row)(column).ToString())
+    End Function
+
+    ''' <summary>Rows of the SQL Server stand-in, read with a plain query.</summary>
+    Public Function StandInRows(ByVal sql As String) As DataTable
+        Dim table As New DataTable
+        Using da As New SqlDataAdapter(sql, "Data Source=127.0.0.1,14330;Initial Catalog=KBOLT;User ID=tests;Password=tests;Pooling=false")
+            da.Fill(table)
+        End Using
+        Return table
+    End Function
+End Module
