@@ -30,7 +30,7 @@ dotnet build "$ROOT/src/ValneTia.vbproj" -nologo -v q
 dotnet build "$ROOT/stubs/sqlserver/SqlServer.vbproj" -nologo -v q -o "$RUN/bin/sqlserver"
 dotnet build "$ROOT/stubs/mail/Mail.vbproj" -nologo -v q -o "$RUN/bin/mail"
 
-dotnet "$RUN/bin/sqlserver/SqlServer.dll" 14330 "$RUN/sqlserver.db" > "$RUN/sqlserver.log" 2>&1 &
+dotnet "$RUN/bin/sqlserver/SqlServer.dll" 14330 "$RUN/sqlserver.db" "$ROOT/stubs/sqlserver/sql" > "$RUN/sqlserver.log" 2>&1 &
 echo $! > "$RUN/sqlserver.pid"
 dotnet "$RUN/bin/mail/Mail.dll" 2525 "$RUN/mail" > "$RUN/mail.log" 2>&1 &
 echo $! > "$RUN/mail.pid"
@@ -42,4 +42,6 @@ sed "s#@RUN@#$RUN#g; s#@SRC@#$ROOT/src#g" "$ROOT/nginx.conf" > "$RUN/nginx/nginx
 nginx -c "$RUN/nginx/nginx.conf" -p "$RUN/nginx"
 
 wait_port 14330; wait_port 2525; wait_port 9000; wait_port 8080
+# Mono trusts the SMTP stand-in's own certificate (for senders that turn STARTTLS on).
+cert-sync --quiet --user "$RUN/mail/tls/smtp-cert.crt"
 echo "ValneTia: http://127.0.0.1:8080/SmartService.svc  (stop with: $0 stop)"
