@@ -25,6 +25,7 @@ wait_port() {
 if [ "$1" = "stop" ]; then stop; exit 0; fi
 stop
 mkdir -p "$RUN/mail" "$RUN/nginx" "$ROOT/src/App_Data"
+rm -f "$RUN"/mail/*.eml
 
 dotnet build "$ROOT/src/ValneTia.vbproj" -nologo -v q
 dotnet build "$ROOT/stubs/sqlserver/SqlServer.vbproj" -nologo -v q -o "$RUN/bin/sqlserver"
@@ -42,6 +43,9 @@ sed "s#@RUN@#$RUN#g; s#@SRC@#$ROOT/src#g" "$ROOT/nginx.conf" > "$RUN/nginx/nginx
 nginx -c "$RUN/nginx/nginx.conf" -p "$RUN/nginx"
 
 wait_port 14330; wait_port 2525; wait_port 9000; wait_port 8080
+# The first request builds the service host; requests that arrive while it is being built can
+# be lost, so one goes first, alone.
+curl -s -o /dev/null -m 300 "http://127.0.0.1:8080/SmartService.svc" || true
 # Mono trusts the SMTP stand-in's own certificate (for senders that turn STARTTLS on).
 cert-sync --quiet --user "$RUN/mail/tls/smtp-cert.crt"
 echo "ValneTia: http://127.0.0.1:8080/SmartService.svc  (stop with: $0 stop)"

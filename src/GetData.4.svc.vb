@@ -312,6 +312,9 @@ Partial Public Class GetData
 
                 msg.IsBodyHtml = True
                 msg.Body = sb.ToString()
+                If attachment <> "" Then
+                    msg.Attachments.Add(New Attachment(attachment))
+                End If
                 msg.Headers.Add("X-APIHEADER", "KFinkart_AssocicateFolioEmail_All_123456_AssocicateFolioEmail")
                 smtp.Send(msg)
                 sentFlag = msg.DeliveryNotificationOptions

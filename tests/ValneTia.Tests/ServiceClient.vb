@@ -35,6 +35,12 @@ Public Module ServiceClient
         Return CStr(answer(table)(row)(column).ToString())
     End Function
 
+    ''' <summary>The messages the SMTP stand-in received since the program started.</summary>
+    Public Function MailReceived() As String()
+        Dim folder As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "run", "mail")
+        Return IO.Directory.GetFiles(folder, "*.eml").OrderBy(Function(f) f).Select(Function(f) IO.File.ReadAllText(f)).ToArray()
+    End Function
+
     ''' <summary>Rows of the SQL Server stand-in, read with a plain query.</summary>
     Public Function StandInRows(ByVal sql As String) As DataTable
         Dim table As New DataTable

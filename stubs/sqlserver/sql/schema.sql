@@ -21,5 +21,9 @@ CREATE TABLE IF NOT EXISTS api_error_log (
 CREATE TABLE IF NOT EXISTS inv_users (
     UserID TEXT PRIMARY KEY COLLATE NOCASE,
     Passwd TEXT, InvName TEXT, PAN TEXT, Email TEXT COLLATE NOCASE, Mobile TEXT, CustomFund TEXT,
-    LastLogin TEXT, LastIMEI TEXT, LastOS TEXT
+    LastLogin TEXT, LastIMEI TEXT, LastOS TEXT,
+    ResetOTP TEXT, OnlinePIN TEXT, PdfPwd TEXT, Refno TEXT
 );
+
+-- Custom funds and the name their mails are signed with (GetCustomFundDesc).
+CREATE TABLE IF NOT EXISTS custom_funds (CustomFund TEXT PRIMARY KEY, FundDesc TEXT);
