@@ -3,7 +3,6 @@ Imports System.IO
 Imports System.Security.Cryptography
 Imports System.ServiceModel
 Imports System.ServiceModel.Channels
-Imports System.Text
 
 ''' <summary>
 ''' Base class of GetData: the shared helpers of the data layer (error tables, settings decoding,

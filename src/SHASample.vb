@@ -1,5 +1,4 @@
 Imports System.Security.Cryptography
-Imports System.Text
 
 ''' <summary>
 ''' Checksum of the payment and e-mandate gateway requests: HMAC-SHA256 of the pipe-joined
