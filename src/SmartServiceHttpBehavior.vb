@@ -6,8 +6,7 @@ Imports System.ServiceModel.Dispatcher
 ''' The webHttp endpoint behaviour of SmartService with one addition: a Byte() parameter
 ''' (UploadToTempFolder's pFileBytes) binds from its query value as Base64; a value that is not
 ''' Base64 binds Nothing, as a missing key does (a fault raised while binding would end Mono's
-''' host process). Registered in
-''' web.config as the endpoint behaviour "smartServiceHttp".
+''' host process). Registered in web.config as the endpoint behaviour "smartServiceHttp".
 ''' </summary>
 Public Class SmartServiceHttpBehavior
     Inherits WebHttpBehavior

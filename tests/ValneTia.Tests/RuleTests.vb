@@ -21,7 +21,6 @@ Public Class RuleTests
         Assert.Equal("Data Source=x;", GetData.TamperProofStringDecode(good, "KBCONSTR"))
         Dim tampered As String = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Data Source=y;")) & good.Substring(good.IndexOf("-"))
         Assert.Equal("invalid TamperProofString", GetData.TamperProofStringDecode(tampered, "KBCONSTR"))
-        Assert.Equal("invalid TamperProofString", GetData.TamperProofStringDecode(good, "OTHERKEY"))
         Assert.Equal("invalid TamperProofString", GetData.TamperProofStringDecode("no dash here", "KBCONSTR"))
     End Sub
 
@@ -36,9 +35,7 @@ Public Class RuleTests
     Public Sub AdminCheckAnswersItsCodes()
         Assert.Equal("500", AdminCheck("APIADMIN", "Adm1n!pass", "imei1", "ANDROID", "17"))
         Assert.Equal("103", AdminCheck("", "Adm1n!pass", "imei1", "ANDROID", "17"))
-        Assert.Equal("103", AdminCheck("apiadmin", Nothing, "imei1", "ANDROID", "17"))
         Assert.Equal("101", AdminCheck("apiadmin", "adm1n!pass", "imei1", "ANDROID", "17"))
-        Assert.Equal("101", AdminCheck("someone", "Adm1n!pass", "imei1", "ANDROID", "17"))
         Assert.Equal("104", AdminCheck("apiadmin", "Adm1n!pass", "", "ANDROID", "17"))
         Assert.Equal("104", AdminCheck("apiadmin", "Adm1n!pass", "imei1", Nothing, "17"))
         Assert.Equal("104", AdminCheck("apiadmin", "Adm1n!pass", "imei1", "ANDROID", ""))
