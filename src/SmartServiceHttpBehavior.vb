@@ -1,3 +1,5 @@
+Imports System.ServiceModel
+Imports System.ServiceModel.Channels
 Imports System.ServiceModel.Configuration
 Imports System.ServiceModel.Description
 Imports System.ServiceModel.Dispatcher
@@ -7,6 +9,8 @@ Imports System.ServiceModel.Dispatcher
 ''' (UploadToTempFolder's pFileBytes) binds from its query value as Base64; a value that is not
 ''' Base64 binds Nothing, as a missing key does (a fault raised while binding would end Mono's
 ''' host process). Registered in web.config as the endpoint behaviour "smartServiceHttp".
+''' Mono's host fills no RemoteEndpointMessageProperty (the caller's address that the request logs
+''' read); where it is missing, it is made from the X-Real-IP header that nginx sets.
 ''' </summary>
 Public Class SmartServiceHttpBehavior
     Inherits WebHttpBehavior
@@ -14,6 +18,26 @@ Public Class SmartServiceHttpBehavior
     Protected Overrides Function GetQueryStringConverter(ByVal operationDescription As OperationDescription) As QueryStringConverter
         Return New Base64QueryStringConverter()
     End Function
+
+    Public Overrides Sub ApplyDispatchBehavior(ByVal endpoint As ServiceEndpoint, ByVal endpointDispatcher As EndpointDispatcher)
+        MyBase.ApplyDispatchBehavior(endpoint, endpointDispatcher)
+        endpointDispatcher.DispatchRuntime.MessageInspectors.Add(New RemoteEndpointInspector())
+    End Sub
+
+    Private Class RemoteEndpointInspector
+        Implements IDispatchMessageInspector
+
+        Public Function AfterReceiveRequest(ByRef request As Message, ByVal channel As IClientChannel, ByVal instanceContext As InstanceContext) As Object Implements IDispatchMessageInspector.AfterReceiveRequest
+            If Not request.Properties.ContainsKey(RemoteEndpointMessageProperty.Name) AndAlso request.Properties.ContainsKey(HttpRequestMessageProperty.Name) Then
+                Dim http As HttpRequestMessageProperty = request.Properties(HttpRequestMessageProperty.Name)
+                request.Properties.Add(RemoteEndpointMessageProperty.Name, New RemoteEndpointMessageProperty(If(http.Headers("X-Real-IP"), ""), 0))
+            End If
+            Return Nothing
+        End Function
+
+        Public Sub BeforeSendReply(ByRef reply As Message, ByVal correlationState As Object) Implements IDispatchMessageInspector.BeforeSendReply
+        End Sub
+    End Class
 
     Private Class Base64QueryStringConverter
         Inherits QueryStringConverter

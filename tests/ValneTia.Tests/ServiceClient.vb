@@ -2,6 +2,9 @@ Imports System.Data.SqlClient
 Imports System.Net
 Imports System.Web.Script.Serialization
 
+' Every test talks to the one running program and reads its shared log and mail folder: one at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Calls the running SmartService (started by tests/run.sh) as the apps do: every value encoded
 ''' with the project's EncodingDecoding, the JSON string answer read back into tables of rows.

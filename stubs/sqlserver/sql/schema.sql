@@ -27,3 +27,50 @@ CREATE TABLE IF NOT EXISTS inv_users (
 
 -- Custom funds and the name their mails are signed with (GetCustomFundDesc).
 CREATE TABLE IF NOT EXISTS custom_funds (CustomFund TEXT PRIMARY KEY, FundDesc TEXT);
+
+-- Shared by many jobs: funds, schemes, folios, holdings, transactions, SIPs, distributors, NAVs,
+-- bank branches. A job's own tables follow further down.
+CREATE TABLE IF NOT EXISTS funds (Fund TEXT PRIMARY KEY, FundName TEXT);
+
+CREATE TABLE IF NOT EXISTS schemes (
+    Fund TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, SchemeName TEXT, AssetClass TEXT, ISIN TEXT,
+    NAV REAL, NAVDate TEXT, MinAmt REAL, MinAddAmt REAL, MinSIPAmt REAL, SIPAllowed TEXT, ExitLoad TEXT,
+    PRIMARY KEY (Fund, Scheme, Plan, Opt)
+);
+
+-- A folio (account) in one fund, with its holder's contact and bank details.
+CREATE TABLE IF NOT EXISTS folios (
+    Fund TEXT, Acno TEXT, PAN TEXT COLLATE NOCASE, InvName TEXT, Email TEXT COLLATE NOCASE, Mobile TEXT,
+    UserID TEXT COLLATE NOCASE, DOB TEXT, TaxStatus TEXT, HoldingMode TEXT,
+    Address1 TEXT, City TEXT, State TEXT, Pincode TEXT,
+    BankName TEXT, BankAcno TEXT, BankAcType TEXT, IFSC TEXT, MICR TEXT, BankBranch TEXT, ARN TEXT,
+    PRIMARY KEY (Fund, Acno)
+);
+
+CREATE TABLE IF NOT EXISTS holdings (
+    Fund TEXT, Acno TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, Units REAL, Cost REAL,
+    PRIMARY KEY (Fund, Acno, Scheme, Plan, Opt)
+);
+
+-- Transactions (Ihno is the registrar's transaction number).
+CREATE TABLE IF NOT EXISTS transactions (
+    Ihno INTEGER PRIMARY KEY AUTOINCREMENT,
+    Fund TEXT, Acno TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, PAN TEXT COLLATE NOCASE,
+    TrType TEXT, TrDate TEXT, Amount REAL, Units REAL, NAV REAL, Status TEXT, RefNo TEXT, ARN TEXT, Mode TEXT
+);
+
+CREATE TABLE IF NOT EXISTS sips (
+    SipId INTEGER PRIMARY KEY AUTOINCREMENT,
+    Fund TEXT, Acno TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, Amount REAL, Frequency TEXT,
+    StartDate TEXT, EndDate TEXT, SipDay INTEGER, Status TEXT, ARN TEXT, PauseFrom TEXT, PauseTo TEXT
+);
+
+CREATE TABLE IF NOT EXISTS distributors (
+    ARN TEXT PRIMARY KEY COLLATE NOCASE, Name TEXT, PAN TEXT, Email TEXT, Mobile TEXT, EUIN TEXT, City TEXT, Status TEXT
+);
+
+CREATE TABLE IF NOT EXISTS nav_history (Fund TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, NAVDate TEXT, NAV REAL);
+
+CREATE TABLE IF NOT EXISTS bank_branches (
+    IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
+);

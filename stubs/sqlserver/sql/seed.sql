@@ -11,3 +11,47 @@ UPDATE inv_users SET OnlinePIN = '4821', PdfPwd = 'ÝÞßÌ×­®¯¨Ú', Refno 
 UPDATE inv_users SET OnlinePIN = '7305', PdfPwd = 'ÝÞßÌÕ©ª«¤×', Refno = 'PIN0002' WHERE UserID = 'meena.iyer';
 
 INSERT INTO custom_funds (CustomFund, FundDesc) VALUES ('117', 'Taltevia Asset Mutual Fund');
+
+-- Two funds, their schemes and NAVs.
+INSERT INTO funds VALUES ('117', 'Taltevia Asset Mutual Fund'), ('120', 'Ornavel Mutual Fund');
+INSERT INTO schemes VALUES
+ ('117', 'EQ', 'DR', 'GR', 'Taltevia Equity Fund - Direct Growth', 'Equity', 'INF000T01EQ1', 52.4810, '2026-12-11', 5000, 1000, 500, 'Y', '1% if redeemed within 365 days'),
+ ('117', 'LF', 'DR', 'GR', 'Taltevia Liquid Fund - Direct Growth', 'Debt', 'INF000T01LF2', 2104.3300, '2026-12-11', 1000, 1000, 1000, 'Y', 'Nil'),
+ ('117', 'TS', 'RG', 'GR', 'Taltevia Tax Saver Fund - Regular Growth', 'ELSS', 'INF000T01TS3', 88.1200, '2026-12-11', 500, 500, 500, 'Y', 'Nil (3-year lock-in)'),
+ ('120', 'BF', 'DR', 'GR', 'Ornavel Balanced Advantage Fund - Direct Growth', 'Hybrid', 'INF000O01BF4', 31.0575, '2026-12-11', 5000, 1000, 1000, 'Y', '1% if redeemed within 180 days');
+INSERT INTO nav_history VALUES
+ ('117', 'EQ', 'DR', 'GR', '2026-12-09', 51.9020), ('117', 'EQ', 'DR', 'GR', '2026-12-10', 52.1033), ('117', 'EQ', 'DR', 'GR', '2026-12-11', 52.4810),
+ ('117', 'LF', 'DR', 'GR', '2026-12-10', 2103.9100), ('117', 'LF', 'DR', 'GR', '2026-12-11', 2104.3300),
+ ('117', 'TS', 'RG', 'GR', '2026-12-10', 87.6400), ('117', 'TS', 'RG', 'GR', '2026-12-11', 88.1200),
+ ('120', 'BF', 'DR', 'GR', '2026-12-10', 30.9900), ('120', 'BF', 'DR', 'GR', '2026-12-11', 31.0575);
+
+-- Folios of the two investors, what they hold, and their transactions.
+INSERT INTO folios VALUES
+ ('117', '1170001001', 'ABCPK1234F', 'Ravi Kumar', 'ravi.kumar@example.com', '9876500001', 'ravi.kumar', '1984-03-12', 'Individual', 'Single',
+  '12 Lake View Road', 'Chennai', 'Tamil Nadu', '600041', 'Indus Coast Bank', '501100220033', 'SB', 'ICBK0000123', '600555002', 'Adyar', 'ARN-12345'),
+ ('120', '1200002002', 'ABCPK1234F', 'Ravi Kumar', 'ravi.kumar@example.com', '9876500001', 'ravi.kumar', '1984-03-12', 'Individual', 'Single',
+  '12 Lake View Road', 'Chennai', 'Tamil Nadu', '600041', 'Indus Coast Bank', '501100220033', 'SB', 'ICBK0000123', '600555002', 'Adyar', ''),
+ ('117', '1170001002', 'ABCPI5678K', 'Meena Iyer', 'meena.iyer@example.com', '9876500002', 'meena.iyer', '1990-08-25', 'Individual', 'Single',
+  '4 Temple Street', 'Bengaluru', 'Karnataka', '560004', 'Deccan Rural Bank', '33004455667', 'SB', 'DRBK0000456', '560444003', 'Basavanagudi', 'ARN-67890');
+INSERT INTO holdings VALUES
+ ('117', '1170001001', 'EQ', 'DR', 'GR', 190.5450, 9500.00),
+ ('117', '1170001001', 'LF', 'DR', 'GR', 2.3765, 5000.00),
+ ('120', '1200002002', 'BF', 'DR', 'GR', 322.0000, 9800.00),
+ ('117', '1170001002', 'TS', 'RG', 'GR', 113.4800, 10000.00);
+INSERT INTO transactions (Fund, Acno, Scheme, Plan, Opt, PAN, TrType, TrDate, Amount, Units, NAV, Status, RefNo, ARN, Mode) VALUES
+ ('117', '1170001001', 'EQ', 'DR', 'GR', 'ABCPK1234F', 'Purchase', '2026-06-15', 5000.00, 100.2450, 49.8778, 'Processed', 'TXN1001', 'ARN-12345', 'Online'),
+ ('117', '1170001001', 'EQ', 'DR', 'GR', 'ABCPK1234F', 'SIP', '2026-11-05', 4500.00, 90.3000, 49.8339, 'Processed', 'TXN1002', 'ARN-12345', 'Online'),
+ ('117', '1170001001', 'LF', 'DR', 'GR', 'ABCPK1234F', 'Purchase', '2026-09-01', 5000.00, 2.3765, 2103.9500, 'Processed', 'TXN1003', '', 'Online'),
+ ('120', '1200002002', 'BF', 'DR', 'GR', 'ABCPK1234F', 'Purchase', '2026-04-20', 9800.00, 322.0000, 30.4348, 'Processed', 'TXN1004', '', 'Online'),
+ ('117', '1170001002', 'TS', 'RG', 'GR', 'ABCPI5678K', 'Purchase', '2026-03-28', 10000.00, 113.4800, 88.1213, 'Processed', 'TXN1005', 'ARN-67890', 'Physical');
+INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN) VALUES
+ ('117', '1170001001', 'EQ', 'DR', 'GR', 4500.00, 'Monthly', '2026-01-05', '2029-12-05', 5, 'Active', 'ARN-12345'),
+ ('117', '1170001002', 'TS', 'RG', 'GR', 2000.00, 'Monthly', '2026-04-10', '2028-03-10', 10, 'Active', 'ARN-67890');
+
+INSERT INTO distributors VALUES
+ ('ARN-12345', 'Sunrise Investments', 'AAAFS1111Q', 'desk@sunrise-invest.example', '9800011111', 'E123456', 'Chennai', 'Active'),
+ ('ARN-67890', 'Kaveri Wealth Partners', 'AAAFK2222R', 'care@kaveriwealth.example', '9800022222', 'E678901', 'Bengaluru', 'Active');
+
+INSERT INTO bank_branches VALUES
+ ('ICBK0000123', '600555002', 'Indus Coast Bank', 'Adyar', '21 LB Road, Adyar', 'Chennai', 'Tamil Nadu'),
+ ('DRBK0000456', '560444003', 'Deccan Rural Bank', 'Basavanagudi', '9 Bull Temple Road', 'Bengaluru', 'Karnataka');
