@@ -5,10 +5,10 @@ Imports System.Web
 Imports System.Web.Script.Serialization
 Partial Public Class GetData
     ''' <summary>
-    ''' Holds the encoded connection string that fnGetEmailMobileData and fnGetEmailData decode;
-    ''' unlike the other methods, those two do not read AppSettings.
+    ''' Holds the encoded connection string that fnGetEmailMobileData and fnGetEmailData decode
+    ''' (KBOLT, where the other change-request procedures run).
     ''' </summary>
-    Dim strsql As String
+    Dim strsql As String = ConfigurationManager.AppSettings("KBOLT")
 
 #Region "get person details migration"
     Public Function GetPersonDetails(ByVal Reqno As String, ByVal Fund As String, ByVal Userid As String) As DataSet

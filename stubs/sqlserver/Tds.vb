@@ -216,8 +216,8 @@ Public Class TdsSession
                 For Each p In ps.Skip(2) : args(p.Name) = p.Value : Next
             Case "sp_reset_connection"
                 sql = ""
-            Case Else
-                For Each p In ps : args(p.Name) = p.Value : Next
+            Case Else                             ' as SQL Server, trailing spaces in a name don't count
+                For Each p In ps : args(p.Name.TrimEnd()) = p.Value : Next
                 sql = FindProc(name)
         End Select
         If sql Is Nothing Then

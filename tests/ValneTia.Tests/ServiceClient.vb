@@ -52,4 +52,10 @@ Public Module ServiceClient
         End Using
         Return table
     End Function
+
+    ''' <summary>A received message with its base64 parts decoded.</summary>
+    Public Function MailText(ByVal message As String) As String
+        Return Text.RegularExpressions.Regex.Replace(message, "(?<=Content-Transfer-Encoding: base64\r?\n(?:[^\r\n]+\r?\n)*\r?\n)[A-Za-z0-9+/=\r\n]+",
+            Function(m) Text.Encoding.UTF8.GetString(Convert.FromBase64String(m.Value)))
+    End Function
 End Module

@@ -74,3 +74,30 @@ CREATE TABLE IF NOT EXISTS nav_history (Fund TEXT, Scheme TEXT, Plan TEXT, Opt T
 CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
+
+-- J56-J60: change requests (NCT), NCT nominees, e-mandates, links sent, SMS queue, visually-impaired flags.
+CREATE TABLE IF NOT EXISTS nct_requests (
+    ReqNo INTEGER PRIMARY KEY AUTOINCREMENT, PAN TEXT COLLATE NOCASE, ReqType TEXT, NewValue TEXT, OldValue TEXT,
+    EntBy TEXT, EntDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS nct_nominees (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, Acno TEXT, PAN TEXT COLLATE NOCASE, NomName TEXT, Relation TEXT,
+    Address1 TEXT, Address2 TEXT, Address3 TEXT, City TEXT, State TEXT, Country TEXT, Pincode TEXT, DOB TEXT,
+    GuardianPan TEXT, GuardianName TEXT, Percentage INTEGER, NomType TEXT, PrimaryFlag TEXT
+);
+CREATE TABLE IF NOT EXISTS enach_mandates (
+    en_ihno INTEGER PRIMARY KEY AUTOINCREMENT, en_fund TEXT, en_customername TEXT, en_email TEXT, en_contact TEXT,
+    en_bankid TEXT, en_accountnumber TEXT, en_accounttype TEXT, en_ifsccode TEXT, en_status TEXT, en_siamount TEXT,
+    en_userid TEXT, en_pan TEXT COLLATE NOCASE, en_txnamount TEXT, en_startdate TEXT, en_enddate TEXT, en_frequency TEXT,
+    en_arncode TEXT, en_branch TEXT, en_invdistflag TEXT, en_customfund TEXT, en_acno TEXT, en_bankname TEXT,
+    en_entdt TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS link_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Appno TEXT, Fund TEXT, UserId TEXT, URL TEXT, TrType TEXT,
+    Descr TEXT, LinkStatus TEXT, Email TEXT, ErrorDesc TEXT, LogDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS sms_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Folio TEXT, Fund TEXT, TrNo TEXT, TrType TEXT, IHNo TEXT, MobileNo TEXT,
+    OtpNo TEXT, Msg TEXT, LogDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS visually_impaired (Fund TEXT, Acno TEXT, SavedOn TEXT DEFAULT (datetime('now')), PRIMARY KEY (Fund, Acno));

@@ -55,3 +55,7 @@ INSERT INTO distributors VALUES
 INSERT INTO bank_branches VALUES
  ('ICBK0000123', '600555002', 'Indus Coast Bank', 'Adyar', '21 LB Road, Adyar', 'Chennai', 'Tamil Nadu'),
  ('DRBK0000456', '560444003', 'Deccan Rural Bank', 'Basavanagudi', '9 Bull Temple Road', 'Bengaluru', 'Karnataka');
+
+-- J58: a nominee change request already on Ravi's folio.
+INSERT INTO nct_nominees (Fund, Acno, PAN, NomName, Relation, Address1, City, State, Country, Pincode, DOB, Percentage, NomType, PrimaryFlag)
+ VALUES ('117', '1170001001', 'ABCPK1234F', 'Lakshmi Kumar', 'Spouse', '12 Lake View Road', 'Chennai', 'Tamil Nadu', 'India', '600041', '1986-07-01', 100, 'N', 'Y');
