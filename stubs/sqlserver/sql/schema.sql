@@ -101,3 +101,31 @@ CREATE TABLE IF NOT EXISTS sms_log (
     OtpNo TEXT, Msg TEXT, LogDate TEXT DEFAULT (datetime('now'))
 );
 CREATE TABLE IF NOT EXISTS visually_impaired (Fund TEXT, Acno TEXT, SavedOn TEXT DEFAULT (datetime('now')), PRIMARY KEY (Fund, Acno));
+
+-- J69-J77: distributor users, favourite clients, report requests, empanelment, links and NFOs, address masters.
+CREATE TABLE IF NOT EXISTS dist_users (
+    UserName TEXT PRIMARY KEY COLLATE NOCASE, ARN TEXT COLLATE NOCASE, FullName TEXT, Add1 TEXT, Add2 TEXT, City TEXT,
+    Email TEXT, Passwd TEXT, TPin TEXT, Funds TEXT, IsPrimary TEXT, CreatedOn TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS dist_favourites (ARN TEXT COLLATE NOCASE, PAN TEXT COLLATE NOCASE, InvName TEXT, PRIMARY KEY (ARN, PAN));
+CREATE TABLE IF NOT EXISTS dist_report_requests (
+    RefNo INTEGER PRIMARY KEY AUTOINCREMENT, ReportNo TEXT, ReportType TEXT, Fund TEXT, FromDate TEXT, ToDate TEXT, ARN TEXT,
+    PAN TEXT, Acno TEXT, Email TEXT, UserId TEXT, Frequency TEXT, Status TEXT DEFAULT 'Queued', ReqDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS empanelments (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, ARN TEXT COLLATE NOCASE, Name TEXT, PAN TEXT, Email TEXT, Mobile TEXT,
+    AgentPin TEXT, City TEXT, State TEXT, BankName TEXT, BankAcno TEXT, IFSC TEXT, EUIN TEXT, Status TEXT, EntDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS empanel_otps (ARN TEXT COLLATE NOCASE, OTP TEXT, Mobile TEXT, Email TEXT, Active TEXT, IPAddress TEXT, EntDate TEXT DEFAULT (datetime('now')));
+CREATE TABLE IF NOT EXISTS dist_links (
+    LinkId INTEGER PRIMARY KEY AUTOINCREMENT, ARN TEXT, SubBroker TEXT, EUIN TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, IPAddress TEXT,
+    EntDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS nfo_schemes (Fund TEXT, Scheme TEXT, SchemeName TEXT, OpenDate TEXT, CloseDate TEXT, MinAmt REAL);
+CREATE TABLE IF NOT EXISTS nfo_links (
+    ID INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, Scheme TEXT, UserId TEXT, InvDistFlag TEXT, ARN TEXT, SubARN TEXT, SubBroker TEXT,
+    EUINFlag TEXT, EUIN TEXT, NFOLink TEXT, EntDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS countries (CountryCode TEXT PRIMARY KEY, CountryName TEXT);
+CREATE TABLE IF NOT EXISTS cities (City TEXT, State TEXT, CountryCode TEXT);
+CREATE TABLE IF NOT EXISTS iti_links (slno INTEGER PRIMARY KEY, ARN TEXT, growth TEXT, payout TEXT, reinvest TEXT, SentOn TEXT);

@@ -59,3 +59,10 @@ INSERT INTO bank_branches VALUES
 -- J58: a nominee change request already on Ravi's folio.
 INSERT INTO nct_nominees (Fund, Acno, PAN, NomName, Relation, Address1, City, State, Country, Pincode, DOB, Percentage, NomType, PrimaryFlag)
  VALUES ('117', '1170001001', 'ABCPK1234F', 'Lakshmi Kumar', 'Spouse', '12 Lake View Road', 'Chennai', 'Tamil Nadu', 'India', '600041', '1986-07-01', 100, 'N', 'Y');
+
+-- J69-J77: a distributor's online user, NFOs open now, countries and cities.
+INSERT INTO dist_users (UserName, ARN, FullName, Email, IsPrimary, Funds) VALUES ('sunrise.admin', 'ARN-12345', 'Sunrise Investments', 'desk@sunrise-invest.example', 'Y', '117,120');
+INSERT INTO nfo_schemes VALUES ('117', 'MC', 'Taltevia Midcap Opportunities Fund', '2026-12-01', '2026-12-31', 5000), ('117', 'GB', 'Taltevia Gilt Bond Fund', '2026-12-10', '2027-01-09', 1000);
+INSERT INTO countries VALUES ('IN', 'India'), ('AE', 'United Arab Emirates'), ('SG', 'Singapore'), ('US', 'United States');
+INSERT INTO cities VALUES ('Chennai', 'Tamil Nadu', 'IN'), ('Coimbatore', 'Tamil Nadu', 'IN'), ('Bengaluru', 'Karnataka', 'IN'), ('Mysuru', 'Karnataka', 'IN'), ('Mumbai', 'Maharashtra', 'IN'), ('Pune', 'Maharashtra', 'IN');
+INSERT INTO iti_links (slno, ARN, growth, payout, reinvest) VALUES (1, 'ARN-12345', '9101', '9102', '9103'), (2, 'ARN-67890', '9201', '9202', '9203');
