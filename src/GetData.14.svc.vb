@@ -64,6 +64,8 @@ Partial Public Class GetData
                 foliocreatdt = foliocreatdt.Split("/")(0).ToString + "/" + foliocreatdt.Split("/")(1).ToString + "/" + foliocreatdt.Split("/")(2).ToString
             End If
 
+            con = New SqlConnection(TamperProofStringDecode(ConfigurationManager.AppSettings("KBOLT").ToString(), "KBCONSTR"))
+            dsgetdata = New DataSet
             Using dtsrec As New SqlDataAdapter("ktrack_minordetailssave", con)
                 dtsrec.SelectCommand.Parameters.Add("@pan", SqlDbType.VarChar, 15).Direction = ParameterDirection.Input
                 dtsrec.SelectCommand.Parameters("@pan").Value = pan.ToUpper().Trim()
@@ -81,9 +83,7 @@ Partial Public Class GetData
                 dtsrec.SelectCommand.Parameters("@customfund").Value = customfund
                 dtsrec.SelectCommand.CommandType = CommandType.StoredProcedure
                 dtsrec.SelectCommand.CommandTimeout = 600
-                ' Fill adds to the class-level dsgetdata and uses the class-level con. Tables(0)
-                ' and Tables(1) are this call's results only if the dataset starts empty, and con
-                ' must already be set.
+                ' Fill adds to the class-level dsgetdata over the class-level con, both set above.
                 dtsrec.Fill(dsgetdata)
                 ' Callers find results by these names: Dtinformation for the status table and
                 ' DtData for the data table. With no tables at all, Tables(0) throws and the catch
@@ -264,7 +264,7 @@ Partial Public Class GetData
             Dim dtfolionodtls As New DataSet
             Dim cmdfolionodtls As New SqlCommand
             Dim constr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim Cursql = New SqlConnection(TamperProofStringDecode(constr, "CONSTR_DECODE_KEY"))
+            Dim Cursql = New SqlConnection(TamperProofStringDecode(constr, "KBCONSTR"))
             Dim actdep = New SqlDataAdapter("dbo.ktrack_Minordetails_delete", Cursql)
             actdep.SelectCommand.Parameters.Add("@pan ", SqlDbType.VarChar, 10).Value = pan
             ' slno arrives as text but is bound to an Int parameter. Non-numeric text fails when
@@ -301,7 +301,7 @@ Partial Public Class GetData
             Dim cmdfolionodtls As New SqlCommand
             Dim constr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
 
-            Dim Cursql = New SqlConnection(TamperProofStringDecode(constr, "CONSTR_DECODE_KEY"))
+            Dim Cursql = New SqlConnection(TamperProofStringDecode(constr, "KBCONSTR"))
             Dim actdep = New SqlDataAdapter("ktrack_get_minordetailsbypan_V17", Cursql)
             actdep.SelectCommand.Parameters.Add("@pan", SqlDbType.VarChar, 15).Value = pan
             actdep.SelectCommand.Parameters.Add("@customfund", SqlDbType.VarChar, 10).Value = customfund
@@ -404,7 +404,7 @@ Partial Public Class GetData
             Dim dsgetdata = New DataSet
             Dim cmdgetdata = New SqlCommand
             Dim constr As String = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim Cursql = New SqlConnection(TamperProofStringDecode(constr, "CONSTR_DECODE_KEY"))
+            Dim Cursql = New SqlConnection(TamperProofStringDecode(constr, "KBCONSTR"))
             Dim actdep1 = New SqlDataAdapter("ktrack_getcontactdet", Cursql)
             actdep1.SelectCommand.Parameters.Add("@invname", SqlDbType.VarChar, 100).Value = Invname
             actdep1.SelectCommand.CommandType = CommandType.StoredProcedure

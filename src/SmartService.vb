@@ -137,13 +137,13 @@ Partial Public Class SmartService
 
     End Function
 #Region "Get Profile DB"
-    Function GetProfile(Adminusername As String, Adminpassword As String, Fund As String, IMEI As String, OS As String, APKVer As String, Acno As String) As String Implements ISmartService.GetProfile
+    Function GetProfile(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Acno As String) As String Implements ISmartService.GetProfile
         Try
 
             Dim dschk As DataSet
 
-            Dim values As String() = New String() {Adminusername, Adminpassword, Fund, IMEI, OS, APKVer, Acno}
-            Dim keys As String = "Adminusername, Adminpassword, Fund, IMEI, OS, APKVer, Acno"
+            Dim values As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno}
+            Dim keys As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno"
             methodname = "GetProfile"
 
             responsestring = Preparereqrespstring(methodname, values, keys)

@@ -74,3 +74,45 @@ CREATE TABLE IF NOT EXISTS nav_history (Fund TEXT, Scheme TEXT, Plan TEXT, Opt T
 CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
+
+-- Investor profile (J43-J50): personal details beyond the folio, extra bank accounts, nominees,
+-- FATCA declarations and minors under a guardian's PAN, all by the investor's PAN.
+CREATE TABLE IF NOT EXISTS inv_profiles (
+    PAN TEXT PRIMARY KEY COLLATE NOCASE, Gender TEXT, Aadhaar TEXT, PlaceOfBirth TEXT, Country TEXT,
+    Occupation TEXT, GuardianName TEXT, GuardianPAN TEXT, Photo BLOB
+);
+CREATE TABLE IF NOT EXISTS inv_banks (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, PAN TEXT COLLATE NOCASE, IFSC TEXT, MICR TEXT, BankName TEXT,
+    BankAcno TEXT, BranchName TEXT, AcType TEXT, BankAddress TEXT, Cheque TEXT, PennyDrop TEXT, ChequePath TEXT
+);
+CREATE TABLE IF NOT EXISTS inv_nominees (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, PAN TEXT COLLATE NOCASE, NomName TEXT, NomRelation TEXT, NomDOB TEXT,
+    NomAddress1 TEXT, NomAddress2 TEXT, NomCity TEXT, NomState TEXT, NomCountry TEXT, NomPin TEXT,
+    GuardianPAN TEXT, GuardianName TEXT
+);
+CREATE TABLE IF NOT EXISTS inv_fatca (
+    PAN TEXT PRIMARY KEY COLLATE NOCASE, AddType TEXT, PlaceOfBirth TEXT, CountryOfBirth TEXT, Nationality TEXT,
+    GrossIncome TEXT, Networth TEXT, NetworthDate TEXT, Occupation TEXT, PEP TEXT, SourceOfWealth TEXT,
+    TaxResident TEXT, TaxResidentCountry TEXT, TIN TEXT, IdentificationType TEXT, CountryofTaxStatus TEXT,
+    TaxId TEXT, Address TEXT, City TEXT, State TEXT, PIN TEXT, Country TEXT
+);
+CREATE TABLE IF NOT EXISTS inv_minors (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, PAN TEXT COLLATE NOCASE, MinorName TEXT, DOB TEXT,
+    FolioCreationDate TEXT, Gender TEXT, Fund TEXT, Acno TEXT
+);
+-- Which parts of each investor's profile are filled in (profile completeness), 20 points each.
+CREATE VIEW IF NOT EXISTS profile_parts AS
+SELECT u.UserID, u.PAN,
+       CASE WHEN IFNULL(p.Gender, '') <> '' THEN 'Y' ELSE 'N' END AS Personal,
+       CASE WHEN IFNULL(u.Email, '') <> '' AND IFNULL(u.Mobile, '') <> '' THEN 'Y' ELSE 'N' END AS Contact,
+       CASE WHEN EXISTS (SELECT 1 FROM folios f WHERE f.PAN = u.PAN AND IFNULL(f.BankAcno, '') <> '')
+              OR EXISTS (SELECT 1 FROM inv_banks b WHERE b.PAN = u.PAN) THEN 'Y' ELSE 'N' END AS Bank,
+       CASE WHEN EXISTS (SELECT 1 FROM inv_nominees n WHERE n.PAN = u.PAN) THEN 'Y' ELSE 'N' END AS Nominee,
+       CASE WHEN EXISTS (SELECT 1 FROM inv_fatca x WHERE x.PAN = u.PAN) THEN 'Y' ELSE 'N' END AS FATCA
+  FROM inv_users u LEFT JOIN inv_profiles p ON p.PAN = u.PAN;
+-- The PANs a login may choose as its primary PAN: its own folios' and its minors' folios'.
+CREATE VIEW IF NOT EXISTS user_pans AS
+SELECT f.UserID, f.PAN, f.InvName FROM folios f WHERE f.UserID IS NOT NULL
+UNION
+SELECT g.UserID, f.PAN, f.InvName FROM inv_minors m JOIN folios g ON g.PAN = m.PAN AND g.UserID IS NOT NULL
+  JOIN folios f ON f.Fund = m.Fund AND f.Acno = m.Acno;

@@ -55,3 +55,21 @@ INSERT INTO distributors VALUES
 INSERT INTO bank_branches VALUES
  ('ICBK0000123', '600555002', 'Indus Coast Bank', 'Adyar', '21 LB Road, Adyar', 'Chennai', 'Tamil Nadu'),
  ('DRBK0000456', '560444003', 'Deccan Rural Bank', 'Basavanagudi', '9 Bull Temple Road', 'Bengaluru', 'Karnataka');
+
+-- Investor profile (J43-J50). Ravi: gender, an extra bank account, two nominees, a FATCA
+-- declaration, and two minors, Aarav with his own folio 1170001003; Meena: gender only.
+INSERT INTO folios VALUES
+ ('117', '1170001003', 'AKMPK9012M', 'Aarav Kumar', NULL, NULL, NULL, '2015-06-01', 'Minor', 'Single',
+  '12 Lake View Road', 'Chennai', 'Tamil Nadu', '600041', 'Indus Coast Bank', '501100220033', 'SB', 'ICBK0000123', '600555002', 'Adyar', '');
+INSERT INTO inv_profiles (PAN, Gender, PlaceOfBirth, Country, Occupation) VALUES
+ ('ABCPK1234F', 'M', 'Madurai', 'India', 'Service'), ('ABCPI5678K', 'F', 'Mysuru', 'India', 'Professional');
+INSERT INTO inv_banks (PAN, IFSC, MICR, BankName, BankAcno, BranchName, AcType, BankAddress) VALUES
+ ('ABCPK1234F', 'DRBK0000456', '560444003', 'Deccan Rural Bank', '33007788990', 'Basavanagudi', 'SB', '9 Bull Temple Road, Bengaluru');
+INSERT INTO inv_nominees (PAN, NomName, NomRelation, NomDOB, NomAddress1, NomCity, NomState, NomCountry, NomPin) VALUES
+ ('ABCPK1234F', 'Lakshmi Kumar', 'Spouse', '1986-09-20', '12 Lake View Road', 'Chennai', 'Tamil Nadu', 'India', '600041'),
+ ('ABCPK1234F', 'Sarojini Kumar', 'Mother', '1958-01-14', '3 North Car Street', 'Madurai', 'Tamil Nadu', 'India', '625001');
+INSERT INTO inv_fatca (PAN, PlaceOfBirth, CountryOfBirth, Nationality, GrossIncome, Occupation, PEP, SourceOfWealth, TaxResident) VALUES
+ ('ABCPK1234F', 'Madurai', 'India', 'Indian', '10-25 Lacs', 'Service', 'N', 'Salary', 'N');
+INSERT INTO inv_minors (PAN, MinorName, DOB, FolioCreationDate, Gender, Fund, Acno) VALUES
+ ('ABCPK1234F', 'Aarav Kumar', '01/06/2015', '10/02/2024', 'M', '117', '1170001003'),
+ ('ABCPK1234F', 'Diya Kumar', '18/11/2019', '', 'F', NULL, NULL);
