@@ -340,7 +340,7 @@ Partial Public Class GetData
             da.SelectCommand.Parameters.Add("@PEP", SqlDbType.VarChar, 50).Value = PEP
             da.SelectCommand.Parameters.Add("@TaxResidentofanyCountry", SqlDbType.VarChar, 50).Value = TaxResidentofanyCountry
             da.SelectCommand.Parameters.Add("@CountryofTaxResident", SqlDbType.VarChar, 25).Value = CountryofTaxResident
-            da.SelectCommand.Parameters.Add("@TaxPayerIdentificationNumber", SqlDbType.VarChar, 5).Value = TaxPayerIdentificationNumber
+            da.SelectCommand.Parameters.Add("@TaxPayerIdentificationNumber", SqlDbType.VarChar, 50).Value = TaxPayerIdentificationNumber
             da.SelectCommand.Parameters.Add("@Identificationtype", SqlDbType.VarChar, 50).Value = Identificationtype
             da.SelectCommand.Parameters.Add("@customfund", SqlDbType.VarChar, 10).Value = customfund
             da.SelectCommand.Parameters.Add("@Nationality", SqlDbType.VarChar, 100).Value = Nationality
