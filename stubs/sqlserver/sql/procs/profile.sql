@@ -244,13 +244,12 @@ SELECT 1 AS Error_Code, 'Invalid guardian PAN, minor name or serial number' AS E
 -- IF EXISTS (SELECT 1 FROM folios WHERE PAN = @pan) AND IFNULL(@minorname, '') <> '' AND IFNULL(@slno, '') IN ('', '0')
 INSERT INTO inv_minors (PAN, MinorName, DOB, FolioCreationDate, Gender) VALUES (@pan, @minorname, @dob, @foliocreationdate, @gender);
 SELECT 0 AS Error_Code, 'Minor details saved' AS Error_Message;
-SELECT Slno, MinorName, DOB, FolioCreationDate, Gender FROM inv_minors WHERE PAN = @pan ORDER BY Slno;
 -- END IF
 -- IF IFNULL(@minorname, '') <> '' AND EXISTS (SELECT 1 FROM inv_minors WHERE Slno = @slno AND PAN = @pan)
 UPDATE inv_minors SET MinorName = @minorname, DOB = @dob, FolioCreationDate = @foliocreationdate, Gender = @gender WHERE Slno = @slno;
 SELECT 0 AS Error_Code, 'Minor details saved' AS Error_Message;
-SELECT Slno, MinorName, DOB, FolioCreationDate, Gender FROM inv_minors WHERE PAN = @pan ORDER BY Slno;
 -- END IF
+SELECT Slno, MinorName, DOB, FolioCreationDate, Gender FROM inv_minors WHERE PAN = @pan ORDER BY Slno;
 
 -- PROCEDURE ktrack_get_minordetailsbypan_V17
 -- IF EXISTS (SELECT 1 FROM inv_minors WHERE PAN = @pan)
