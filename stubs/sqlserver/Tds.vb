@@ -194,7 +194,7 @@ Public Class TdsSession
             r.U16()                                                              ' option flags
             Dim ps As New List(Of Param)
             While r.Pos < m.Length AndAlso m(r.Pos) < &H80
-                Dim p As New Param With {.Name = r.Str(r.U8()).TrimEnd()}      ' as SQL Server, trailing spaces don't count
+                Dim p As New Param With {.Name = r.Str(r.U8())}
                 p.Output = (r.U8() And 1) <> 0
                 p.Value = ReadValue(r)
                 If Not p.Name.StartsWith("@") AndAlso p.Name <> "" Then p.Name = "@" & p.Name
@@ -216,8 +216,8 @@ Public Class TdsSession
                 For Each p In ps.Skip(2) : args(p.Name) = p.Value : Next
             Case "sp_reset_connection"
                 sql = ""
-            Case Else
-                For Each p In ps : args(p.Name) = p.Value : Next
+            Case Else                             ' as SQL Server, trailing spaces in a name don't count
+                For Each p In ps : args(p.Name.TrimEnd()) = p.Value : Next
                 sql = FindProc(name)
         End Select
         If sql Is Nothing Then
