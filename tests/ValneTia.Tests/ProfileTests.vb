@@ -26,9 +26,12 @@ Public Class ProfileTests
     Public Sub J44_SavedPersonalAndContactDetailsShowInTheNextRead()
         Dim saved = CallService("SavePersonalDetails", Admin().Concat({"pan", Aarav, "fund", "117", "aadharno", "", "invname", "", "dob", "", "Gender", "M", "place", "Chennai", "country", "India", "occupation", "Student", "tokenno", "", "UserId", "", "Customfund", "", "Ri_flg", "Y"}).ToArray())
         Assert.Equal("0", Cell(saved, "Table", "Error_Code"))
+        Dim photo = Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("photo of Aarav"))
+        CallService("profileimage_save", Admin().Concat({"Fund", "", "pan", Aarav, "image", photo}).ToArray())
         Dim personal = ByPan("GetPersonalDetailsbyPAN", Aarav)
         Assert.Equal("Student", Cell(personal, "Table1", "Occupation"))
         Assert.Equal("Aarav Kumar", Cell(personal, "Table1", "InvName"))
+        Assert.Equal(CStr(New EncodingDecoding().Encode(photo)), Cell(personal, "Table1", "ProfileImage"))   ' the image is kept as sent
         CallService("panbasecommunicationdetails_save", Admin().Concat({"Fund", "", "pan", Aarav, "email", "aarav@example.com", "phone", "9876533333", "address", "", "Customfund", "", "RIFlag", "Y"}).ToArray())
         Dim contact = CallService("panbasecommunicationdetails", Admin().Concat({"Fund", "", "pan", Aarav, "Customfund", "", "Ri_flg", "Y"}).ToArray())
         Assert.Equal("aarav@example.com", Cell(contact, "Dtdata", "Email"))
