@@ -278,7 +278,7 @@ Partial Public Class GetData
             ' reply.
             Dim ServerIP As String = System.Configuration.ConfigurationManager.AppSettings(fund).ToString
 
-            Con = New SqlConnection(TamperProofStringDecode(ServerIP, "TAMPER_PROOF_KEY_PLACEHOLDER"))
+            Con = New SqlConnection(TamperProofStringDecode(ServerIP, "KBCONSTR"))
             savekt1 = New SqlDataAdapter("ktrack_GetSchemeDetailsByFolio", Con)
 
             savekt1.SelectCommand.CommandType = CommandType.StoredProcedure

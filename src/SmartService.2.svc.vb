@@ -286,6 +286,7 @@ Partial Public Class SmartService
                             End If
 
                             If navflagnew.ToUpper = "L" Then
+                                encDataset = obj.GetNav(Schemecodes, fundcodes, emailids, navflagnew, fromdatenew, todatenew, noofdaysnew, reqbynew, Agentnew, Foliodnew, LoginModenew, ErrNo, ErrMsg)
                             ElseIf navflagnew.ToUpper = "H" Then
                                 If (noofdaysnew > 0) Then
                                     encDataset = obj.GetNav(Schemecodes, fundcodes, emailids, navflagnew, fromdatenew, todatenew, noofdaysnew, reqbynew, Agentnew, Foliodnew, LoginModenew, ErrNo, ErrMsg)

@@ -74,3 +74,9 @@ CREATE TABLE IF NOT EXISTS nav_history (Fund TEXT, Scheme TEXT, Plan TEXT, Opt T
 CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
+
+-- Folio links, dividends and NAV alerts (J11-J17): folio-link requests (the reference number and OTP
+-- the investor was sent), dividends paid on a folio's scheme, e-mails subscribed to NAV mails.
+CREATE TABLE IF NOT EXISTS folio_link_requests (Refno INTEGER PRIMARY KEY, UserID TEXT COLLATE NOCASE, PAN TEXT COLLATE NOCASE, OTP TEXT);
+CREATE TABLE IF NOT EXISTS dividends (Fund TEXT, Acno TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, DivDate TEXT, Rate REAL, Units REAL, Amount REAL, Mode TEXT);
+CREATE TABLE IF NOT EXISTS nav_subscriptions (Email TEXT PRIMARY KEY COLLATE NOCASE, SubscribedOn TEXT DEFAULT (datetime('now')));
