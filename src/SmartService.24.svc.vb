@@ -164,7 +164,7 @@ Partial Public Class SmartService
         Try
 
             Dim parameterValues() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Ihno, errno}
-            Dim parameters As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, pan, Acno, Trtype"
+            Dim parameters As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Ihno, errno"
             methodname = "GetIhnoDetails"
             responsestring = Preparereqrespstring(methodname, parameterValues, parameters)
 

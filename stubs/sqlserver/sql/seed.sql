@@ -60,7 +60,7 @@ INSERT INTO bank_branches VALUES
 -- of his PAN; dividends paid on three folios; Meena is subscribed to NAV mails.
 INSERT INTO folio_link_requests VALUES (5001, 'ravi.kumar', 'ABCPK1234F', '731904');
 INSERT INTO dividends VALUES
- ('117', '1170001001', 'EQ', 'DR', 'GR', '2026-03-20', 1.50, 190.5450, 285.82, 'Payout'),
+ ('117', '1170001001', 'EQ', 'DR', 'GR', '2026-11-20', 1.50, 190.5450, 285.82, 'Payout'),
  ('120', '1200002002', 'BF', 'DR', 'GR', '2026-09-25', 0.80, 322.0000, 257.60, 'Reinvest'),
- ('117', '1170001002', 'TS', 'RG', 'GR', '2026-03-20', 2.00, 113.4800, 226.96, 'Payout');
+ ('117', '1170001002', 'TS', 'RG', 'GR', '2026-06-19', 2.00, 113.4800, 226.96, 'Payout');
 INSERT INTO nav_subscriptions VALUES ('meena.iyer@example.com', '2026-11-02 09:15:00');
