@@ -52,4 +52,14 @@ Public Module ServiceClient
         End Using
         Return table
     End Function
+
+    ''' <summary>The DataSet an older operation answers (plain values, no admin keys).</summary>
+    Public Function CallDataSet(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As DataSet
+        Dim query = Enumerable.Range(0, namesAndValues.Length \ 2).Select(Function(i) namesAndValues(2 * i) & "=" & Uri.EscapeDataString(namesAndValues(2 * i + 1)))
+        Using client As New WebClient()
+            Dim ds As New DataSet
+            ds.ReadXml(New IO.StringReader(New JavaScriptSerializer().Deserialize(Of String)(client.DownloadString(BaseUrl & operation & "?" & String.Join("&", query)))))
+            Return ds
+        End Using
+    End Function
 End Module
