@@ -143,3 +143,8 @@ SELECT f.UserID, f.PAN, f.InvName FROM folios f WHERE f.UserID IS NOT NULL
 UNION
 SELECT g.UserID, f.PAN, f.InvName FROM inv_minors m JOIN folios g ON g.PAN = m.PAN AND g.UserID IS NOT NULL
   JOIN folios f ON f.Fund = m.Fund AND f.Acno = m.Acno;
+-- Folio links, dividends and NAV alerts (J11-J17): folio-link requests (the reference number and OTP
+-- the investor was sent), dividends paid on a folio's scheme, e-mails subscribed to NAV mails.
+CREATE TABLE IF NOT EXISTS folio_link_requests (Refno INTEGER PRIMARY KEY, UserID TEXT COLLATE NOCASE, PAN TEXT COLLATE NOCASE, OTP TEXT);
+CREATE TABLE IF NOT EXISTS dividends (Fund TEXT, Acno TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, DivDate TEXT, Rate REAL, Units REAL, Amount REAL, Mode TEXT);
+CREATE TABLE IF NOT EXISTS nav_subscriptions (Email TEXT PRIMARY KEY COLLATE NOCASE, SubscribedOn TEXT DEFAULT (datetime('now')));

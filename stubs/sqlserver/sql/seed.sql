@@ -76,3 +76,11 @@ INSERT INTO inv_fatca (PAN, PlaceOfBirth, CountryOfBirth, Nationality, GrossInco
 INSERT INTO inv_minors (PAN, MinorName, DOB, FolioCreationDate, Gender, Fund, Acno) VALUES
  ('ABCPK1234F', 'Aarav Kumar', '01/06/2015', '10/02/2024', 'M', '117', '1170001003'),
  ('ABCPK1234F', 'Diya Kumar', '18/11/2019', '', 'F', NULL, NULL);
+-- Folio links, dividends and NAV alerts (J11-J17): Ravi's request 5001 (OTP 731904) links the folios
+-- of his PAN; dividends paid on three folios; Meena is subscribed to NAV mails.
+INSERT INTO folio_link_requests VALUES (5001, 'ravi.kumar', 'ABCPK1234F', '731904');
+INSERT INTO dividends VALUES
+ ('117', '1170001001', 'EQ', 'DR', 'GR', '2026-11-20', 1.50, 190.5450, 285.82, 'Payout'),
+ ('120', '1200002002', 'BF', 'DR', 'GR', '2026-09-25', 0.80, 322.0000, 257.60, 'Reinvest'),
+ ('117', '1170001002', 'TS', 'RG', 'GR', '2026-06-19', 2.00, 113.4800, 226.96, 'Payout');
+INSERT INTO nav_subscriptions VALUES ('meena.iyer@example.com', '2026-11-02 09:15:00');
