@@ -340,7 +340,7 @@ Partial Public Class GetData
                 ' Fund names the appSettings key that holds the connection string. An unknown key
                 ' gives Nothing, and ToString on it throws into the catch.
                 Dim constr As String = System.Configuration.ConfigurationManager.AppSettings(Fund).ToString
-                Dim cursql_consol = New SqlConnection(TamperProofStringDecode(constr, "CONSTR_DECODE_KEY"))
+                Dim cursql_consol = New SqlConnection(TamperProofStringDecode(constr, "KBCONSTR"))
                 Dim actdep1 = New SqlDataAdapter("WB99_RMFPOM_NEWNFO_PANValidNEW", cursql_consol)
                 actdep1.SelectCommand.Parameters.Add("@i_Acno ", SqlDbType.VarChar, 120).Value = Acno
                 actdep1.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -373,7 +373,7 @@ Partial Public Class GetData
             Dim cmdgetdata = New SqlCommand
             If System.Configuration.ConfigurationManager.AppSettings("providerMFDWEB").ToString = 1 Then
                 Dim constr As String = System.Configuration.ConfigurationManager.AppSettings(Fund).ToString
-                Dim cursql_consol = New SqlConnection(TamperProofStringDecode(constr, "CONSTR_DECODE_KEY"))
+                Dim cursql_consol = New SqlConnection(TamperProofStringDecode(constr, "KBCONSTR"))
                 Dim actdep1 = New SqlDataAdapter("wb99_RMFPOM_validateBankAccountNumber", cursql_consol)
                 actdep1.SelectCommand.Parameters.Add("@i_Acno ", SqlDbType.VarChar, 120).Value = Acno
                 actdep1.SelectCommand.Parameters.Add("@bnkno ", SqlDbType.VarChar, 120).Value = bnkacno

@@ -346,7 +346,7 @@ Partial Public Class GetData
             If dsvalidatestatus.Tables(0).Rows.Count > 0 Then
                 If dsvalidatestatus.Tables(1).Rows(0)("NoofAttempts").ToString <= "5" Then
                     If (dsvalidatestatus.Tables(0).Rows(0)("statusCode").ToString() = "200") = True Then
-                        Dim request = CType(WebRequest.Create("http://192.168.15.69:7896/pennydrop/Transaction/post"), HttpWebRequest)
+                        Dim request = CType(WebRequest.Create(ConfigurationManager.AppSettings("PennyDropURL")), HttpWebRequest)
                         request.ContentType = "application/json"
                         request.Method = "POST"
                         Dim dsImpsBankdetails As New DataSet
@@ -378,13 +378,13 @@ Partial Public Class GetData
 
                             AccountNumbers = AccNo
 
-                            Call Pennydropupdate(ReqNo, Operationrefno, AccNo, BeneName, Status)
+                            Call Pennydropupdate(ReqNo, IFSC, AccNo, BeneName, Status)
                             strresult = fuzzyload(BeneName, InvName)
 
                         Else
 
                             Status = "N"
-                            Call Pennydropupdate(ReqNo, Operationrefno, AccNo, BeneName, Status)
+                            Call Pennydropupdate(ReqNo, IFSC, AccNo, BeneName, Status)
                             strresult = "IFSCCODE and Bank AccountNo is not matched.Please provide the correct details."
                         End If
                         dsnew = GetFuzzyResultDs(ReqNo, strresult)

@@ -23,7 +23,7 @@ Partial Public Class GetData
             Dim responseData As String
             Dim result As String
             Dim json As String
-            Dim httpWebRequest2 As HttpWebRequest = DirectCast(WebRequest.Create("http://192.168.84.211:1729/scores"), HttpWebRequest)
+            Dim httpWebRequest2 As HttpWebRequest = DirectCast(WebRequest.Create(ConfigurationManager.AppSettings("NameMatchURL")), HttpWebRequest)
             httpWebRequest2.ContentType = "application/json"
             httpWebRequest2.Method = "POST"
             ' This is a ServicePointManager setting, so it applies to every later HTTP request in
@@ -87,7 +87,7 @@ Partial Public Class GetData
             ' A missing AppSettings key gives Nothing, and ToString then throws. The Catch turns
             ' that into error code 100.
             Dim connstr As String = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim decryptedcon As String = TamperProofStringDecode(connstr, "<CONNECTION_STRING_KEY>")
+            Dim decryptedcon As String = TamperProofStringDecode(connstr, "KBCONSTR")
 
             ' The connection is never opened here because Fill opens and closes it itself.
             cn = New SqlClient.SqlConnection(decryptedcon)
@@ -126,7 +126,7 @@ Partial Public Class GetData
             Dim cn As SqlClient.SqlConnection
             Dim sqlcmd As New SqlClient.SqlCommand
             Dim connstr As String = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim decryptedcon As String = TamperProofStringDecode(connstr, "<CONNECTION_STRING_KEY>")
+            Dim decryptedcon As String = TamperProofStringDecode(connstr, "KBCONSTR")
 
             cn = New SqlClient.SqlConnection(decryptedcon)
 
@@ -411,7 +411,7 @@ Partial Public Class GetData
             Dim cn As SqlClient.SqlConnection
             Dim sqlcmd As New SqlClient.SqlCommand
             Dim connstr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim decryptedcon As String = TamperProofStringDecode(connstr, "<CONNECTION_STRING_KEY>")
+            Dim decryptedcon As String = TamperProofStringDecode(connstr, "KBCONSTR")
             cn = New SqlClient.SqlConnection(decryptedcon)
 
             adp = New SqlClient.SqlDataAdapter("ktrack_pan_krastatus_save", cn)

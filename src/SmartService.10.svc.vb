@@ -334,6 +334,7 @@ Partial Public Class SmartService
 
                     uc.Username = "<KRA_SERVICE_USERNAME>"
                     uc.Password = "<KRA_SERVICE_PASSWORD>"
+                    objKRACheck.UserCredentialValue = uc
                     encDataset = obj.Primarypancheck(obj1.Decode(Fund), obj1.Decode(i_pan), obj1.Decode(Userid), obj1.Decode(Customfund), obj1.Decode(Modulename))
 
                     If encDataset.Tables.Count > 1 Then

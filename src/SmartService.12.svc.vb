@@ -95,7 +95,7 @@ Partial Public Class SmartService
         Try
             Userdata = ConfigurationManager.AppSettings("username").ToString()
             pass = ConfigurationManager.AppSettings("password").ToString()
-            Dim password1 As String = TamperProofStringDecode(pass, "DECODE_KEY_PLACEHOLDER")
+            Dim password1 As String = TamperProofStringDecode(pass, "KBCONSTR")
 
             Dim pass1 As String = encode.Decode(Adminpassword)
             Dim Userdata1 As String = encode.Decode(Adminusername)

@@ -110,6 +110,7 @@ Partial Public Class SmartService
                     Dim mystring As String = ""
                     ucre.Username = "<KRA_USERNAME>"
                     ucre.Password = "<KRA_PASSWORD>"
+                    ws.UserCredentialValue = ucre
                     mystring = ws.SinglePanSearch(obj1.Decode(i_pan), "<KRA_SEARCH_USER>", "<KRA_SEARCH_CODE>")
 
                     If mystring <> "Pan Number Not Registered With Any KRA" Then

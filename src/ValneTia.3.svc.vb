@@ -154,7 +154,7 @@ Partial Public Class SmartService
             pass = ConfigurationManager.AppSettings("password").ToString()
             ' The configured password is decoded here before it is compared with the decoded admin
             ' password.
-            Dim p As String = TamperProofStringDecode(pass, "YOUR_DECODE_KEY")
+            Dim p As String = TamperProofStringDecode(pass, "KBCONSTR")
             Dim dadminpass As String = Datatosend.Decode(Adminpassword)
             Dim dadminusername As String = Datatosend.Decode(Adminusername)
             '---------*****for ADMIN Validation*****----------

@@ -74,3 +74,20 @@ CREATE TABLE IF NOT EXISTS nav_history (Fund TEXT, Scheme TEXT, Plan TEXT, Opt T
 CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
+
+-- KYC, bank checks and penny drop (J51-J55).
+-- KRA status codes and texts (the REST service answers codes, the SOAP one texts); KYCBlock Y = no KYC.
+CREATE TABLE IF NOT EXISTS kra_status (Code TEXT PRIMARY KEY, StatusText TEXT, Description TEXT, KYCBlock TEXT);
+-- The last KRA status saved for a PAN (ktrack_pan_krastatus_save).
+CREATE TABLE IF NOT EXISTS kra_pan_status (PAN TEXT PRIMARY KEY COLLATE NOCASE, KraStatus TEXT, UpdatedOn TEXT);
+-- Bank accounts registered for a PAN in a fund (a folio's own and any added).
+CREATE TABLE IF NOT EXISTS pan_bank_accounts (PAN TEXT COLLATE NOCASE, Fund TEXT, BankAcno TEXT, BankAcType TEXT, IFSC TEXT COLLATE NOCASE, DefaultFlag TEXT);
+CREATE TABLE IF NOT EXISTS kyc_fund_codes (Fund TEXT, KycFundCode TEXT, AgencyCode TEXT, KycAgency TEXT);
+CREATE TABLE IF NOT EXISTS ckyc_requests (ReqId INTEGER PRIMARY KEY AUTOINCREMENT, PAN TEXT COLLATE NOCASE, RequestedOn TEXT, Status TEXT);
+-- Penny-drop attempts and their outcome; the token API's accounts and session passwords.
+CREATE TABLE IF NOT EXISTS penny_drops (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, IFSC TEXT COLLATE NOCASE, BankAccountNo TEXT, CustRefNo TEXT, Mobile TEXT,
+    PAN TEXT, ReqDate TEXT DEFAULT (datetime('now')), BeneficaryName TEXT, Status TEXT
+);
+CREATE TABLE IF NOT EXISTS penny_drop_dest (Fund TEXT, APPID TEXT, UserID TEXT, Passwd TEXT);
+CREATE TABLE IF NOT EXISTS penny_drop_sessions (PasswordKey TEXT PRIMARY KEY, SecurityPassword TEXT);

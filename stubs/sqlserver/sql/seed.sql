@@ -55,3 +55,14 @@ INSERT INTO distributors VALUES
 INSERT INTO bank_branches VALUES
  ('ICBK0000123', '600555002', 'Indus Coast Bank', 'Adyar', '21 LB Road, Adyar', 'Chennai', 'Tamil Nadu'),
  ('DRBK0000456', '560444003', 'Deccan Rural Bank', 'Basavanagudi', '9 Bull Temple Road', 'Bengaluru', 'Karnataka');
+
+-- KYC, bank checks and penny drop (J51-J55).
+INSERT INTO kra_status VALUES
+ ('07', 'KYC REGISTERED', 'KYC registered with the KRA', 'N'),
+ ('02', 'KYC VALIDATED', 'KYC validated by the KRA', 'N'),
+ ('05', 'NOT REGISTERED', 'PAN is not registered with any KRA: complete the eKYC', 'Y');
+INSERT INTO kyc_fund_codes VALUES ('117', 'TAL117', '2703', 'CVL'), ('117', 'TAL117E', '2704', 'NDML'), ('120', 'ORN120', '2703', 'CVL');
+INSERT INTO penny_drop_dest VALUES ('117', 'KTRACK', 'pdtaltevia', 'Pd#2026');
+INSERT INTO pan_bank_accounts VALUES
+ ('ABCPK1234F', '117', '501100220033', 'SB', 'ICBK0000123', 'Y'), ('ABCPK1234F', '117', '33004400111', 'SB', 'DRBK0000456', 'N'),
+ ('ABCPK1234F', '120', '501100220033', 'SB', 'ICBK0000123', 'Y'), ('ABCPI5678K', '117', '33004455667', 'SB', 'DRBK0000456', 'Y');
