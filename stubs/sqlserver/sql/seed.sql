@@ -84,3 +84,13 @@ INSERT INTO dividends VALUES
  ('120', '1200002002', 'BF', 'DR', 'GR', '2026-09-25', 0.80, 322.0000, 257.60, 'Reinvest'),
  ('117', '1170001002', 'TS', 'RG', 'GR', '2026-06-19', 2.00, 113.4800, 226.96, 'Payout');
 INSERT INTO nav_subscriptions VALUES ('meena.iyer@example.com', '2026-11-02 09:15:00');
+-- KYC, bank checks and penny drop (J51-J55).
+INSERT INTO kra_status VALUES
+ ('07', 'KYC REGISTERED', 'KYC registered with the KRA', 'N'),
+ ('02', 'KYC VALIDATED', 'KYC validated by the KRA', 'N'),
+ ('05', 'NOT REGISTERED', 'PAN is not registered with any KRA: complete the eKYC', 'Y');
+INSERT INTO kyc_fund_codes VALUES ('117', 'TAL117', '2703', 'CVL'), ('117', 'TAL117E', '2704', 'NDML'), ('120', 'ORN120', '2703', 'CVL');
+INSERT INTO penny_drop_dest VALUES ('117', 'KTRACK', 'pdtaltevia', 'Pd#2026');
+INSERT INTO pan_bank_accounts VALUES
+ ('ABCPK1234F', '117', '501100220033', 'SB', 'ICBK0000123', 'Y'), ('ABCPK1234F', '117', '33004400111', 'SB', 'DRBK0000456', 'N'),
+ ('ABCPK1234F', '120', '501100220033', 'SB', 'ICBK0000123', 'Y'), ('ABCPI5678K', '117', '33004455667', 'SB', 'DRBK0000456', 'Y');
