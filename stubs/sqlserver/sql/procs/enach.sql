@@ -27,16 +27,6 @@ SELECT m.*, f.FundName FROM enach_mandates m LEFT JOIN funds f ON f.Fund = m.en_
 SELECT 1 AS Error_Code, 'No eNACH registration with this number' AS Error_Message, 'N' AS EncryptionFlag;
 -- END IF
 
--- PROCEDURE ktrack_getbanknames_bypan
--- IF EXISTS (SELECT 1 FROM folios WHERE PAN = @pan AND (ifnull(@fund, '') = '' OR Fund = @fund) AND (ifnull(@acno, '') = '' OR Acno = @acno))
-SELECT 0 AS Error_Code, 'Success' AS Error_Message, 'N' AS EncryptionFlag;
-SELECT DISTINCT f.BankName, f.BankAcno, f.BankAcType, f.IFSC, f.MICR, f.BankBranch FROM folios f
- WHERE f.PAN = @pan AND (ifnull(@fund, '') = '' OR f.Fund = @fund) AND (ifnull(@acno, '') = '' OR f.Acno = @acno);
--- END IF
--- IF NOT EXISTS (SELECT 1 FROM folios WHERE PAN = @pan AND (ifnull(@fund, '') = '' OR Fund = @fund) AND (ifnull(@acno, '') = '' OR Acno = @acno))
-SELECT 1 AS Error_Code, 'No bank account found for this PAN' AS Error_Message, 'N' AS EncryptionFlag;
--- END IF
-
 -- PROCEDURE ktrack_enach_frequency_get
 SELECT 0 AS Error_Code, 'Success' AS Error_Message, 'N' AS EncryptionFlag;
 SELECT 'M' AS FrequencyCode, 'Monthly' AS Frequency UNION ALL SELECT 'Q', 'Quarterly' UNION ALL SELECT 'A', 'As and when presented';
