@@ -434,7 +434,7 @@ Partial Public Class GetData
             Dim str_server As String = ConfigurationManager.AppSettings("KARVYMFS").ToString()
             Con = New SqlClient.SqlConnection(TamperProofStringDecode(str_server, "KBCONSTR"))
             Da = New SqlClient.SqlDataAdapter("KTRACK_user_migration_case3", Con)
-            Da.SelectCommand.Parameters.Add("@i_mailid ", SqlDbType.VarChar, 50).Value = email
+            Da.SelectCommand.Parameters.Add("@i_mailid", SqlDbType.VarChar, 50).Value = email
             Da.SelectCommand.Parameters.Add("@i_UserID", SqlDbType.VarChar, 50).Value = Userid
             ' The command type can be set after the parameters because both are applied only when
             ' Fill runs.

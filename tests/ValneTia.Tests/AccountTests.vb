@@ -30,4 +30,30 @@ Public Class AccountTests
         Assert.Equal("130", Cell(empty, "Dtinformation", "Error_Code"))
     End Sub
 
+    <Fact>
+    Public Sub RegistrationsMailTheInvestorAndLaterCallsSeeTheAccount()
+        Dim before As Integer = MailReceived().Length
+        Dim reg = CallService("RegisterUser_Viaemailotp", Admin().Concat({"Fname", "Suresh", "Lname", "Menon", "MailId", "suresh.menon@example.com", "Hintqstn", "", "HintAns", "", "dob", "02/11/1979", "mobile", "9876500005", "userid", "suresh.menon", "pwd", "Suresh@1", "pan", "ABCPM9753N", "ModuleName", ""}).ToArray())
+        Assert.Equal("0", Cell(reg, "Dtinformation", "Error_Code"))
+        Dim noFolio = CallService("RegisterUser_Viaemailotp", Admin().Concat({"Fname", "A", "Lname", "B", "MailId", "a.b@example.com", "Hintqstn", "", "HintAns", "", "dob", "", "mobile", "", "userid", "a.b", "pwd", "x", "pan", "ZZZPZ0000Z", "ModuleName", ""}).ToArray())
+        Assert.Equal("1", Cell(noFolio, "Dtinformation", "Error_Code"))
+        Dim regNew = CallService("RegisterUser_Viaemailotp_New", Admin().Concat({"Fname", "Lata", "Lname", "Shah", "MailId", "lata.shah@example.com", "Hintqstn", "", "HintAns", "", "dob", "", "mobile", "9876500006", "userid", "lata.shah", "pwd", "Lata@1", "pan", "ABCPS1111Q", "ModuleName", "DORVIMEX", "customfund", "117"}).ToArray())
+        Assert.Equal("117", Cell(regNew, "Dtdata", "CustomFund"))
+        Dim mails As String() = MailReceived().Skip(before).ToArray()
+        Assert.Equal(2, mails.Length)
+        Assert.Contains("To: suresh.menon@example.com", mails(0))
+        Assert.Contains("application/pdf", mails(0))
+        Assert.Contains("Subject: Taltevia Asset Mutual Fund -  Registration Acknowledgment", mails(1))
+
+        Dim fund = CallService("Ktrack_registration_Customfund", Admin().Concat({"UserId", "suresh.menon", "CustomFund", "117"}).ToArray())
+        Assert.Equal("117", Cell(fund, "DtData", "CustomFund"))
+        Dim codec As New EncodingDecoding
+        Dim migrate = CallService("UserMigrationSave", Admin().Concat({"Fund", "117", "Userid", codec.Encode("suresh.menon"), "Acceptflag", codec.Encode("Y")}).ToArray())
+        Assert.Equal("Y", Cell(migrate, "DtData", "AcceptFlag"))
+        Dim mail = CallService("Getemailassociate", Admin().Concat({"userid", "suresh.menon", "email", "s.menon@example.com"}).ToArray())
+        Assert.Equal("s.menon@example.com", Cell(mail, "DtData", "Email"))
+        Dim taken = CallService("Getemailassociate", Admin().Concat({"userid", "suresh.menon", "email", "ravi.kumar@example.com"}).ToArray())
+        Assert.Equal("1", Cell(taken, "Dtinformation", "Error_Code"))
+    End Sub
+
 End Class

@@ -74,3 +74,6 @@ CREATE TABLE IF NOT EXISTS nav_history (Fund TEXT, Scheme TEXT, Plan TEXT, Opt T
 CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
+
+-- Issue 7 (registration): a user's answer to the account migration.
+CREATE TABLE IF NOT EXISTS user_migration (UserID TEXT PRIMARY KEY COLLATE NOCASE, AcceptFlag TEXT, SavedOn TEXT);

@@ -60,3 +60,7 @@ INSERT INTO bank_branches VALUES
 -- Kiran@2026 (converted as above); Kiran's is for custom fund 117's portal.
 INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) VALUES ('arjun.nair', 'ÝîöéòÜ®¬®ª', 'Arjun Nair', 'ABCPN2468L', 'arjun.nair@example.com', '9876500003', '');
 INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) VALUES ('kiran.rao', '×õîýòÜ®¬®ª', 'Kiran Rao', 'ABCPR1357M', 'kiran.rao@example.com', '9876500004', '117');
+-- An investor with a folio and no online account yet (registration).
+INSERT INTO folios VALUES
+ ('120', '1200002003', 'ABCPM9753N', 'Suresh Menon', 'suresh.menon@example.com', '9876500005', '', '1979-11-02', 'Individual', 'Single',
+  '7 Canal Road', 'Kochi', 'Kerala', '682011', 'Indus Coast Bank', '501100990077', 'SB', 'ICBK0000123', '600555002', 'Adyar', '');
