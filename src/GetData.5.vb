@@ -125,7 +125,7 @@ Partial Public Class GetData
             con = New SqlConnection(TamperProofStringDecode(strconection, "KBCONSTR"))
             da = New SqlDataAdapter("Ktrack_mobilevarification_V17", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
-            da.SelectCommand.Parameters.Add("@fund ", SqlDbType.VarChar, 150).Value = fund
+            da.SelectCommand.Parameters.Add("@fund", SqlDbType.VarChar, 150).Value = fund
             da.SelectCommand.Parameters.Add("@Refid", SqlDbType.VarChar, 150).Value = Refid
             ' The timeout is 600 s, which is 10 minutes.
             da.SelectCommand.CommandTimeout = 600

@@ -56,4 +56,21 @@ Public Class AccountTests
         Assert.Equal("1", Cell(taken, "Dtinformation", "Error_Code"))
     End Sub
 
+    <Fact>
+    Public Sub VerificationMailCarriesItsReferenceAndTheLinkMarksItVerified()
+        Dim before As Integer = MailReceived().Length
+        Dim codec As New EncodingDecoding
+        Dim sent = CallService("Ktrack_sentmail", {"Adminusername", AdminUser, "Adminpassword", AdminPassword, "fund", "117", "refno", "VR1002", "mobile", "9876500002", "email", "meena.iyer@example.com"})
+        Assert.Equal("Y", Cell(sent, "DtData", "mailstatus"))
+        Dim mails As String() = MailReceived().Skip(before).ToArray()
+        Assert.Single(mails)
+        Assert.Contains("To: meena.iyer@example.com", mails(0))
+        Assert.Contains("Refno=" & codec.Encode("VR1002") & "'", mails(0))
+
+        Dim verified = CallService("KtrackMobilevarification", {"Adminusername", AdminUser, "Adminpassword", AdminPassword, "Fund", "117", "Refid", "VR1002"})
+        Assert.Equal("Y", Cell(verified, "DtData", "Verified"))
+        Dim unknown = CallService("KtrackMobilevarification", {"Adminusername", AdminUser, "Adminpassword", AdminPassword, "Fund", "120", "Refid", "VR1002"})
+        Assert.Equal("1", Cell(unknown, "Dtinformation", "Error_Code"))
+    End Sub
+
 End Class

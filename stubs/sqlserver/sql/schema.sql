@@ -77,3 +77,6 @@ CREATE TABLE IF NOT EXISTS bank_branches (
 
 -- Issue 7 (registration): a user's answer to the account migration.
 CREATE TABLE IF NOT EXISTS user_migration (UserID TEXT PRIMARY KEY COLLATE NOCASE, AcceptFlag TEXT, SavedOn TEXT);
+
+-- Issue 7 (verification links): references of e-mail / mobile verifications.
+CREATE TABLE IF NOT EXISTS contact_verification (Refno TEXT PRIMARY KEY, Fund TEXT, Mobile TEXT, Email TEXT, Verified TEXT, VerifiedOn TEXT);

@@ -64,3 +64,6 @@ INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) 
 INSERT INTO folios VALUES
  ('120', '1200002003', 'ABCPM9753N', 'Suresh Menon', 'suresh.menon@example.com', '9876500005', '', '1979-11-02', 'Individual', 'Single',
   '7 Canal Road', 'Kochi', 'Kerala', '682011', 'Indus Coast Bank', '501100990077', 'SB', 'ICBK0000123', '600555002', 'Adyar', '');
+-- Verification references waiting for their link to be followed.
+INSERT INTO contact_verification (Refno, Fund, Mobile, Email, Verified) VALUES
+ ('VR1001', '117', '9876500001', 'ravi.kumar@example.com', 'N'), ('VR1002', '117', '9876500002', 'meena.iyer@example.com', 'N');
