@@ -81,7 +81,7 @@ Partial Public Class GetData
                     ' The e-mail is sent before the log insert. If it throws, the Catch returns
                     ' error 100 and no SMS log row is written.
                     If dsemail.Tables(0).Rows(0)("Email") <> "" Then
-                        fnEmailOTP_byfolio(dsemail.Tables(0).Rows(0)("Email").ToString(), OtpPin, modulename, customfund, "", "", "", "")
+                        fnEmailOTP_byfolio(dsemail.Tables(0).Rows(0)("Email").ToString(), OtpPin, "", "", modulename, customfund, "", "")
                     End If
                 End If
             End If
@@ -213,9 +213,9 @@ Partial Public Class GetData
 
     ''' <summary>
     ''' Routes on commMod: "E" e-mails, "M" writes the SMS log, "B" does both, and "" hands over to
-    ''' GenerateOTP_EmailOrMobWithCommMod. Only the "M", "B" and "" paths return a DataSet; other
-    ''' values return Nothing. There is no Try here, so exceptions surface in the caller's Catch,
-    ''' which logs them and returns error code 100.
+    ''' GenerateOTP_EmailOrMobWithCommMod. "E" answers the mail's result, "M", "B" and "" the SMS
+    ''' log's; other values return Nothing. There is no Try here, so exceptions surface in the
+    ''' caller's Catch, which logs them and returns error code 100.
     ''' </summary>
     Public Function GenerateOTP_EmailOrMob_Customfund(ByVal Reqno As String, ByVal commMod As String, ByVal Email As String, ByVal Customfund As String, ByVal modulename As String, ByVal OtpPin As String, ByVal Fund As String, ByVal MobileNo As String, ByVal TranType As String, ByVal TranNo As String, ByVal Pan As String)
 
@@ -286,7 +286,7 @@ Partial Public Class GetData
 
 
         Else
-
+            Return dsgetdata
         End If
 
     End Function

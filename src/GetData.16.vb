@@ -166,7 +166,7 @@ Partial Public Class GetData
             ' Only the email path and the mobile path can fire, never both, because the mobile
             ' test needs Email to be blank.
             If Folio <> "" And Email <> "" And Mobile = "" And TrType.ToUpper = "S" Then
-                ds = fnEmailOTP_byfolio(Email, OtpPin, TrType, ModuleName, customfund)
+                ds = fnEmailOTP_byfolio(Email, OtpPin, TrType, "", ModuleName, customfund)
             End If
 
             If Email = "" And Mobile <> "" Then

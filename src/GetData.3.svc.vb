@@ -123,7 +123,7 @@ Partial Public Class GetData
             cn = New SqlConnection(TamperProofStringDecode(dbconnection, "KBCONSTR"))
             Dim da As SqlDataAdapter = New SqlDataAdapter("ktrack_checkemail_v17", cn)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
-            da.SelectCommand.Parameters.Add("@email ", SqlDbType.VarChar, 50).Value = email
+            da.SelectCommand.Parameters.Add("@email", SqlDbType.VarChar, 50).Value = email
             da.SelectCommand.CommandTimeout = 600
             da.Fill(ds)
 

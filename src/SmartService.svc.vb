@@ -107,7 +107,7 @@ Partial Public Class SmartService
         Try
             Userdata = ConfigurationManager.AppSettings("username").ToString
             pass = ConfigurationManager.AppSettings("password").ToString
-            decPass = TamperProofStringDecode(pass, "DECODE_KEY_PLACEHOLDER")
+            decPass = TamperProofStringDecode(pass, "KBCONSTR")
             decAdminPassword = objEncode.Decode(Adminpassword)
             decAdminUsername = objEncode.Decode(Adminusername)
             'Insert request into SmartService_InserLogRequest

@@ -80,3 +80,11 @@ CREATE TABLE IF NOT EXISTS user_migration (UserID TEXT PRIMARY KEY COLLATE NOCAS
 
 -- Issue 7 (verification links): references of e-mail / mobile verifications.
 CREATE TABLE IF NOT EXISTS contact_verification (Refno TEXT PRIMARY KEY, Fund TEXT, Mobile TEXT, Email TEXT, Verified TEXT, VerifiedOn TEXT);
+
+-- Issue 7 (OTPs): the SMS queue (one row per SMS, no gateway) and e-mail OTPs for new addresses.
+CREATE TABLE IF NOT EXISTS sms_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT,
+    Fund TEXT, Folio TEXT, TrNo TEXT, TrType TEXT, IHNo TEXT, MobileNo TEXT, OtpNo TEXT, Msg TEXT, CustomFund TEXT,
+    LogDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS email_otp (Email TEXT PRIMARY KEY COLLATE NOCASE, Otp TEXT, CustomFund TEXT, CreatedOn TEXT);

@@ -67,3 +67,4 @@ INSERT INTO folios VALUES
 -- Verification references waiting for their link to be followed.
 INSERT INTO contact_verification (Refno, Fund, Mobile, Email, Verified) VALUES
  ('VR1001', '117', '9876500001', 'ravi.kumar@example.com', 'N'), ('VR1002', '117', '9876500002', 'meena.iyer@example.com', 'N');
+INSERT INTO custom_funds (CustomFund, FundDesc) VALUES ('176', 'Elvonex Mutual Fund');
