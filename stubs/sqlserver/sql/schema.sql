@@ -88,3 +88,18 @@ CREATE TABLE IF NOT EXISTS sms_log (
     LogDate TEXT DEFAULT (datetime('now'))
 );
 CREATE TABLE IF NOT EXISTS email_otp (Email TEXT PRIMARY KEY COLLATE NOCASE, Otp TEXT, CustomFund TEXT, CreatedOn TEXT);
+
+-- Issue 7 (housekeeping, terms, ratings): push tokens, page views, terms and their acceptance,
+-- app and transaction ratings (a transaction rating carries the rater's name and device).
+CREATE TABLE IF NOT EXISTS device_tokens (UserID TEXT PRIMARY KEY COLLATE NOCASE, Token TEXT, UpdatedOn TEXT);
+CREATE TABLE IF NOT EXISTS page_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, IMEI TEXT, OS TEXT, APKVer TEXT, UserID TEXT, PageName TEXT,
+    LogDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS terms (Slno INTEGER PRIMARY KEY, Clause TEXT);
+CREATE TABLE IF NOT EXISTS tc_acceptance (UserID TEXT COLLATE NOCASE, CustomFund TEXT, AcceptedOn TEXT, PRIMARY KEY (UserID, CustomFund));
+CREATE TABLE IF NOT EXISTS app_ratings (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, UserID TEXT COLLATE NOCASE, Rating TEXT, Comment TEXT,
+    Name TEXT, Mobile TEXT, IMEI TEXT, Version TEXT, OS TEXT, RedirectionFlag TEXT,
+    RatedOn TEXT DEFAULT (datetime('now'))
+);
