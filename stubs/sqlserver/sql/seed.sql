@@ -67,6 +67,7 @@ INSERT INTO folios VALUES
 -- Verification references waiting for their link to be followed.
 INSERT INTO contact_verification (Refno, Fund, Mobile, Email, Verified) VALUES
  ('VR1001', '117', '9876500001', 'ravi.kumar@example.com', 'N'), ('VR1002', '117', '9876500002', 'meena.iyer@example.com', 'N');
+-- Custom fund 176, whose OTPs check the PAN first.
 INSERT INTO custom_funds (CustomFund, FundDesc) VALUES ('176', 'Elvonex Mutual Fund');
 -- The terms an investor accepts, and an earlier app rating.
 INSERT INTO terms VALUES (1, 'Transactions are processed at the applicable NAV of the day of receipt.'), (2, 'You keep your user ID, password and OTPs to yourself.');
