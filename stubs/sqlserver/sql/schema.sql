@@ -164,3 +164,31 @@ CREATE TABLE IF NOT EXISTS penny_drops (
 );
 CREATE TABLE IF NOT EXISTS penny_drop_dest (Fund TEXT, APPID TEXT, UserID TEXT, Passwd TEXT);
 CREATE TABLE IF NOT EXISTS penny_drop_sessions (PasswordKey TEXT PRIMARY KEY, SecurityPassword TEXT);
+-- Issue 7 (registration): a user's answer to the account migration.
+CREATE TABLE IF NOT EXISTS user_migration (UserID TEXT PRIMARY KEY COLLATE NOCASE, AcceptFlag TEXT, SavedOn TEXT);
+
+-- Issue 7 (verification links): references of e-mail / mobile verifications.
+CREATE TABLE IF NOT EXISTS contact_verification (Refno TEXT PRIMARY KEY, Fund TEXT, Mobile TEXT, Email TEXT, Verified TEXT, VerifiedOn TEXT);
+
+-- Issue 7 (OTPs): the SMS queue (one row per SMS, no gateway) and e-mail OTPs for new addresses.
+CREATE TABLE IF NOT EXISTS sms_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT,
+    Fund TEXT, Folio TEXT, TrNo TEXT, TrType TEXT, IHNo TEXT, MobileNo TEXT, OtpNo TEXT, Msg TEXT, CustomFund TEXT,
+    LogDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS email_otp (Email TEXT PRIMARY KEY COLLATE NOCASE, Otp TEXT, CustomFund TEXT, CreatedOn TEXT);
+
+-- Issue 7 (housekeeping, terms, ratings): push tokens, page views, terms and their acceptance,
+-- app and transaction ratings (a transaction rating carries the rater's name and device).
+CREATE TABLE IF NOT EXISTS device_tokens (UserID TEXT PRIMARY KEY COLLATE NOCASE, Token TEXT, UpdatedOn TEXT);
+CREATE TABLE IF NOT EXISTS page_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, IMEI TEXT, OS TEXT, APKVer TEXT, UserID TEXT, PageName TEXT,
+    LogDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS terms (Slno INTEGER PRIMARY KEY, Clause TEXT);
+CREATE TABLE IF NOT EXISTS tc_acceptance (UserID TEXT COLLATE NOCASE, CustomFund TEXT, AcceptedOn TEXT, PRIMARY KEY (UserID, CustomFund));
+CREATE TABLE IF NOT EXISTS app_ratings (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, UserID TEXT COLLATE NOCASE, Rating TEXT, Comment TEXT,
+    Name TEXT, Mobile TEXT, IMEI TEXT, Version TEXT, OS TEXT, RedirectionFlag TEXT,
+    RatedOn TEXT DEFAULT (datetime('now'))
+);

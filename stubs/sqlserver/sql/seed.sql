@@ -94,3 +94,19 @@ INSERT INTO penny_drop_dest VALUES ('117', 'KTRACK', 'pdtaltevia', 'Pd#2026');
 INSERT INTO pan_bank_accounts VALUES
  ('ABCPK1234F', '117', '501100220033', 'SB', 'ICBK0000123', 'Y'), ('ABCPK1234F', '117', '33004400111', 'SB', 'DRBK0000456', 'N'),
  ('ABCPK1234F', '120', '501100220033', 'SB', 'ICBK0000123', 'Y'), ('ABCPI5678K', '117', '33004455667', 'SB', 'DRBK0000456', 'Y');
+-- Issue 7 (passwords, registration, OTPs): two accounts the tests change. Passwords Arjun@2026 and
+-- Kiran@2026 (converted as above); Kiran's is for custom fund 117's portal.
+INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) VALUES ('arjun.nair', 'ÝîöéòÜ®¬®ª', 'Arjun Nair', 'ABCPN2468L', 'arjun.nair@example.com', '9876500003', '');
+INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) VALUES ('kiran.rao', '×õîýòÜ®¬®ª', 'Kiran Rao', 'ABCPR1357M', 'kiran.rao@example.com', '9876500004', '117');
+-- An investor with a folio and no online account yet (registration).
+INSERT INTO folios VALUES
+ ('120', '1200002003', 'ABCPM9753N', 'Suresh Menon', 'suresh.menon@example.com', '9876500005', '', '1979-11-02', 'Individual', 'Single',
+  '7 Canal Road', 'Kochi', 'Kerala', '682011', 'Indus Coast Bank', '501100990077', 'SB', 'ICBK0000123', '600555002', 'Adyar', '');
+-- Verification references waiting for their link to be followed.
+INSERT INTO contact_verification (Refno, Fund, Mobile, Email, Verified) VALUES
+ ('VR1001', '117', '9876500001', 'ravi.kumar@example.com', 'N'), ('VR1002', '117', '9876500002', 'meena.iyer@example.com', 'N');
+-- Custom fund 176, whose OTPs check the PAN first.
+INSERT INTO custom_funds (CustomFund, FundDesc) VALUES ('176', 'Elvonex Mutual Fund');
+-- The terms an investor accepts, and an earlier app rating.
+INSERT INTO terms VALUES (1, 'Transactions are processed at the applicable NAV of the day of receipt.'), (2, 'You keep your user ID, password and OTPs to yourself.');
+INSERT INTO app_ratings (UserID, Rating, Comment, RatedOn) VALUES ('ravi.kumar', '4', 'Easy to use', '2026-11-20 10:00:00');
