@@ -75,7 +75,7 @@ CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
 
--- J56-J60: change requests (NCT), NCT nominees, e-mandates, links sent, SMS queue, visually-impaired flags.
+-- J56-J60: change requests (NCT), NCT nominees, e-mandates, links sent, visually-impaired flags.
 CREATE TABLE IF NOT EXISTS nct_requests (
     ReqNo INTEGER PRIMARY KEY AUTOINCREMENT, PAN TEXT COLLATE NOCASE, ReqType TEXT, NewValue TEXT, OldValue TEXT,
     EntBy TEXT, EntDate TEXT DEFAULT (datetime('now'))
@@ -95,10 +95,6 @@ CREATE TABLE IF NOT EXISTS enach_mandates (
 CREATE TABLE IF NOT EXISTS link_log (
     Slno INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Appno TEXT, Fund TEXT, UserId TEXT, URL TEXT, TrType TEXT,
     Descr TEXT, LinkStatus TEXT, Email TEXT, ErrorDesc TEXT, LogDate TEXT DEFAULT (datetime('now'))
-);
-CREATE TABLE IF NOT EXISTS sms_log (
-    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Folio TEXT, Fund TEXT, TrNo TEXT, TrType TEXT, IHNo TEXT, MobileNo TEXT,
-    OtpNo TEXT, Msg TEXT, LogDate TEXT DEFAULT (datetime('now'))
 );
 CREATE TABLE IF NOT EXISTS visually_impaired (Fund TEXT, Acno TEXT, SavedOn TEXT DEFAULT (datetime('now')), PRIMARY KEY (Fund, Acno));
 

@@ -55,11 +55,6 @@ SELECT 1 AS Error_Code, 'This bank does not support eNACH' AS Error_Message, 'N'
 INSERT INTO link_log (RefNo, Appno, Fund, UserId, URL, TrType, Descr, LinkStatus, Email, ErrorDesc)
 VALUES (@RefNo, @Appno, @Fund, @UserId, @URL, @trtype, @Desc, @LinkStuats, @Email, @ErrorDesc);
 
--- PROCEDURE KTrack_Mob_InsertSMSLog_V17
-INSERT INTO sms_log (Folio, Fund, TrNo, TrType, IHNo, MobileNo, OtpNo, Msg)
-VALUES (@i_Folio, @i_Fund, @i_TrNo, @i_TrType, @i_IHNo, @i_MobileNo, @i_OtpNo, @i_Msg);
-SELECT 0 AS Error_Code, 'SMS queued' AS Error_Message;
-
 -- PROCEDURE KMFS_visualimpaire
 -- IF EXISTS (SELECT 1 FROM folios WHERE Fund = @fund AND Acno = @folio)
 SELECT 0 AS Error_Code, 'Success' AS Error_Message, 'N' AS EncryptionFlag;

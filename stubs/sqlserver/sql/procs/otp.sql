@@ -5,10 +5,10 @@
 SELECT Email FROM folios WHERE Fund = @Fund AND Acno = @Folio AND (IFNULL(@pan, '') = '' OR PAN = @pan);
 
 -- PROCEDURE KTrack_Mob_InsertSMSLog_V17
--- IF IFNULL(@i_MobileNo, '') = '' OR (IFNULL(@i_Folio, '') NOT IN ('', '0') AND NOT EXISTS (SELECT 1 FROM folios WHERE Fund = @i_Fund AND Acno = @i_Folio))
+-- IF IFNULL(@i_MobileNo, '') = '' OR (IFNULL(@i_Folio, '') NOT IN ('', '0') AND EXISTS (SELECT 1 FROM funds WHERE Fund = @i_Fund) AND NOT EXISTS (SELECT 1 FROM folios WHERE Fund = @i_Fund AND Acno = @i_Folio))
 SELECT 1 AS Error_Code, 'Mobile number is empty or the folio is unknown' AS Error_Message, 'N' AS EncryptionFlag;
 -- END IF
--- IF IFNULL(@i_MobileNo, '') <> '' AND (IFNULL(@i_Folio, '') IN ('', '0') OR EXISTS (SELECT 1 FROM folios WHERE Fund = @i_Fund AND Acno = @i_Folio))
+-- IF IFNULL(@i_MobileNo, '') <> '' AND (IFNULL(@i_Folio, '') IN ('', '0') OR NOT EXISTS (SELECT 1 FROM funds WHERE Fund = @i_Fund) OR EXISTS (SELECT 1 FROM folios WHERE Fund = @i_Fund AND Acno = @i_Folio))
 INSERT INTO sms_log (Fund, Folio, TrNo, TrType, IHNo, MobileNo, OtpNo, Msg, CustomFund)
 VALUES (@i_Fund, @i_Folio, @i_TrNo, @i_TrType, @i_IHNo, @i_MobileNo, @i_OtpNo, @i_Msg, @i_customfund);
 SELECT 0 AS Error_Code, 'OTP has been sent to your mobile number' AS Error_Message, 'Y' AS EncryptionFlag;
