@@ -19,7 +19,7 @@ Public Class CapitalGainsByFolio1
             Dim strconstring As String
             Dim constr As String
             constr = System.Configuration.ConfigurationManager.AppSettings(fundcode).ToString()
-            strconstring = Me.TamperProofStringDecode(constr, "YOUR_CONNECTION_KEY")
+            strconstring = Me.TamperProofStringDecode(constr, "KBCONSTR")
             Dim con As New System.Data.SqlClient.SqlConnection(strconstring)
             Dim sqlCom As New System.Data.SqlClient.SqlCommand()
             sqlCom.Connection = con
@@ -47,7 +47,7 @@ Public Class CapitalGainsByFolio1
             Dim strconstring As String
             Dim constr As String
             constr = ConfigurationManager.AppSettings(strfund).ToString()
-            strconstring = Me.TamperProofStringDecode(constr, "YOUR_CONNECTION_KEY")
+            strconstring = Me.TamperProofStringDecode(constr, "KBCONSTR")
             Dim con As New System.Data.SqlClient.SqlConnection(strconstring)
             Dim sqlCom As New System.Data.SqlClient.SqlCommand()
             sqlCom.Connection = con
@@ -86,7 +86,7 @@ Public Class CapitalGainsByFolio1
             If strfund = "RMF" Then
                 constr = ConfigurationManager.AppSettings("rmfsecondary").ToString()
             End If
-            strconstring = Me.TamperProofStringDecode(constr, "YOUR_CONNECTION_KEY")
+            strconstring = Me.TamperProofStringDecode(constr, "KBCONSTR")
             Dim con As New System.Data.SqlClient.SqlConnection(strconstring)
             Dim sqlCom As New System.Data.SqlClient.SqlCommand()
             sqlCom.Connection = con
@@ -153,7 +153,7 @@ Public Class CapitalGainsByFolio1
 
             Dim getresidcon As String
             getresidcon = ConfigurationManager.AppSettings(strfund).ToString()
-            strconstring = Me.TamperProofStringDecode(getresidcon, "YOUR_CONNECTION_KEY")
+            strconstring = Me.TamperProofStringDecode(getresidcon, "KBCONSTR")
             Dim getresidcomm As New System.Data.SqlClient.SqlConnection(strconstring)
             Dim getresidcmdcomm As New System.Data.SqlClient.SqlCommand()
 
@@ -274,8 +274,7 @@ Public Class CapitalGainsByFolio1
 
 
 
-            ' The "MFDWEB" value is used here without decoding, unlike the other connections.
-            Dim getcatcon As New System.Data.SqlClient.SqlConnection(Convert.ToString(ConfigurationManager.AppSettings("MFDWEB")))
+            Dim getcatcon As New System.Data.SqlClient.SqlConnection(Me.TamperProofStringDecode(Convert.ToString(ConfigurationManager.AppSettings("MFDWEB")), "KBCONSTR"))
 
             servername = System.Configuration.ConfigurationManager.AppSettings("Server").ToString
 
@@ -396,11 +395,8 @@ Public Class CapitalGainsByFolio1
         Dim conStr As String
         Dim decodecon As String
         Try
-            ' This reads the value of "MFDWEB" and uses it as the name of a second appSettings
-            ' key, which holds the encoded string. insertdata decodes the "MFDWEB" value itself,
-            ' so the two methods need differently shaped configuration.
-            decodecon = System.Configuration.ConfigurationManager.AppSettings(Convert.ToString(ConfigurationManager.AppSettings("MFDWEB"))).ToString
-            conStr = Me.TamperProofStringDecode(decodecon, "YOUR_CONNECTION_KEY")
+            decodecon = System.Configuration.ConfigurationManager.AppSettings("MFDWEB").ToString
+            conStr = Me.TamperProofStringDecode(decodecon, "KBCONSTR")
             Using Sqlcon As New SqlConnection(conStr)
                 Using sqlcom = New SqlCommand("kmfs_mailback_details", Sqlcon)
                     sqlcom.CommandType = CommandType.StoredProcedure
@@ -444,7 +440,7 @@ Public Class CapitalGainsByFolio1
         sttime = String.Concat(tiepd)
         Try
             decodecon = System.Configuration.ConfigurationManager.AppSettings("MFDWEB").ToString
-            conStr = Me.TamperProofStringDecode(decodecon, "YOUR_CONNECTION_KEY")
+            conStr = Me.TamperProofStringDecode(decodecon, "KBCONSTR")
             Dim con1 As New System.Data.SqlClient.SqlConnection(conStr)
             Dim com1 As New System.Data.SqlClient.SqlCommand()
 

@@ -117,7 +117,7 @@ Partial Public Class GetData
 
         Try
             Dim constr1 As String = Convert.ToString(System.Configuration.ConfigurationManager.AppSettings("MFDWEB"))
-            Using dscon = New SqlConnection(TamperProofStringDecode(constr1, "CONSTR_DECODE_KEY"))
+            Using dscon = New SqlConnection(TamperProofStringDecode(constr1, "KBCONSTR"))
                 Using dacon = New SqlDataAdapter("WB99_GetNextRefno_Cons", dscon)
                     dacon.SelectCommand.CommandType = CommandType.StoredProcedure
                     dacon.SelectCommand.Parameters.Add("@Ref_type", SqlDbType.VarChar, 20).Value = "WBCAP"
@@ -147,7 +147,7 @@ Partial Public Class GetData
                 todt = todt.Split("/")(1).ToString + "/" + todt.Split("/")(0).ToString + "/" + todt.Split("/")(2).ToString
             End If
 
-            Using Cursql_ins As New SqlConnection(TamperProofStringDecode(constr1, "CONSTR_DECODE_KEY"))
+            Using Cursql_ins As New SqlConnection(TamperProofStringDecode(constr1, "KBCONSTR"))
                 Using cmd = New SqlCommand("Karvymfs_247SplReports_Insert", Cursql_ins)
                     cmd.Parameters.Add("@fund", SqlDbType.VarChar, 75).Direction = ParameterDirection.Input
                     If customfund = "" Then

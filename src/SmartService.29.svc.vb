@@ -26,7 +26,7 @@ Partial Public Class SmartService
         Dim strjointholder1pan As String = ""
         Dim objresult As Object
 
-        Dim objConnection As New SqlConnection("server=192.168.14.64;user id=migration;pwd=<password>;initial catalog=mfdweb")
+        Dim objConnection As New SqlConnection(TamperProofStringDecode(System.Configuration.ConfigurationManager.AppSettings("mfdweb").ToString(), "KBCONSTR"))
         Dim ds As New DataSet
         Dim error_message As String = ""
         Dim sendmode As String

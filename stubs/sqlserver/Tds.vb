@@ -6,6 +6,7 @@ Imports System.IO
 Imports System.Net.Sockets
 Imports System.Numerics
 Imports System.Text
+Imports System.Text.RegularExpressions
 
 Public Class TdsSession
     Private Shared ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
@@ -214,6 +215,14 @@ Public Class TdsSession
             Case "sp_executesql"                  ' @stmt, @params, then the statement's own parameters
                 sql = If(ps.Count > 0, AsText(ps(0).Value), "")
                 For Each p In ps.Skip(2) : args(p.Name) = p.Value : Next
+                ' "[EXEC] Name @p = @v, ..." calls procedure Name: its block runs with @p bound to @v.
+                Dim m = Regex.Match(sql, "^\s*(?:exec(?:ute)?\s+)?([\w.\[\]]+)((?:\s*,?\s*@\w+\s*=\s*@\w+)*)\s*;?\s*$", RegexOptions.IgnoreCase)
+                If m.Success AndAlso FindProc(m.Groups(1).Value) IsNot Nothing Then
+                    sql = FindProc(m.Groups(1).Value)
+                    For Each a As Match In Regex.Matches(m.Groups(2).Value, "(@\w+)\s*=\s*(@\w+)")
+                        args(a.Groups(1).Value) = If(args.ContainsKey(a.Groups(2).Value), args(a.Groups(2).Value), Nothing)
+                    Next
+                End If
             Case "sp_reset_connection"
                 sql = ""
             Case Else

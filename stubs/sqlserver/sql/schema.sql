@@ -74,3 +74,19 @@ CREATE TABLE IF NOT EXISTS nav_history (Fund TEXT, Scheme TEXT, Plan TEXT, Opt T
 CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
+
+-- Statements, capital gains, mail-backs, CAMS holdings (J18-J26).
+-- Every statement or report a job queues or prints (Kind: SOA, ELSS, ACST, CAS, CAN, CG, GF, PV, TR).
+CREATE TABLE IF NOT EXISTS statement_requests (
+    ReqNo INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Kind TEXT, Fund TEXT, Folio TEXT, Scheme TEXT,
+    PAN TEXT COLLATE NOCASE, Email TEXT COLLATE NOCASE, Pwd TEXT, FromDate TEXT, ToDate TEXT, ReqBy TEXT,
+    UserID TEXT COLLATE NOCASE, Status TEXT DEFAULT 'Queued', ReqDate TEXT DEFAULT (datetime('now'))
+);
+-- Running reference numbers by type (WB99_GetNextRefno_Cons).
+CREATE TABLE IF NOT EXISTS ref_counters (RefType TEXT PRIMARY KEY, LastNo INTEGER);
+-- MFU Common Account Numbers (CAN) of investors.
+CREATE TABLE IF NOT EXISTS mfu_cans (CAN TEXT PRIMARY KEY COLLATE NOCASE, PAN TEXT);
+-- Holdings imported from CAMS (ktrack_cams_data).
+CREATE TABLE IF NOT EXISTS cams_holdings (
+    PAN TEXT COLLATE NOCASE, Email TEXT, AMC TEXT, Folio TEXT, Scheme TEXT, Units REAL, NAV REAL, PRIMARY KEY (PAN, Folio, Scheme)
+);

@@ -55,3 +55,9 @@ INSERT INTO distributors VALUES
 INSERT INTO bank_branches VALUES
  ('ICBK0000123', '600555002', 'Indus Coast Bank', 'Adyar', '21 LB Road, Adyar', 'Chennai', 'Tamil Nadu'),
  ('DRBK0000456', '560444003', 'Deccan Rural Bank', 'Basavanagudi', '9 Bull Temple Road', 'Bengaluru', 'Karnataka');
+
+-- Statements, capital gains, mail-backs (J18-J26): Ravi's CAN and two earlier requests of his.
+INSERT INTO mfu_cans VALUES ('15012345AB', 'ABCPK1234F');
+INSERT INTO statement_requests (Kind, Fund, Folio, PAN, Email, FromDate, ToDate, ReqBy, UserID, Status, ReqDate) VALUES
+ ('SOA', '117', '1170001001', 'ABCPK1234F', 'ravi.kumar@example.com', '01/04/2026', '30/09/2026', 'I', 'ravi.kumar', 'Mailed', '2026-10-02 10:15:00'),
+ ('CG', '', '', 'ABCPK1234F', 'ravi.kumar@example.com', '01/04/2025', '31/03/2026', 'I', 'ravi.kumar', 'Mailed', '2026-04-08 18:40:00');
