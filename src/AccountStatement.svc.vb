@@ -132,7 +132,7 @@ Partial Public Class GetData
 
                     Dim StatementFolder As String = Path.GetFullPath(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath.ToString() & "KtrackGo_Statements\")
                     FilePath = Path.GetFullPath(StatementFolder & Trim(Fund) & Acno & Format(Now, "ddMMyyyyHHmmss") & i1 & ".pdf")
-                    If Not String.Equals(Path.GetDirectoryName(FilePath), StatementFolder.TrimEnd("\"c), StringComparison.OrdinalIgnoreCase) Then
+                    If Not String.Equals(Path.GetDirectoryName(FilePath), StatementFolder.TrimEnd("\"c, "/"c), StringComparison.OrdinalIgnoreCase) Then
                         Throw New ArgumentException("Invalid fund or account number for statement file name")
                     End If
 
@@ -143,7 +143,7 @@ Partial Public Class GetData
                     fs.Write(pdfBuffer, 0, pdfBuffer.Length)
                     fs.Close()
 
-                    Dim str As String() = Split(FilePath, "\")
+                    Dim str As String() = Split(FilePath, Path.DirectorySeparatorChar)
                     Dim downloadpath As String = System.Configuration.ConfigurationManager.AppSettings("KrackGoAcStmtDwnldURL") & str(UBound(str))
 
                     Dim dr = dtBSEFutSchemeTran.NewRow()

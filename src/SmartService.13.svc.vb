@@ -189,7 +189,7 @@ Partial Public Class SmartService
                                 Dim rndval As Integer = Rnd(1) * 10000
                                 Dim FilName As String = String.Concat(HostingEnvironment.ApplicationPhysicalPath.ToString() + "DStatement\", Trim(obj1.Decode(Fund))) & obj1.Decode(ACno) & Format(Now(), "ddMMyyyyHHmmss") & rndval & ".pdf"
                                 Dim StatementDir As String = System.IO.Path.GetFullPath(HostingEnvironment.ApplicationPhysicalPath.ToString() + "DStatement\")
-                                If Not String.Equals(System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(FilName)) + "\", StatementDir, StringComparison.OrdinalIgnoreCase) Then
+                                If Not String.Equals(System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(FilName)) + System.IO.Path.DirectorySeparatorChar, StatementDir, StringComparison.OrdinalIgnoreCase) Then
                                     encDataset = PreparereturnDataSet("1", "File Not Found", "N", "File Not Found")
                                 Else
                                     If (System.IO.File.Exists(FilName)) Then

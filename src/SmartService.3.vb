@@ -164,7 +164,7 @@ Partial Public Class SmartService
                             Dim pdffileName As String = (System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath.ToString()) & "KtrackGo_Statements\" & Trim(Fund) & Acno & Format(Now, "ddMMyyyyHHmmss") & FDNumber & ".pdf"
                             Dim statementFolder As String = System.IO.Path.GetFullPath((System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath.ToString()) & "KtrackGo_Statements\")
                             Dim resolvedFileName As String = System.IO.Path.GetFullPath(pdffileName)
-                            If Not String.Equals(System.IO.Path.GetDirectoryName(resolvedFileName) & "\", statementFolder, StringComparison.OrdinalIgnoreCase) Then
+                            If Not String.Equals(System.IO.Path.GetDirectoryName(resolvedFileName) & System.IO.Path.DirectorySeparatorChar, statementFolder, StringComparison.OrdinalIgnoreCase) Then
                                 Throw New ArgumentException("Invalid statement file name.")
                             End If
                             pdffileName = resolvedFileName
@@ -181,7 +181,7 @@ Partial Public Class SmartService
                             Dim provisionalfilename() As String = Split(path, "\")
 
                             Dim linkspl() As String
-                            linkspl = Split(path, "\")
+                            linkspl = Split(path, System.IO.Path.DirectorySeparatorChar)
                             Dim ReportsUrl = "https://api.statements.example/25/KtrackGo_Statements/" & linkspl(UBound(linkspl))
 
                             encDataset = PreparereturnDataSet("0", "Success", "N", ReportsUrl)

@@ -127,7 +127,7 @@ Partial Public Class SmartService
                             ' segments. The resolved file must sit directly in DStatement; the
                             ' comparison ignores case and a trailing backslash. The exception
                             ' falls to the Catch below and returns error 115.
-                            If Not String.Equals(Path.GetDirectoryName(filepath).TrimEnd("\"c), statementdir.TrimEnd("\"c), StringComparison.OrdinalIgnoreCase) Then
+                            If Not String.Equals(Path.GetDirectoryName(filepath).TrimEnd("\"c), statementdir.TrimEnd("\"c, "/"c), StringComparison.OrdinalIgnoreCase) Then
                                 Throw New ArgumentException("Invalid account statement file name")
                             End If
                             ' A file already at this path is replaced.
@@ -140,7 +140,7 @@ Partial Public Class SmartService
                             fs.Close()
 
                             filenameparts = Split(filepath, "\")
-                            filenameparts = Split(filepath, "\")
+                            filenameparts = Split(filepath, Path.DirectorySeparatorChar)
                             ' Only the last path segment, the bare file name, is appended to the
                             ' configured base URL. That setting must therefore end with its own
                             ' separator.
