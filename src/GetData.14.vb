@@ -17,7 +17,7 @@ Imports NORVANIX.JSONParser.WriteJson
 Imports NORVANIX.JSONParser.ReadJson
 
 Partial Public Class GetData
-    Dim dsgetdata As DataSet
+    Dim dsgetdata As New DataSet
     Dim dagetdata As SqlDataAdapter
     Dim con As SqlConnection
 

@@ -52,7 +52,7 @@ Partial Public Class SmartService
         Dim c As New Capitalgain.AccountStatementService.AccountStatementService
         c.Timeout = -1
         Dim UTCDateTime As DateTime = System.DateTime.Now
-        Dim strdatetime As String = UTCDateTime
+        Dim strdatetime As String = UTCDateTime.ToString("dd-MM-yyyy HH:mm:ss")
 
         Dim fromdateTemp As String = (FromDate).Split("/")(1) + "-" + (FromDate).Split("/")(0) + "-" + (FromDate).Split("/")(2)
         Dim todateTemp As String = (ToDate).Split("/")(1) + "-" + (ToDate).Split("/")(0) + "-" + (ToDate).Split("/")(2)

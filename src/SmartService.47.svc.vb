@@ -77,10 +77,10 @@ Partial Public Class SmartService
         Dim osh As New Capitalgain.AccountStatementService.AccountStatementService
         osh.Timeout = -1
         Dim mailidid As String = ""
-        mailidid = DateTime.Now
+        mailidid = DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss")
 
-        Dim FromDateop As String = FromDate.Split("/")(1) + "/" + FromDate.Split("/")(0) + "/" + FromDate.Split("/")(2)
-        Dim toDateop As String = ToDate.Split("/")(1) + "/" + ToDate.Split("/")(0) + "/" + ToDate.Split("/")(2)
+        Dim FromDateop As String = FromDate.Split("/")(1) + "-" + FromDate.Split("/")(0) + "-" + FromDate.Split("/")(2)
+        Dim toDateop As String = ToDate.Split("/")(1) + "-" + ToDate.Split("/")(0) + "-" + ToDate.Split("/")(2)
         Dim Fund1 As String
         Dim Folio1 As String
         Fund1 = Fund

@@ -10,7 +10,7 @@ Imports System.Data.SqlClient
 Imports ValneTia.DotNetIntegrationKit.XSIGen
 Imports System.Reflection
 Imports System.Security.Cryptography
-<ServiceBehavior(InstanceContextMode:=InstanceContextMode.PerSession)>
+<ServiceBehavior(InstanceContextMode:=InstanceContextMode.PerCall)>
 <AspNetCompatibilityRequirements(RequirementsMode:=AspNetCompatibilityRequirementsMode.Allowed)>
 Partial Public Class SmartService
     Implements ISmartService
