@@ -103,7 +103,7 @@ Partial Public Class GetData
             da.SelectCommand.Parameters.Add("@DISTUID", SqlDbType.VarChar, 50).Value = DISTUID
             da.SelectCommand.Parameters.Add("@DISTCODE", SqlDbType.VarChar, 10).Value = DISTCODE
             da.SelectCommand.Parameters.Add("@REFNO", SqlDbType.VarChar, 10).Value = REFNO
-            da.SelectCommand.Parameters.Add("@EMAIL", SqlDbType.VarChar, 10).Value = EMAIL
+            da.SelectCommand.Parameters.Add("@EMAIL", SqlDbType.VarChar, 200).Value = EMAIL
             da.SelectCommand.Parameters.Add("@ZIPPWD ", SqlDbType.VarChar, 10).Value = ZIPPWD
             da.SelectCommand.Parameters.Add("@REPTYPEDESC", SqlDbType.VarChar, 10).Value = REPTYPEDESC
             da.SelectCommand.Parameters.Add("@ENCTYPE", SqlDbType.VarChar, 10).Value = ENCTYPE
