@@ -52,4 +52,18 @@ Public Module ServiceClient
         End Using
         Return table
     End Function
+
+    ''' <summary>Calls an operation that answers a plain string (or a DataSet as XML), with its values
+    ''' encoded or as they are.</summary>
+    Public Function CallPlain(ByVal operation As String, ByVal encode As Boolean, ByVal ParamArray namesAndValues() As String) As String
+        Dim codec As New EncodingDecoding
+        Dim query As New List(Of String)
+        For i As Integer = 0 To namesAndValues.Length - 2 Step 2
+            query.Add(namesAndValues(i) & "=" & Uri.EscapeDataString(If(encode, CStr(codec.Encode(namesAndValues(i + 1))), namesAndValues(i + 1))))
+        Next
+        Using client As New WebClient()
+            client.Encoding = Text.Encoding.UTF8
+            Return New JavaScriptSerializer().Deserialize(Of String)(client.DownloadString(BaseUrl & operation & "?" & String.Join("&", query)))
+        End Using
+    End Function
 End Module
