@@ -15,8 +15,8 @@ Imports System.Security.Cryptography
 Partial Public Class SmartService
     Implements ISmartService
     ''' <summary>
-    ''' With PerSession, one instance serves all calls in a session, so these fields carry over
-    ''' between calls and must be set before use.
+    ''' Each call gets its own instance (a web binding carries no session), so these fields start
+    ''' anew with every call.
     ''' </summary>
     Private Userdata As String = String.Empty
     Private password As String = String.Empty
