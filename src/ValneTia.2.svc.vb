@@ -10,13 +10,13 @@ Imports System.Data.SqlClient
 Imports ValneTia.DotNetIntegrationKit.XSIGen
 Imports System.Reflection
 Imports System.Security.Cryptography
-<ServiceBehavior(InstanceContextMode:=InstanceContextMode.PerSession)>
+<ServiceBehavior(InstanceContextMode:=InstanceContextMode.PerCall)>
 <AspNetCompatibilityRequirements(RequirementsMode:=AspNetCompatibilityRequirementsMode.Allowed)>
 Partial Public Class SmartService
     Implements ISmartService
     ''' <summary>
-    ''' With PerSession, one instance serves all calls in a session, so these fields carry over
-    ''' between calls and must be set before use.
+    ''' Each call gets its own instance (a web binding carries no session), so these fields start
+    ''' anew with every call.
     ''' </summary>
     Private Userdata As String = String.Empty
     Private password As String = String.Empty

@@ -61,11 +61,22 @@ Public Module ServiceClient
 
     ''' <summary>The DataSet an older operation answers (plain values, no admin keys).</summary>
     Public Function CallDataSet(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As DataSet
-        Dim query = Enumerable.Range(0, namesAndValues.Length \ 2).Select(Function(i) namesAndValues(2 * i) & "=" & Uri.EscapeDataString(namesAndValues(2 * i + 1)))
+        Dim ds As New DataSet
+        ds.ReadXml(New IO.StringReader(CallPlain(operation, False, namesAndValues)))
+        Return ds
+    End Function
+
+    ''' <summary>Calls an operation that answers a plain string (or a DataSet as XML), with its values
+    ''' encoded or as they are.</summary>
+    Public Function CallPlain(ByVal operation As String, ByVal encode As Boolean, ByVal ParamArray namesAndValues() As String) As String
+        Dim codec As New EncodingDecoding
+        Dim query As New List(Of String)
+        For i As Integer = 0 To namesAndValues.Length - 2 Step 2
+            query.Add(namesAndValues(i) & "=" & Uri.EscapeDataString(If(encode, CStr(codec.Encode(namesAndValues(i + 1))), namesAndValues(i + 1))))
+        Next
         Using client As New WebClient()
-            Dim ds As New DataSet
-            ds.ReadXml(New IO.StringReader(New JavaScriptSerializer().Deserialize(Of String)(client.DownloadString(BaseUrl & operation & "?" & String.Join("&", query)))))
-            Return ds
+            client.Encoding = Text.Encoding.UTF8
+            Return New JavaScriptSerializer().Deserialize(Of String)(client.DownloadString(BaseUrl & operation & "?" & String.Join("&", query)))
         End Using
     End Function
 End Module

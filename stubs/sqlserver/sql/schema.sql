@@ -187,4 +187,18 @@ CREATE TABLE IF NOT EXISTS app_ratings (
     Slno INTEGER PRIMARY KEY AUTOINCREMENT, UserID TEXT COLLATE NOCASE, Rating TEXT, Comment TEXT,
     Name TEXT, Mobile TEXT, IMEI TEXT, Version TEXT, OS TEXT, RedirectionFlag TEXT,
     RatedOn TEXT DEFAULT (datetime('now'))
+-- Statements, capital gains, mail-backs, CAMS holdings (J18-J26).
+-- Every statement or report a job queues or prints (Kind: SOA, ELSS, ACST, CAS, CAN, CG, GF, PV, TR).
+CREATE TABLE IF NOT EXISTS statement_requests (
+    ReqNo INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Kind TEXT, Fund TEXT, Folio TEXT, Scheme TEXT,
+    PAN TEXT COLLATE NOCASE, Email TEXT COLLATE NOCASE, Pwd TEXT, FromDate TEXT, ToDate TEXT, ReqBy TEXT,
+    UserID TEXT COLLATE NOCASE, Status TEXT DEFAULT 'Queued', ReqDate TEXT DEFAULT (datetime('now'))
+);
+-- Running reference numbers by type (WB99_GetNextRefno_Cons).
+CREATE TABLE IF NOT EXISTS ref_counters (RefType TEXT PRIMARY KEY, LastNo INTEGER);
+-- MFU Common Account Numbers (CAN) of investors.
+CREATE TABLE IF NOT EXISTS mfu_cans (CAN TEXT PRIMARY KEY COLLATE NOCASE, PAN TEXT);
+-- Holdings imported from CAMS (ktrack_cams_data).
+CREATE TABLE IF NOT EXISTS cams_holdings (
+    PAN TEXT COLLATE NOCASE, Email TEXT, AMC TEXT, Folio TEXT, Scheme TEXT, Units REAL, NAV REAL, PRIMARY KEY (PAN, Folio, Scheme)
 );

@@ -110,3 +110,8 @@ INSERT INTO custom_funds (CustomFund, FundDesc) VALUES ('176', 'Elvonex Mutual F
 -- The terms an investor accepts, and an earlier app rating.
 INSERT INTO terms VALUES (1, 'Transactions are processed at the applicable NAV of the day of receipt.'), (2, 'You keep your user ID, password and OTPs to yourself.');
 INSERT INTO app_ratings (UserID, Rating, Comment, RatedOn) VALUES ('ravi.kumar', '4', 'Easy to use', '2026-11-20 10:00:00');
+-- Statements, capital gains, mail-backs (J18-J26): Ravi's CAN and two earlier requests of his.
+INSERT INTO mfu_cans VALUES ('15012345AB', 'ABCPK1234F');
+INSERT INTO statement_requests (Kind, Fund, Folio, PAN, Email, FromDate, ToDate, ReqBy, UserID, Status, ReqDate) VALUES
+ ('SOA', '117', '1170001001', 'ABCPK1234F', 'ravi.kumar@example.com', '01/04/2026', '30/09/2026', 'I', 'ravi.kumar', 'Mailed', '2026-10-02 10:15:00'),
+ ('CG', '', '', 'ABCPK1234F', 'ravi.kumar@example.com', '01/04/2025', '31/03/2026', 'I', 'ravi.kumar', 'Mailed', '2026-04-08 18:40:00');
