@@ -187,6 +187,8 @@ CREATE TABLE IF NOT EXISTS app_ratings (
     Slno INTEGER PRIMARY KEY AUTOINCREMENT, UserID TEXT COLLATE NOCASE, Rating TEXT, Comment TEXT,
     Name TEXT, Mobile TEXT, IMEI TEXT, Version TEXT, OS TEXT, RedirectionFlag TEXT,
     RatedOn TEXT DEFAULT (datetime('now'))
+);
+
 -- Statements, capital gains, mail-backs, CAMS holdings (J18-J26).
 -- Every statement or report a job queues or prints (Kind: SOA, ELSS, ACST, CAS, CAN, CG, GF, PV, TR).
 CREATE TABLE IF NOT EXISTS statement_requests (
