@@ -105,9 +105,6 @@ SELECT Fund, Acno, InvName, PAN, Email, Mobile, DOB, TaxStatus, HoldingMode, Add
 SELECT 1 AS Error_Code, 'Invalid folio' AS Error_Message;
 -- END IF
 
--- PROCEDURE getEmailID
-SELECT Acno, InvName, Email FROM folios WHERE Acno = @acno;
-
 -- Holdings of a folio (one scheme, or all when @scheme is empty) with gain, absolute return and
 -- the annualised return since the first transaction as XIRR.
 -- PROCEDURE ktrack_calculation_absolute_xirr_V17

@@ -126,7 +126,7 @@ SELECT 1 AS Error_Code, 'Email id / PAN is not registered with us' AS Error_Mess
 -- END IF
 
 -- PROCEDURE getEmailID
-SELECT IFNULL((SELECT Email FROM folios WHERE Acno = CAST(CAST(@acno AS INTEGER) AS TEXT)), '') AS email;
+SELECT f.Acno, f.InvName, IFNULL(f.Email, '') AS email FROM (SELECT 1) LEFT JOIN folios f ON f.Acno = CAST(CAST(@acno AS INTEGER) AS TEXT);
 
 -- PROCEDURE Karvymfs_RetrieveSchemeDetails
 SELECT Scheme, Plan AS pln, Opt AS opt FROM holdings WHERE Fund = @fund AND Acno = @acno;
