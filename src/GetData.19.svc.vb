@@ -58,7 +58,7 @@ Partial Public Class GetData
             Dim prdconstr As String = System.Configuration.ConfigurationManager.AppSettings(Trim(Fund)).ToString
             ' The setting holds the connection string in encoded form. It must be decoded before
             ' SqlConnection can parse it.
-            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "YOUR_TPP_KEY"))
+            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "KBCONSTR"))
             Dim adapter As New SqlClient.SqlDataAdapter("ktrack_PauseSIPValidations", cnt)
             adapter.SelectCommand.CommandType = Data.CommandType.StoredProcedure
             adapter.SelectCommand.Parameters.Add("@fund", SqlDbType.VarChar, 10).Value = Fund
@@ -113,7 +113,7 @@ Partial Public Class GetData
             Dim sqlcmd As New SqlClient.SqlCommand
             ' fund.Trim throws if fund is Nothing. That is caught like any other failure.
             Dim prdconstr As String = System.Configuration.ConfigurationManager.AppSettings(fund.Trim).ToString
-            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "YOUR_TPP_KEY"))
+            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "KBCONSTR"))
             Dim adapter As New SqlClient.SqlDataAdapter("ktrack_PauseSIPEnddateDecider", cnt)
             adapter.SelectCommand.CommandType = Data.CommandType.StoredProcedure
             adapter.SelectCommand.Parameters.Add("@Stardt", SqlDbType.VarChar).Value = srtdt
@@ -160,8 +160,8 @@ Partial Public Class GetData
         Dim ds As New DataSet
         Dim sqlcmd As New SqlClient.SqlCommand
         Try
-            Dim prdconstr As String = System.Configuration.ConfigurationManager.AppSettings("fund").ToString
-            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "YOUR_TPP_KEY"))
+            Dim prdconstr As String = System.Configuration.ConfigurationManager.AppSettings(Trim(Fund)).ToString
+            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "KBCONSTR"))
             Dim adapter As New SqlClient.SqlDataAdapter("SIPCancellationReportingdet_Revised", cnt)
             adapter.SelectCommand.CommandType = Data.CommandType.StoredProcedure
             ' SqlClient cuts a VarChar value to the declared size without warning, so a fund code
@@ -240,7 +240,7 @@ Partial Public Class GetData
             ' The connection always comes from the "KBOLT" setting, whatever Fund holds. Fund and
             ' customfund only go to the procedure as values.
             Dim prdconstr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "YOUR_TPP_KEY"))
+            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "KBCONSTR"))
             Dim adapter As New SqlClient.SqlDataAdapter("ktrack_Modifysip", cnt)
             adapter.SelectCommand.CommandType = Data.CommandType.StoredProcedure
             adapter.SelectCommand.Parameters.Add("@i_fund", SqlDbType.VarChar, 10).Value = Fund
@@ -322,7 +322,7 @@ Partial Public Class GetData
         Try
             ' The connection setting key is fixed and does not depend on any argument.
             Dim prdconstr As String = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "YOUR_TPP_KEY"))
+            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "KBCONSTR"))
             Dim adapter As New SqlClient.SqlDataAdapter("KTrack_Translationdata", cnt)
             adapter.SelectCommand.CommandType = Data.CommandType.StoredProcedure
             adapter.SelectCommand.Parameters.Add("@type", SqlDbType.VarChar, 10).Value = Type
@@ -354,7 +354,7 @@ Partial Public Class GetData
             ' must match the setting name exactly. A missing key makes ToString throw, which ends
             ' in the error DataSet.
             Dim prdconstr As String = System.Configuration.ConfigurationManager.AppSettings(fund).ToString
-            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "YOUR_TPP_KEY"))
+            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "KBCONSTR"))
             Dim adapter As New SqlClient.SqlDataAdapter("Ktrack_sippausedate", cnt)
 
             adapter.SelectCommand.CommandType = Data.CommandType.StoredProcedure
@@ -396,7 +396,7 @@ Partial Public Class GetData
             Dim ds As New DataSet
             Dim sqlcmd As New SqlClient.SqlCommand
             Dim prdconstr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "YOUR_TPP_KEY"))
+            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "KBCONSTR"))
             Dim adapter As New SqlClient.SqlDataAdapter("Ktrack_TransactionLinkLog", cnt)
             adapter.SelectCommand.CommandType = Data.CommandType.StoredProcedure
             ' refno is converted to Int when the command runs, so a non-numeric value fails.

@@ -453,7 +453,7 @@ Partial Public Class GetData
 
             ' A fund code with no matching app setting throws here and ends in the error result.
             Dim FBFConString As String = ConfigurationManager.AppSettings(Trim(Fund)).ToString
-            Dim con As New SqlClient.SqlConnection(Encode.TamperProofStringDecode(FBFConString, "$KBCONSTR"))
+            Dim con As New SqlClient.SqlConnection(Encode.TamperProofStringDecode(FBFConString, "KBCONSTR"))
             Dim da As New SqlClient.SqlDataAdapter("Ktrack_SIPCancellationReportingdet_Revised", con)
 
             da.SelectCommand.CommandType = CommandType.StoredProcedure

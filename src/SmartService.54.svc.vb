@@ -232,7 +232,7 @@ Partial Public Class SmartService
 
                     ' The request log's KMR_Slno is passed first, as in the pause validation, to
                     ' link this lookup to its logged request.
-                    encDataset = obj.Fn_SipCancelationReport(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), obj1.Decode(Fund), _
+                    encDataset = obj.Fn_SchemesPauseSipCancelation(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), obj1.Decode(Fund), _
                                                               obj1.Decode(acno), obj1.Decode(trtype))
 
                     ' Success again needs more than one table and an Error_Code of "0" in the

@@ -74,3 +74,13 @@ CREATE TABLE IF NOT EXISTS nav_history (Fund TEXT, Scheme TEXT, Plan TEXT, Opt T
 CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
+
+-- Transactions and SIPs (J27-J34): the SMS queue (KTrack_Mob_InsertSMSLog_V17) and the log of
+-- confirmation links sent to investors (Ktrack_TransactionLinkLog).
+CREATE TABLE IF NOT EXISTS sms_queue (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, Folio TEXT, TrNo TEXT, TrType TEXT, MobileNo TEXT, OtpNo TEXT, Msg TEXT,
+    QueuedAt TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS txn_link_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Appno TEXT, Fund TEXT, UserId TEXT, URL TEXT, TrType TEXT, LinkStatus TEXT, Email TEXT
+);
