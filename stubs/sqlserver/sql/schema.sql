@@ -84,3 +84,5 @@ CREATE TABLE IF NOT EXISTS sms_queue (
 CREATE TABLE IF NOT EXISTS txn_link_log (
     Slno INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Appno TEXT, Fund TEXT, UserId TEXT, URL TEXT, TrType TEXT, LinkStatus TEXT, Email TEXT
 );
+-- The investor's own cap on instant redemption per folio (ktrack_redemption_limit_save).
+CREATE TABLE IF NOT EXISTS red_limits (Fund TEXT, Acno TEXT, RedLimit REAL, PAN TEXT, UserId TEXT, SavedAt TEXT, PRIMARY KEY (Fund, Acno));
