@@ -24,7 +24,7 @@ Partial Public Class SmartService
 
                 If dcheck.Tables(0).Rows(0)("Error_Code").ToString() = "500" And dcheck.Tables(0).Rows(0)("Error_Message").ToString() = "Sucess" Then
 
-                    iRet = GetProfile(obj1.Decode(Adminusername), obj1.Decode(Adminpassword), obj1.Decode(IMEI), obj1.Decode(OS), obj1.Decode(APKVer), obj1.Decode(i_Fund), obj1.Decode(i_Acno))
+                    iRet = New SmartService().GetProfile(Adminusername, Adminpassword, IMEI, OS, APKVer, i_Fund, i_Acno)
 
                     Dim Module_name As String
                     Module_name = obj1.Decode(ModuleName)

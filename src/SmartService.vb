@@ -48,7 +48,7 @@ Partial Public Class SmartService
             If responsestring <> "" Then
                 dschk = Checkvalidadmin_imei(values, keys)
                 If dschk.Tables(0).Rows(0).Item("Error_Code").ToString = "500" And dschk.Tables(0).Rows(0).Item("Error_Message").ToString = "Sucess" Then
-                    token = GetProfile(obj1.Decode(Adminusername), obj1.Decode(Adminpassword), obj1.Decode(IMEI), obj1.Decode(OS), obj1.Decode(APKVer), obj1.Decode(i_Fund), obj1.Decode(i_Acno))
+                    token = New SmartService().GetProfile(Adminusername, Adminpassword, IMEI, OS, APKVer, i_Fund, i_Acno)
 
                     Dim otppre As String
                     type = obj1.Decode(trtype)
@@ -137,13 +137,13 @@ Partial Public Class SmartService
 
     End Function
 #Region "Get Profile DB"
-    Function GetProfile(Adminusername As String, Adminpassword As String, Fund As String, IMEI As String, OS As String, APKVer As String, Acno As String) As String Implements ISmartService.GetProfile
+    Function GetProfile(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Acno As String) As String Implements ISmartService.GetProfile
         Try
 
             Dim dschk As DataSet
 
-            Dim values As String() = New String() {Adminusername, Adminpassword, Fund, IMEI, OS, APKVer, Acno}
-            Dim keys As String = "Adminusername, Adminpassword, Fund, IMEI, OS, APKVer, Acno"
+            Dim values As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno}
+            Dim keys As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno"
             methodname = "GetProfile"
 
             responsestring = Preparereqrespstring(methodname, values, keys)
