@@ -36,7 +36,7 @@ Partial Public Class SmartService
             'Following code added for username credentials with config file
             Userdata = ConfigurationManager.AppSettings("username").ToString()
             pass = ConfigurationManager.AppSettings("password").ToString()
-            Dim password1 As String = TamperProofStringDecode(pass, "DECODE_KEY_PLACEHOLDER")
+            Dim password1 As String = TamperProofStringDecode(pass, "KBCONSTR")
 
             If Adminusername <> "" And Adminpassword <> "" Then
                 If Adminusername1.ToUpper() = Userdata.ToUpper() And Adminpassword1.ToUpper() = password1.ToUpper() Then

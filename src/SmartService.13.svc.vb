@@ -52,7 +52,7 @@ Partial Public Class SmartService
 
             Userdata = ConfigurationManager.AppSettings("username").ToString
             pass = ConfigurationManager.AppSettings("password").ToString
-            Dim password As String = TamperProofStringDecode(pass, "YOUR_DECODE_KEY")
+            Dim password As String = TamperProofStringDecode(pass, "KBCONSTR")
 
 
             If Adminusername <> "" And Adminpassword <> "" Then

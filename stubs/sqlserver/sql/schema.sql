@@ -86,3 +86,9 @@ CREATE TABLE IF NOT EXISTS txn_link_log (
 );
 -- The investor's own cap on instant redemption per folio (ktrack_redemption_limit_save).
 CREATE TABLE IF NOT EXISTS red_limits (Fund TEXT, Acno TEXT, RedLimit REAL, PAN TEXT, UserId TEXT, SavedAt TEXT, PRIMARY KEY (Fund, Acno));
+-- New-investor purchase applications, saved tab by tab until the folio is created.
+CREATE TABLE IF NOT EXISTS newpur_apps (
+    AppId INTEGER PRIMARY KEY AUTOINCREMENT, PAN TEXT, Fund TEXT, InvName TEXT, DOB TEXT, Mobile TEXT, Email TEXT, TaxStatus TEXT,
+    IFSC TEXT, BankName TEXT, BankAcno TEXT, AcType TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, Amount REAL, PayMode TEXT, ARN TEXT,
+    Nominee TEXT, LastTab TEXT, Acno TEXT, Status TEXT
+);
