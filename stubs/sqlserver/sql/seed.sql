@@ -56,9 +56,10 @@ INSERT INTO bank_branches VALUES
  ('ICBK0000123', '600555002', 'Indus Coast Bank', 'Adyar', '21 LB Road, Adyar', 'Chennai', 'Tamil Nadu'),
  ('DRBK0000456', '560444003', 'Deccan Rural Bank', 'Basavanagudi', '9 Bull Temple Road', 'Bengaluru', 'Karnataka');
 
--- Transactions and SIPs (J27-J34): two more SIPs of Ravi, due on today's day of the month.
+-- Transactions and SIPs (J27-J34): two more SIPs of Ravi, due on today's day of the month, one of Meena.
 INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN) VALUES
  ('120', '1200002002', 'BF', 'DR', 'GR', 3000.00, 'Monthly', date('now', '-3 months'), '2030-06-30', CAST(strftime('%d', 'now') AS INTEGER), 'Active', ''),
- ('117', '1170001001', 'LF', 'DR', 'GR', 1500.00, 'Monthly', date('now', '-2 months'), '2030-06-30', CAST(strftime('%d', 'now') AS INTEGER), 'Active', 'ARN-12345');
+ ('117', '1170001001', 'LF', 'DR', 'GR', 1500.00, 'Monthly', date('now', '-2 months'), '2030-06-30', CAST(strftime('%d', 'now') AS INTEGER), 'Active', 'ARN-12345'),
+ ('117', '1170001002', 'EQ', 'DR', 'GR', 1000.00, 'Monthly', '2026-02-20', '2029-01-20', 20, 'Active', 'ARN-67890');
 INSERT INTO transactions (Fund, Acno, Scheme, Plan, Opt, PAN, TrType, TrDate, Amount, Units, NAV, Status, RefNo, ARN, Mode) VALUES
  ('117', '1170001001', 'EQ', 'DR', 'GR', 'ABCPK1234F', 'SIPC', '2025-12-20', 2000.00, 0, 0, 'Processed', 'SIPC0001', 'ARN-12345', 'Online');
