@@ -202,7 +202,7 @@ Partial Public Class SmartService
                             End If
                             folio = obj1.Decode(i_InvDistFlag)
                             If folio.ToUpper = "A" Or folio.ToUpper = "W" Or folio.ToUpper = "G" Or folio.ToUpper = "M" Then
-                                Dim dtspurchase As DataSet = obj.SentpurchasemailRed_distributor(encDataset, obj1.Decode(i_fund), obj1.Decode(i_folio), PruchaseConfirmationurl, CustomOrderID, Xnb, folio, ID, obj1.Decode(pan), obj1.Decode(i_EntBy), obj1.Decode(CustomFund), obj1.Decode(OS))
+                                Dim dtspurchase As DataSet = obj.SentpurchasemailRed_distributor(encDataset, obj1.Decode(i_fund), obj1.Decode(i_folio), PruchaseConfirmationurl, CustomOrderID, Xnb, folio, ID, pan, obj1.Decode(i_EntBy), obj1.Decode(CustomFund), obj1.Decode(OS))
                             End If
                         End If
                     End If

@@ -40,7 +40,7 @@ Public Class TransactionTests
     <Fact>
     Public Sub GetProfileAnswersTheFolioAskedForByName()
         Dim profile = Call2("GetProfile", "Fund", "120", "Acno", "1200002002")
-        Assert.Equal("Ravi Kumar", Cell(profile, "DtData", "cm_name"))
+        Assert.Equal("Ravi Kumar", Cell(profile, "DtData", "InvName"))
         Assert.Equal("", Cell(profile, "DtData", "ARN"))
     End Sub
 

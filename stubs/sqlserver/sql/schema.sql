@@ -75,14 +75,15 @@ CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
 
--- Transactions and SIPs (J27-J34): the SMS queue (KTrack_Mob_InsertSMSLog_V17) and the log of
--- confirmation links sent to investors (Ktrack_TransactionLinkLog).
-CREATE TABLE IF NOT EXISTS sms_queue (
-    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, Folio TEXT, TrNo TEXT, TrType TEXT, MobileNo TEXT, OtpNo TEXT, Msg TEXT,
-    QueuedAt TEXT DEFAULT (datetime('now'))
+-- Transactions and SIPs (J27-J34): the confirmation links sent (Ktrack_TransactionLinkLog) and the
+-- SMS queue (KTrack_Mob_InsertSMSLog_V17), as the e-mandate jobs keep them.
+CREATE TABLE IF NOT EXISTS link_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Appno TEXT, Fund TEXT, UserId TEXT, URL TEXT, TrType TEXT,
+    Descr TEXT, LinkStatus TEXT, Email TEXT, ErrorDesc TEXT, LogDate TEXT DEFAULT (datetime('now'))
 );
-CREATE TABLE IF NOT EXISTS txn_link_log (
-    Slno INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Appno TEXT, Fund TEXT, UserId TEXT, URL TEXT, TrType TEXT, LinkStatus TEXT, Email TEXT
+CREATE TABLE IF NOT EXISTS sms_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Folio TEXT, Fund TEXT, TrNo TEXT, TrType TEXT, IHNo TEXT, MobileNo TEXT,
+    OtpNo TEXT, Msg TEXT, LogDate TEXT DEFAULT (datetime('now'))
 );
 -- The investor's own cap on instant redemption per folio (ktrack_redemption_limit_save).
 CREATE TABLE IF NOT EXISTS red_limits (Fund TEXT, Acno TEXT, RedLimit REAL, PAN TEXT, UserId TEXT, SavedAt TEXT, PRIMARY KEY (Fund, Acno));
