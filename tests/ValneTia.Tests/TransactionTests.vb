@@ -33,7 +33,7 @@ Public Class TransactionTests
         Assert.Contains(mails, Function(m) m.Contains("To: meena.iyer@example.com") AndAlso m.Contains("OTP"))
         Assert.Contains(mails, Function(m) m.Contains("To: care@kaveriwealth.example") AndAlso m.Contains("REDEMPTION"))
 
-        Dim tooMuch = Call2("Savetransaction_red", "i_Fund", "117", "i_Scheme", "TS", "i_Plan", "RG", "i_Acno", "1170001002", "i_RedFlg", "P", "i_UntAmtFlg", "A", "i_UntAmtValue", "900000", "i_InvDistFlag", "I", "o_ErrNo", "0")
+        Dim tooMuch = Call2("SentpurchasemailRed", "i_Fund", "117", "i_Scheme", "TS", "i_Plan", "RG", "i_Acno", "1170001002", "i_RedFlg", "P", "i_UntAmtFlg", "A", "i_UntAmtValue", "900000", "i_InvDistFlag", "I", "trtype", "R", "PanNo", "ABCPI5678K", "Desci", "x~I")
         Assert.Equal("1", Cell(tooMuch, "Dtinformation", "Error_Code"))
     End Sub
 

@@ -1,5 +1,6 @@
 -- J27: additional purchase (unpaid until the investor pays through the link), redemption and
--- switch in an existing folio, each saved as transactions awaiting confirmation.
+-- switch in an existing folio, each saved as transactions awaiting confirmation. A refusal also
+-- answers an empty second table row: the callers read its ID / REFNO before the status.
 
 -- PROCEDURE KTrack_ValidateDateTime_V17
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;
@@ -8,6 +9,7 @@ SELECT CASE WHEN @timestamp < '1500' THEN date('now') ELSE date('now', '+1 day')
 -- PROCEDURE KTrack_Mob_PurSaveTempTran_V17
 -- IF NOT EXISTS (SELECT 1 FROM schemes WHERE Fund = @i_Fund AND Scheme = @i_Scheme AND Plan = @i_Plan AND Opt LIKE IFNULL(@i_Option, '') || '%' AND MinAddAmt <= CAST(@i_UntAmtValue AS REAL))
 SELECT 1 AS Error_Code, 'Unknown scheme, or amount below the minimum additional purchase' AS Error_Message;
+SELECT '' AS ID;
 -- END IF
 -- IF EXISTS (SELECT 1 FROM schemes WHERE Fund = @i_Fund AND Scheme = @i_Scheme AND Plan = @i_Plan AND Opt LIKE IFNULL(@i_Option, '') || '%' AND MinAddAmt <= CAST(@i_UntAmtValue AS REAL))
 INSERT INTO transactions (Fund, Acno, Scheme, Plan, Opt, PAN, TrType, TrDate, Amount, Units, NAV, Status, RefNo, ARN, Mode)
@@ -21,6 +23,7 @@ SELECT t.Ihno AS ID, t.Ihno AS refno, 'ADD' AS trtype, t.Acno AS acno, t.Scheme,
 -- PROCEDURE KTrack_RedSave_v1_V17
 -- IF NOT EXISTS (SELECT 1 FROM holdings h JOIN schemes s ON s.Fund = h.Fund AND s.Scheme = h.Scheme AND s.Plan = h.Plan AND s.Opt = h.Opt WHERE h.Fund = @i_Fund AND h.Acno = @i_Acno AND h.Scheme = @i_Scheme AND h.Plan = @i_Plan AND (@i_RedFlg = 'F' OR CAST(@i_UntAmtValue AS REAL) BETWEEN 0.01 AND CASE WHEN @i_UntAmtFlg = 'U' THEN h.Units ELSE h.Units * s.NAV END))
 SELECT 1 AS Error_Code, 'No such holding, or the redemption exceeds the balance' AS Error_Message, 'N' AS EncryptionFlag;
+SELECT '' AS ID, '' AS REFNO;
 -- END IF
 -- IF EXISTS (SELECT 1 FROM holdings h JOIN schemes s ON s.Fund = h.Fund AND s.Scheme = h.Scheme AND s.Plan = h.Plan AND s.Opt = h.Opt WHERE h.Fund = @i_Fund AND h.Acno = @i_Acno AND h.Scheme = @i_Scheme AND h.Plan = @i_Plan AND (@i_RedFlg = 'F' OR CAST(@i_UntAmtValue AS REAL) BETWEEN 0.01 AND CASE WHEN @i_UntAmtFlg = 'U' THEN h.Units ELSE h.Units * s.NAV END))
 INSERT INTO transactions (Fund, Acno, Scheme, Plan, Opt, PAN, TrType, TrDate, Amount, Units, NAV, Status, RefNo, ARN, Mode)
@@ -41,6 +44,7 @@ SELECT t.Ihno AS ID, t.Ihno AS REFNO, 'REDEMPTION' AS trtype, CASE WHEN @i_RedFl
 -- PROCEDURE KTrack_SwitchSave_v1_PK_V17
 -- IF NOT (EXISTS (SELECT 1 FROM holdings h JOIN schemes s ON s.Fund = h.Fund AND s.Scheme = h.Scheme AND s.Plan = h.Plan AND s.Opt = h.Opt WHERE h.Fund = @i_Ffund AND h.Acno = @i_Facno AND h.Scheme = @i_Fscheme AND h.Plan = @i_Fplan AND (@i_RedFlg = 'F' OR CAST(@i_UntAmtValue AS REAL) BETWEEN 0.01 AND CASE WHEN @i_UntAmtFlg = 'U' THEN h.Units ELSE h.Units * s.NAV END)) AND EXISTS (SELECT 1 FROM schemes WHERE Fund = IFNULL(NULLIF(@i_Tfund, ''), @i_Ffund) AND Scheme = @i_Tscheme AND Plan = @i_Tplan))
 SELECT 1 AS Error_Code, 'No such holding or target scheme, or the switch exceeds the balance' AS Error_Message;
+SELECT '' AS ID, '' AS REFNO;
 -- END IF
 -- IF EXISTS (SELECT 1 FROM holdings h JOIN schemes s ON s.Fund = h.Fund AND s.Scheme = h.Scheme AND s.Plan = h.Plan AND s.Opt = h.Opt WHERE h.Fund = @i_Ffund AND h.Acno = @i_Facno AND h.Scheme = @i_Fscheme AND h.Plan = @i_Fplan AND (@i_RedFlg = 'F' OR CAST(@i_UntAmtValue AS REAL) BETWEEN 0.01 AND CASE WHEN @i_UntAmtFlg = 'U' THEN h.Units ELSE h.Units * s.NAV END)) AND EXISTS (SELECT 1 FROM schemes WHERE Fund = IFNULL(NULLIF(@i_Tfund, ''), @i_Ffund) AND Scheme = @i_Tscheme AND Plan = @i_Tplan)
 INSERT INTO transactions (Fund, Acno, Scheme, Plan, Opt, PAN, TrType, TrDate, Amount, Units, NAV, Status, RefNo, ARN, Mode)
