@@ -126,7 +126,6 @@ Public Class TransactionTests
         Dim report = Call2("SIPCancellationReport", "Fund", "117", "Acno", "1170001002", "Trtype", "SIPC")
         Assert.Contains(Rows(report, "Table1").Cast(Of Dictionary(Of String, Object)), Function(r) r("Ihno").ToString() = Cell(cancel, "DtData", "ihno"))
         Assert.Equal("Cancelled", StandInRows("SELECT Status FROM sips WHERE SipId = " & SipId("1170001002", "EQ")).Rows(0)(0))
-        Assert.True(Rows(Call2("GetSchemesPauseSIPCancellation", "Fund", "117", "acno", "1170001001", "trtype", "PAUS"), "Table1").Count >= 2)
 
         Dim byAgent = Call2("Ktrack_Dist_SipCancellation", "Fund", "117", "Agent", "ARN-67890", "Ihno", SipId("1170001002", "TS"), "Trtype", "SIPC", "Pan", "ABCPI5678K", "Folio", "1170001002", "Uid", "ARN-67890", "Invdistflag", "A")
         Assert.Equal("0", Cell(byAgent, "Dtinformation", "Error_Code"))
@@ -152,7 +151,9 @@ Public Class TransactionTests
         Dim paused = Call2("SIPPause", "Fund", "117", "oldscheme", "LF", "oldplan", "DR", "acno", "1170001001", "trtype", "PAUS", "sipstdt", start, "sipenddt", finish, "noofinst", "2", "invdistflag", "A", "entby", "ARN-12345")
         Assert.Equal("PAUS", Cell(paused, "Table1", "trtype"))
         Assert.Contains(MailReceived().Skip(before), Function(m) m.Contains("To: desk@sunrise-invest.example") AndAlso m.Contains("SIP=20Pause"))
-        Assert.Equal(start, StandInRows("SELECT PauseFrom FROM sips WHERE SipId = " & ihno).Rows(0)(0))
+        Dim pausedList = Call2("GetSchemesPauseSIPCancellation", "Fund", "117", "acno", "1170001001", "trtype", "PAUS")
+        Assert.Contains(Rows(pausedList, "Table1").Cast(Of Dictionary(Of String, Object)), Function(r) r("Ihno").ToString() = ihno AndAlso CStr(r("PauseFrom")) = start)
+        Assert.Equal("1", Cell(Call2("GetSchemesPauseSIPCancellation", "Fund", "117", "acno", "1170001002", "trtype", "PAUS"), "Table", "Error_Code"))
     End Sub
 
 End Class

@@ -56,7 +56,10 @@ INSERT INTO bank_branches VALUES
  ('ICBK0000123', '600555002', 'Indus Coast Bank', 'Adyar', '21 LB Road, Adyar', 'Chennai', 'Tamil Nadu'),
  ('DRBK0000456', '560444003', 'Deccan Rural Bank', 'Basavanagudi', '9 Bull Temple Road', 'Bengaluru', 'Karnataka');
 
--- Transactions and SIPs (J27-J34): two more SIPs of Ravi, due on today's day of the month, one of Meena.
+-- Transactions and SIPs (J27-J34): three more SIPs of Ravi (two due on today's day of the month, one
+-- paused), one of Meena.
+INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN, PauseFrom, PauseTo) VALUES
+ ('117', '1170001001', 'TS', 'RG', 'GR', 500.00, 'Monthly', '2026-03-01', '2029-02-01', 1, 'Paused', 'ARN-12345', '2026-12-01', '2027-02-01');
 INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN) VALUES
  ('120', '1200002002', 'BF', 'DR', 'GR', 3000.00, 'Monthly', date('now', '-3 months'), '2030-06-30', CAST(strftime('%d', 'now') AS INTEGER), 'Active', ''),
  ('117', '1170001001', 'LF', 'DR', 'GR', 1500.00, 'Monthly', date('now', '-2 months'), '2030-06-30', CAST(strftime('%d', 'now') AS INTEGER), 'Active', 'ARN-12345'),

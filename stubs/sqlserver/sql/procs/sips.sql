@@ -117,14 +117,14 @@ SELECT 1 AS Error_Code, 'No cancellations found for the folio' AS Error_Message;
 -- END IF
 
 -- PROCEDURE SIPCancellationReportingdet_Revised
--- IF EXISTS (SELECT 1 FROM sips WHERE Fund = @fund AND Acno = @acno AND Status IN ('Active', 'Paused'))
+-- IF EXISTS (SELECT 1 FROM sips WHERE Fund = @fund AND Acno = @acno AND Status = 'Paused')
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;
 SELECT s.SipId AS Ihno, s.Scheme, s.Plan, s.Opt, c.SchemeName, s.Amount, s.Status, s.PauseFrom, s.PauseTo, @trtype AS trtype
   FROM sips s JOIN schemes c ON c.Fund = s.Fund AND c.Scheme = s.Scheme AND c.Plan = s.Plan AND c.Opt = s.Opt
- WHERE s.Fund = @fund AND s.Acno = @acno AND s.Status IN ('Active', 'Paused') ORDER BY s.SipId;
+ WHERE s.Fund = @fund AND s.Acno = @acno AND s.Status = 'Paused' ORDER BY s.SipId;
 -- END IF
--- IF NOT EXISTS (SELECT 1 FROM sips WHERE Fund = @fund AND Acno = @acno AND Status IN ('Active', 'Paused'))
-SELECT 1 AS Error_Code, 'No SIPs found for the folio' AS Error_Message;
+-- IF NOT EXISTS (SELECT 1 FROM sips WHERE Fund = @fund AND Acno = @acno AND Status = 'Paused')
+SELECT 1 AS Error_Code, 'No paused SIPs in the folio' AS Error_Message;
 -- END IF
 
 -- PROCEDURE ktrack_PauseSIPValidations
