@@ -204,3 +204,13 @@ CREATE TABLE IF NOT EXISTS mfu_cans (CAN TEXT PRIMARY KEY COLLATE NOCASE, PAN TE
 CREATE TABLE IF NOT EXISTS cams_holdings (
     PAN TEXT COLLATE NOCASE, Email TEXT, AMC TEXT, Folio TEXT, Scheme TEXT, Units REAL, NAV REAL, PRIMARY KEY (PAN, Folio, Scheme)
 );
+
+-- Transactions and SIPs (J27-J34): the investor's own cap on instant redemption per folio
+-- (ktrack_redemption_limit_save), new-investor purchase applications saved tab by tab until the
+-- folio is created. Links sent and SMS rows go to link_log and sms_log above.
+CREATE TABLE IF NOT EXISTS red_limits (Fund TEXT, Acno TEXT, RedLimit REAL, PAN TEXT, UserId TEXT, SavedAt TEXT, PRIMARY KEY (Fund, Acno));
+CREATE TABLE IF NOT EXISTS newpur_apps (
+    AppId INTEGER PRIMARY KEY AUTOINCREMENT, PAN TEXT, Fund TEXT, InvName TEXT, DOB TEXT, Mobile TEXT, Email TEXT, TaxStatus TEXT,
+    IFSC TEXT, BankName TEXT, BankAcno TEXT, AcType TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, Amount REAL, PayMode TEXT, ARN TEXT,
+    Nominee TEXT, LastTab TEXT, Acno TEXT, Status TEXT
+);

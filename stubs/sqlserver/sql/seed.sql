@@ -115,3 +115,13 @@ INSERT INTO mfu_cans VALUES ('15012345AB', 'ABCPK1234F');
 INSERT INTO statement_requests (Kind, Fund, Folio, PAN, Email, FromDate, ToDate, ReqBy, UserID, Status, ReqDate) VALUES
  ('SOA', '117', '1170001001', 'ABCPK1234F', 'ravi.kumar@example.com', '01/04/2026', '30/09/2026', 'I', 'ravi.kumar', 'Mailed', '2026-10-02 10:15:00'),
  ('CG', '', '', 'ABCPK1234F', 'ravi.kumar@example.com', '01/04/2025', '31/03/2026', 'I', 'ravi.kumar', 'Mailed', '2026-04-08 18:40:00');
+-- Transactions and SIPs (J27-J34): three more SIPs of Ravi (two due on today's day of the month, one
+-- paused), one of Meena.
+INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN, PauseFrom, PauseTo) VALUES
+ ('117', '1170001001', 'TS', 'RG', 'GR', 500.00, 'Monthly', '2026-03-01', '2029-02-01', 1, 'Paused', 'ARN-12345', '2026-12-01', '2027-02-01');
+INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN) VALUES
+ ('120', '1200002002', 'BF', 'DR', 'GR', 3000.00, 'Monthly', date('now', '-3 months'), '2030-06-30', CAST(strftime('%d', 'now') AS INTEGER), 'Active', ''),
+ ('117', '1170001001', 'LF', 'DR', 'GR', 1500.00, 'Monthly', date('now', '-2 months'), '2030-06-30', CAST(strftime('%d', 'now') AS INTEGER), 'Active', 'ARN-12345'),
+ ('117', '1170001002', 'EQ', 'DR', 'GR', 1000.00, 'Monthly', '2026-02-20', '2029-01-20', 20, 'Active', 'ARN-67890');
+INSERT INTO transactions (Fund, Acno, Scheme, Plan, Opt, PAN, TrType, TrDate, Amount, Units, NAV, Status, RefNo, ARN, Mode) VALUES
+ ('117', '1170001001', 'EQ', 'DR', 'GR', 'ABCPK1234F', 'SIPC', '2025-12-20', 2000.00, 0, 0, 'Processed', 'SIPC0001', 'ARN-12345', 'Online');

@@ -1,9 +1,6 @@
 -- J05: the e-mail verification mail (Ktrack_sentmail) stores its answer in the older response
 -- log; a verification link marks its reference as verified.
 
--- PROCEDURE ValneTia_UpdateResplogv1
-UPDATE smartservice_log SET Response = @i_respparam WHERE KMR_Slno = @i_slno;
-
 -- PROCEDURE Ktrack_mobilevarification_V17
 -- IF NOT EXISTS (SELECT 1 FROM contact_verification WHERE Refno = @Refid AND Fund = @fund)
 SELECT 1 AS Error_Code, 'Invalid verification reference' AS Error_Message;
