@@ -39,8 +39,7 @@ dotnet "$RUN/bin/mail/Mail.dll" 2525 "$RUN/mail" > "$RUN/mail.log" 2>&1 &
 echo $! > "$RUN/mail.pid"
 
 cd "$ROOT/src"
-# The code reads the short date as dd-MM-yyyy and hands SqlClient swapped dd/MM dates: the servers' regional format.
-LC_ALL=en_IN.UTF-8 fastcgi-mono-server4 /applications=/:"$ROOT/src" /socket=tcp:127.0.0.1:9000 /printlog=True > "$RUN/fastcgi.log" 2>&1 &
+fastcgi-mono-server4 /applications=/:"$ROOT/src" /socket=tcp:127.0.0.1:9000 /printlog=True > "$RUN/fastcgi.log" 2>&1 &
 echo $! > "$RUN/fastcgi.pid"
 (cd "$ROOT/stubs/services" && exec fastcgi-mono-server4 /applications=/:"$ROOT/stubs/services" /socket=tcp:127.0.0.1:9001 /printlog=True) > "$RUN/services.log" 2>&1 &
 echo $! > "$RUN/services.pid"
