@@ -404,7 +404,7 @@ Partial Public Class GetData
             Dim FBFConString As String = ConfigurationManager.AppSettings("KBOLT").ToString
             ' The connection string is stored encoded in the KBOLT app setting and decoded before
             ' use. Fill opens and closes the connection itself.
-            Dim con As New SqlClient.SqlConnection(Encode.TamperProofStringDecode(FBFConString, "$KBCONSTR"))
+            Dim con As New SqlClient.SqlConnection(Encode.TamperProofStringDecode(FBFConString, "KBCONSTR"))
             Dim da As New SqlClient.SqlDataAdapter("Ktrack_Txndata_schedule_v17", con)
 
             da.SelectCommand.CommandType = CommandType.StoredProcedure

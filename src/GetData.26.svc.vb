@@ -506,11 +506,9 @@ Partial Public Class GetData
             Else
                 invprof = ""
             End If
-            ' CStr(Now.Date) gives the server's short date text. String.Format returns that text
-            ' unchanged because it has no placeholders. The split expects a "-" separator and
-            ' three parts, so "25-03-2024" becomes Sysdate "03-25-2024". Any other separator
-            ' throws here, and the Catch ends the call with no notification and no mail.
-            Dim mDate As String() = {String.Format(CStr(Now.Date), "MM/dd/yyyy").Split("-")(1), "-", String.Format(CStr(Now.Date), "MM/dd/yyyy").Split("-")(0), "-", String.Format(CStr(Now.Date), "MM/dd/yyyy").Split("-")(2)}
+            ' String.Format returns today's "dd-MM-yyyy" unchanged because it has no placeholders,
+            ' so "25-03-2024" becomes Sysdate "03-25-2024".
+            Dim mDate As String() = {String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(1), "-", String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(0), "-", String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(2)}
             Dim Sysdate As String = String.Concat(mDate)
             ifaarn = ""
             ' txndttime has the form "dd/MM/yyyy hh:mm:ss tt". For example, "25/03/2024 02:15:00

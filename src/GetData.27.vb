@@ -168,7 +168,7 @@ Partial Public Class GetData
             ' string. If the setting is absent, ToString fails on Nothing and the catch block
             ' replies with the error.
             Dim ServerIP As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim Con As New SqlConnection(TamperProofStringDecode(ServerIP, "TAMPER_PROOF_KEY_PLACEHOLDER"))
+            Dim Con As New SqlConnection(TamperProofStringDecode(ServerIP, "KBCONSTR"))
             ' Fill opens and closes this connection itself, so no explicit Open or Close is
             ' needed.
             Dim savekt1 As New SqlDataAdapter("ktrack_triggerdetails_save_powerstp", Con)

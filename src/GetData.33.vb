@@ -448,7 +448,7 @@ Partial Public Class GetData
                 logstring = ""
             End If
 
-            Dim urlstringbuilder As String() = {String.Format(CStr(Now.Date), "MM/dd/yyyy").Split("-")(1), "-", String.Format(CStr(Now.Date), "MM/dd/yyyy").Split("-")(0), "-", String.Format(CStr(Now.Date), "MM/dd/yyyy").Split("-")(2)}
+            Dim urlstringbuilder As String() = {String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(1), "-", String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(0), "-", String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(2)}
             Dim urltebuilder As String = String.Join(Nothing, urlstringbuilder)
             Dim txndatetimenew As String = ""
             If (processingdate <> "") Then

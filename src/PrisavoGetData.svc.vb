@@ -217,7 +217,7 @@ Partial Public Class GetData
             Dim cn As SqlClient.SqlConnection
             Dim sqlcmd As New SqlClient.SqlCommand
             Dim connstr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim decryptedcon As String = TamperProofStringDecode(connstr, "<CONNECTION_STRING_KEY>")
+            Dim decryptedcon As String = TamperProofStringDecode(connstr, "KBCONSTR")
             cn = New SqlClient.SqlConnection(decryptedcon)
             ' In VB, Nothing compares equal to "", so a missing account number is also sent as
             ' "0".
@@ -253,7 +253,7 @@ Partial Public Class GetData
             Dim cn As SqlClient.SqlConnection
             Dim sqlcmd As New SqlClient.SqlCommand
             Dim connstr As String = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim decryptedcon As String = TamperProofStringDecode(connstr, "<CONNECTION_STRING_KEY>")
+            Dim decryptedcon As String = TamperProofStringDecode(connstr, "KBCONSTR")
             cn = New SqlClient.SqlConnection(decryptedcon)
 
             adp = New SqlClient.SqlDataAdapter("get_userinfo_nonlogin", cn)

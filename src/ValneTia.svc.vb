@@ -544,10 +544,9 @@ Partial Public Class GetData
 
             Dim fromid1 As String
             Dim strstartdt As String
-            ' CStr(Now.Date) gives the current-culture short date, and String.Format with no
-            ' placeholders returns it unchanged. The short date must use "-" separators, otherwise
-            ' index (1) throws and no mail is sent. "05-03-yyyy" becomes "03-05-yyyy".
-            strstartdt = String.Format(CStr(Now.Date), "MM/dd/yyyy").Split("-")(1) + "-" + String.Format(CStr(Now.Date), "MM/dd/yyyy").Split("-")(0) + "-" + String.Format(CStr(Now.Date), "MM/dd/yyyy").Split("-")(2)
+            ' String.Format with no placeholders returns today's "dd-MM-yyyy" unchanged, whatever
+            ' the server's culture. "05-03-yyyy" becomes "03-05-yyyy".
+            strstartdt = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(1) + "-" + String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(0) + "-" + String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(2)
 
             Dim appdatetime As String
             appdatetime = ""

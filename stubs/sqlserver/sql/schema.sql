@@ -74,3 +74,45 @@ CREATE TABLE IF NOT EXISTS nav_history (Fund TEXT, Scheme TEXT, Plan TEXT, Opt T
 CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
+
+-- J35–J42 (STP/SWP, payment record, re-initiation, scheduled transactions, pre-checks, exit load,
+-- transact without login): transactions awaiting confirmation, payment or their scheduled date.
+CREATE TABLE IF NOT EXISTS pending_txns (
+    Ihno INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Fund TEXT, Acno TEXT, Scheme TEXT, Plan TEXT, Opt TEXT,
+    TScheme TEXT, TPlan TEXT, TOpt TEXT, TrType TEXT, Amount REAL, Freq TEXT, CycleDay TEXT, StartDate TEXT,
+    EndDate TEXT, NoOfInst INTEGER, PayMode TEXT, ScheduleDate TEXT, InvDistFlag TEXT, ARN TEXT, EUIN TEXT,
+    Mode TEXT, Status TEXT, PaymentType TEXT, BankId TEXT, UpiOrderId TEXT, UMRN TEXT, BankRef TEXT, UTR TEXT,
+    EntBy TEXT, EntDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS trigger_stps (
+    TrgId INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, Acno TEXT, Scheme TEXT, Plan TEXT, Opt TEXT,
+    TScheme TEXT, TPlan TEXT, TOpt TEXT, IndexType TEXT, Levels TEXT, FromDate TEXT, ToDate TEXT, ARN TEXT, EntBy TEXT
+);
+CREATE TABLE IF NOT EXISTS exit_loads (Fund TEXT, Scheme TEXT, Plan TEXT, Days INTEGER, LoadPct REAL, Caption TEXT);
+CREATE TABLE IF NOT EXISTS guide_texts (Topic TEXT COLLATE NOCASE, Slno INTEGER, Line TEXT);
+-- SMS rows queued for the SMS gateway (KTrack_Mob_InsertSMSLog_V17) and confirmation links mailed.
+CREATE TABLE IF NOT EXISTS txn_sms (Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, Folio TEXT, TrNo TEXT, TrType TEXT, MobileNo TEXT, OtpNo TEXT, Msg TEXT);
+CREATE TABLE IF NOT EXISTS txn_link_log (Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, Ihno TEXT, InvDistFlag TEXT, Url TEXT, Email TEXT, EntBy TEXT, RefNo TEXT);
+-- A pending transaction with the columns its confirmation page and mails read.
+CREATE VIEW IF NOT EXISTS pending_txn_view AS
+SELECT p.Ihno AS IHNO, p.RefNo AS refno, p.Fund AS dd_fund, p.Acno AS acno, p.TrType AS trtype, p.Scheme, p.Plan AS Pln, p.Opt,
+       IFNULL(s.SchemeName, '') AS scheme_desc, p.TScheme AS tscheme, p.TPlan AS tpln, p.TOpt AS topt, IFNULL(t.SchemeName, '') AS tscheme_desc,
+       p.Amount, p.Freq, p.CycleDay, p.StartDate, p.EndDate, p.NoOfInst, p.PayMode, p.ScheduleDate, p.Status, p.Mode,
+       p.PaymentType, p.BankId, p.UpiOrderId, p.UMRN, p.BankRef, p.UTR, p.InvDistFlag, p.EntBy AS dd_entby, p.EntDate,
+       f.InvName AS invname, f.PAN, f.Email AS email, f.Mobile AS dd_mobileno, f.UserID,
+       IFNULL(p.ARN, '') AS arncode, IFNULL(p.EUIN, '') AS euincode, IFNULL(d.Name, '') AS agentname, IFNULL(d.Email, '') AS agentemail
+FROM pending_txns p
+JOIN folios f ON f.Fund = p.Fund AND f.Acno = p.Acno
+LEFT JOIN schemes s ON s.Fund = p.Fund AND s.Scheme = p.Scheme AND s.Plan = p.Plan AND s.Opt = p.Opt
+LEFT JOIN schemes t ON t.Fund = p.Fund AND t.Scheme = p.TScheme AND t.Plan = p.TPlan AND t.Opt = p.TOpt
+LEFT JOIN distributors d ON d.ARN = p.ARN;
+-- The same with the column names the payment confirmation (btnConfirmpayfn) reads.
+CREATE VIEW IF NOT EXISTS pending_txn_pay AS
+SELECT v.refno, v.trtype, v.Status, v.scheme_desc, v.invname, v.InvDistFlag AS i_InvDistFlag, v.dd_fund AS i_Fund,
+       v.Scheme AS i_Scheme, v.Pln AS i_Plan, v.Opt AS i_Option, v.acno AS i_Acno, v.Amount AS i_UntAmtValue,
+       v.arncode AS ARNCode, '' AS Subbroker, '' AS dd_macid, v.UserID AS USERID, v.IHNO AS ID, v.PAN AS PanNo,
+       v.invname AS i_Fname, v.euincode AS EuinCode, CASE WHEN v.euincode = '' THEN 'N' ELSE 'Y' END AS EuinValid,
+       'N' AS euindeclaration, '' AS SubbrokerArn, v.EntDate AS EntDt, IFNULL(v.PaymentType, '') AS Paymenttype,
+       IFNULL(v.BankId, '') AS BANKID, IFNULL(v.UMRN, '') AS UMRN, '' AS nom1, '' AS nom2, '' AS nom3, '' AS nomper1, '' AS nomper2,
+       '' AS nomper3, v.Freq AS sip_freq, v.StartDate AS sip_strtdate, v.EndDate AS sip_enddt, '' AS sip_amt
+FROM pending_txn_view v;

@@ -55,3 +55,20 @@ INSERT INTO distributors VALUES
 INSERT INTO bank_branches VALUES
  ('ICBK0000123', '600555002', 'Indus Coast Bank', 'Adyar', '21 LB Road, Adyar', 'Chennai', 'Tamil Nadu'),
  ('DRBK0000456', '560444003', 'Deccan Rural Bank', 'Basavanagudi', '9 Bull Temple Road', 'Bengaluru', 'Karnataka');
+
+-- J35–J42: transactions awaiting payment (PUR), a distributor's purchase to re-initiate, scheduled
+-- ones (SCH), purchases started without login (KOTM); exit loads and the redemption guide.
+INSERT INTO pending_txns (RefNo, Fund, Acno, Scheme, Plan, Opt, TScheme, TPlan, TOpt, TrType, Amount, Freq, CycleDay, StartDate, EndDate, NoOfInst, PayMode, ScheduleDate, InvDistFlag, ARN, EUIN, Mode, Status, EntBy) VALUES
+ ('PUR5001', '117', '1170001001', 'EQ', 'DR', 'GR', '', '', '', 'P', 10000, '', '', '', '', 0, 'NEFT', '', 'A', 'ARN-12345', 'E123456', 'Online', 'Awaiting payment', 'ARN-12345'),
+ ('PUR5002', '117', '1170001002', 'TS', 'RG', 'GR', '', '', '', 'P', 3000, '', '', '', '', 0, 'UPI', '', 'M', 'ARN-67890', 'E678901', 'Online', 'Link expired', 'ARN-67890'),
+ ('SCH6001', '117', '1170001001', 'EQ', 'DR', 'GR', '', '', '', 'ISIP', 2000, 'Monthly', '10', '2027-01-10', '2029-12-10', 36, 'OTM', '2027-01-10', 'I', '', '', 'Online', 'Scheduled', 'ravi.kumar'),
+ ('SCH6002', '117', '1170001001', 'LF', 'DR', 'GR', 'EQ', 'DR', 'GR', 'STP', 1000, 'Monthly', '15', '2027-01-15', '2027-12-15', 12, '', '2027-01-15', 'I', '', '', 'Online', 'Scheduled', 'ravi.kumar'),
+ ('KOTM7001', '117', '1170001001', 'EQ', 'DR', 'GR', '', '', '', 'P', 5000, '', '', '', '', 0, 'UPI', '', 'I', '', '', 'KOTM', 'Awaiting payment', 'ravi.kumar'),
+ ('KOTM7002', '120', '1200002002', 'BF', 'DR', 'GR', '', '', '', 'P', 2500, '', '', '', '', 0, 'UPI', '', 'I', '', '', 'KOTM', 'Awaiting payment', 'ravi.kumar');
+INSERT INTO exit_loads VALUES
+ ('117', 'EQ', 'DR', 365, 1.0, 'Exit load 1% if redeemed within 365 days of allotment'),
+ ('117', 'EQ', 'DR', 0, 0, 'Nil after 365 days of allotment'),
+ ('120', 'BF', 'DR', 180, 1.0, 'Exit load 1% if redeemed within 180 days of allotment');
+INSERT INTO guide_texts VALUES
+ ('REDEMPTION', 1, 'Redemption proceeds are paid to the bank account registered in the folio.'),
+ ('REDEMPTION', 2, 'Units held for less than the exit-load period are charged the exit load.');
