@@ -20,7 +20,7 @@ Imports System.Web.UI
 Imports System.Web.UI.Page
 Partial Public Class GetData
 
-    Dim obj1 As EncodingDecoding
+    Dim obj1 As New EncodingDecoding
     Dim dsSub As DataSet
     Dim params As ArrayList
     Dim CurDate As Date

@@ -33,9 +33,9 @@ SELECT * FROM pending_txn_view WHERE IHNO = (SELECT MAX(Ihno) FROM pending_txns)
 SELECT 1 AS Error_Code, CASE WHEN IFNULL(CAST(@i_amount AS REAL), 0) <= 0 THEN 'Enter the SWP amount' ELSE 'The folio holds no units of this scheme' END AS Error_Message;
 -- END IF
 -- IF EXISTS (SELECT 1 FROM holdings WHERE Fund = @i_fund AND Acno = @i_acno AND Scheme = @i_scheme AND Plan = @i_plan) AND IFNULL(CAST(@i_amount AS REAL), 0) > 0
-INSERT INTO pending_txns (Fund, Acno, Scheme, Plan, Opt, TrType, Amount, Freq, StartDate, EndDate, NoOfInst, PayMode, ScheduleDate, InvDistFlag, Mode, Status, EntBy)
+INSERT INTO pending_txns (Fund, Acno, Scheme, Plan, Opt, TrType, Amount, Freq, StartDate, EndDate, NoOfInst, PayMode, ScheduleDate, InvDistFlag, ARN, Mode, Status, EntBy)
 VALUES (@i_fund, @i_acno, @i_scheme, @i_plan, @i_option, 'SWP', CAST(@i_amount AS REAL), @i_freq, @i_stdt, @i_enddt, CAST(@i_noofwithdrawals AS INTEGER), @i_withdrawaltype,
-        IFNULL(@Schedule_Date, ''), @InvDistFlag, 'Online', CASE WHEN IFNULL(@Schedule_Date, '') = '' THEN 'Awaiting confirmation' ELSE 'Scheduled' END, @i_entby);
+        IFNULL(@Schedule_Date, ''), @InvDistFlag, (SELECT ARN FROM folios WHERE Fund = @i_fund AND Acno = @i_acno), 'Online', CASE WHEN IFNULL(@Schedule_Date, '') = '' THEN 'Awaiting confirmation' ELSE 'Scheduled' END, @i_entby);
 UPDATE pending_txns SET RefNo = 'SWP' || Ihno WHERE Ihno = (SELECT MAX(Ihno) FROM pending_txns);
 SELECT 0 AS Error_Code, 'SWP registered' AS Error_Message;
 SELECT * FROM pending_txn_view WHERE IHNO = (SELECT MAX(Ihno) FROM pending_txns);
@@ -46,9 +46,9 @@ SELECT * FROM pending_txn_view WHERE IHNO = (SELECT MAX(Ihno) FROM pending_txns)
 SELECT 1 AS Error_Code, CASE WHEN IFNULL(CAST(@i_amount AS REAL), 0) <= 0 THEN 'Enter the SWP amount' ELSE 'The folio holds no units of this scheme' END AS Error_Message;
 -- END IF
 -- IF EXISTS (SELECT 1 FROM holdings WHERE Fund = @i_fund AND Acno = @i_acno AND Scheme = @i_scheme AND Plan = @i_plan) AND IFNULL(CAST(@i_amount AS REAL), 0) > 0
-INSERT INTO pending_txns (Fund, Acno, Scheme, Plan, Opt, TrType, Amount, Freq, StartDate, EndDate, NoOfInst, PayMode, ScheduleDate, InvDistFlag, Mode, Status, EntBy)
+INSERT INTO pending_txns (Fund, Acno, Scheme, Plan, Opt, TrType, Amount, Freq, StartDate, EndDate, NoOfInst, PayMode, ScheduleDate, InvDistFlag, ARN, Mode, Status, EntBy)
 VALUES (@i_fund, @i_acno, @i_scheme, @i_plan, @i_option, 'SWP', CAST(@i_amount AS REAL), @i_freq, @i_stdt, @i_enddt, CAST(@i_noofwithdrawals AS INTEGER), @i_withdrawaltype,
-        IFNULL(@Schedule_Date, ''), @InvDistFlag, 'Online', CASE WHEN IFNULL(@Schedule_Date, '') = '' THEN 'Awaiting confirmation' ELSE 'Scheduled' END, @i_entby);
+        IFNULL(@Schedule_Date, ''), @InvDistFlag, (SELECT ARN FROM folios WHERE Fund = @i_fund AND Acno = @i_acno), 'Online', CASE WHEN IFNULL(@Schedule_Date, '') = '' THEN 'Awaiting confirmation' ELSE 'Scheduled' END, @i_entby);
 UPDATE pending_txns SET RefNo = 'SWP' || Ihno WHERE Ihno = (SELECT MAX(Ihno) FROM pending_txns);
 SELECT 0 AS Error_Code, 'SWP registered' AS Error_Message;
 SELECT * FROM pending_txn_view WHERE IHNO = (SELECT MAX(Ihno) FROM pending_txns);
