@@ -52,6 +52,7 @@ Partial Public Class GetData
                 ' The stored type replaces the trtype argument, so the caller's value only picks
                 ' the link when the lookup has no row.
                 trtype = ds.Tables(1).Rows(0)("trtype")
+                PAN = Convert.ToString(ds.Tables(1).Rows(0)("PAN"))
                 If trtype.ToUpper = "P" Then
 
                     qparam = (ConfigurationManager.AppSettings("ProceedUrl_taltevia") & "?Mob=") + encdec.Encode(trtype) + "&qparam=" + encdec.Encode(Convert.ToString(ds.Tables(1).Rows(0)("REFNO"))) + "&InvDistFlag=" + encdec.Encode("M")

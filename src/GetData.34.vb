@@ -370,11 +370,11 @@ Partial Public Class GetData
             End If
 
             Dim dates As String() = New String(4) {}
-            dates(0) = String.Format(Now.Date, "MM/dd/yyyy").Split("-")(1)
+            dates(0) = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(1)
             dates(1) = "-"
-            dates(2) = String.Format(Now.Date, "MM/dd/yyyy").Split("-")(0)
+            dates(2) = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(0)
             dates(3) = "-"
-            dates(4) = String.Format(Now.Date, "MM/dd/yyyy").Split("-")(2)
+            dates(4) = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(2)
             Appno = String.Concat(dates)
             initiateon1 = ""
             ' Swaps day and month of ist: "05/03/2024 02:07:09 PM" splits into three parts and

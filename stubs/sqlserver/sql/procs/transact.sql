@@ -341,3 +341,7 @@ SELECT 0 AS Error_Code, 'Saved' AS Error_Message;
 -- PROCEDURE KTRACK_Primarypancheck
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;
 SELECT UserID AS token FROM inv_users WHERE PAN = @pan;
+
+-- PROCEDURE ktrack_Notifications_Save
+INSERT INTO dist_notifications (Fund, NotifyDate, TrType, Header, Msg, UserId, Acno, RefNo, PAN, Url) VALUES (@fund, @date, @trtype, @msgheader, @msg, @uid, @acno, @ihno, @pan, @url);
+SELECT 0 AS Error_Code, 'Saved' AS Error_Message;
