@@ -174,7 +174,7 @@ SELECT 1 AS Error_Code, 'No scheduled transactions' AS Error_Message;
 
 -- PROCEDURE ktrack_Schedule_tran_modify
 -- IF NOT EXISTS (SELECT 1 FROM pending_txn_view WHERE IHNO = @ihno AND dd_fund = @fund AND UserID = @uid AND Status = 'Scheduled') OR IFNULL(CAST(@amount AS REAL), 0) < (SELECT MinSIPAmt FROM schemes s JOIN pending_txns p ON s.Fund = p.Fund AND s.Scheme = p.Scheme AND s.Plan = p.Plan AND s.Opt = p.Opt WHERE p.Ihno = @ihno)
-SELECT 1 AS Error_Code, IFNULL('The minimum amount is ' || (SELECT MinSIPAmt FROM schemes s JOIN pending_txn_view v ON s.Fund = v.dd_fund AND s.Scheme = v.Scheme AND s.Plan = v.Pln AND s.Opt = v.Opt
+SELECT 1 AS Error_Code, IFNULL('The minimum amount is ' || (SELECT CAST(MinSIPAmt AS INTEGER) FROM schemes s JOIN pending_txn_view v ON s.Fund = v.dd_fund AND s.Scheme = v.Scheme AND s.Plan = v.Pln AND s.Opt = v.Opt
        WHERE v.IHNO = @ihno AND v.dd_fund = @fund AND v.UserID = @uid AND v.Status = 'Scheduled'), 'No scheduled transaction with this number') AS Error_Message;
 -- END IF
 -- IF EXISTS (SELECT 1 FROM pending_txn_view WHERE IHNO = @ihno AND dd_fund = @fund AND UserID = @uid AND Status = 'Scheduled') AND IFNULL(CAST(@amount AS REAL), 0) >= (SELECT MinSIPAmt FROM schemes s JOIN pending_txns p ON s.Fund = p.Fund AND s.Scheme = p.Scheme AND s.Plan = p.Plan AND s.Opt = p.Opt WHERE p.Ihno = @ihno)
@@ -195,8 +195,8 @@ SELECT 1 AS Error_Code, 'Invalid scheme' AS Error_Message;
 WITH m AS (SELECT SchemeName, CASE WHEN @Sipflag = 'Y' THEN MinSIPAmt WHEN upper(@trtype) = 'ADD' THEN MinAddAmt ELSE MinAmt END AS MinAmount
              FROM schemes WHERE Fund = @Fund AND Scheme = @Scheme LIMIT 1)
 SELECT CASE WHEN IFNULL(CAST(@Amount AS REAL), 0) < MinAmount OR (@Sipflag = 'Y' AND IFNULL(@sipenddt, '') <= IFNULL(@sipstartdt, '')) THEN 1 ELSE 0 END AS Error_Code,
-       CASE WHEN IFNULL(CAST(@Amount AS REAL), 0) < MinAmount THEN 'The minimum amount is ' || MinAmount
-            WHEN @Sipflag = 'Y' AND IFNULL(@sipenddt, '') <= IFNULL(@sipstartdt, '') THEN 'The SIP end date must be after its start date' ELSE 'Valid transaction' END AS Error_Message
+       CASE WHEN IFNULL(CAST(@Amount AS REAL), 0) < MinAmount THEN 'The minimum amount is ' || CAST(MinAmount AS INTEGER)
+            WHEN @Sipflag = 'Y' AND IFNULL(@sipenddt, '') <= IFNULL(@sipstartdt, '') THEN 'The SIP end date must be after its start date' ELSE 'Valid transaction' END AS Error_Message, 'N' AS EncryptionFlag
   FROM m;
 SELECT @Scheme AS Scheme, SchemeName, CASE WHEN @Sipflag = 'Y' THEN MinSIPAmt WHEN upper(@trtype) = 'ADD' THEN MinAddAmt ELSE MinAmt END AS MinAmount, CAST(@Amount AS REAL) AS Amount
   FROM schemes WHERE Fund = @Fund AND Scheme = @Scheme LIMIT 1;
@@ -206,7 +206,7 @@ SELECT @Scheme AS Scheme, SchemeName, CASE WHEN @Sipflag = 'Y' THEN MinSIPAmt WH
 -- PROCEDURE ktrack_taltevia_EB_amt_validation
 WITH t AS (SELECT IFNULL(SUM(Amount), 0) AS Invested FROM transactions WHERE PAN = @pan AND Fund = '117' AND TrType IN ('Purchase', 'SIP') AND TrDate > date('now', '-1 year'))
 SELECT CASE WHEN Invested + IFNULL(CAST(@amt AS REAL), 0) > 50000 THEN 1 ELSE 0 END AS Error_Code,
-       CASE WHEN Invested + IFNULL(CAST(@amt AS REAL), 0) > 50000 THEN 'The amount exceeds the limit; at most ' || (50000 - Invested) || ' can be invested' ELSE 'Amount within the limit' END AS Error_Message FROM t;
+       CASE WHEN Invested + IFNULL(CAST(@amt AS REAL), 0) > 50000 THEN 'The amount exceeds the limit; at most ' || CAST(50000 - Invested AS INTEGER) || ' can be invested' ELSE 'Amount within the limit' END AS Error_Message FROM t;
 WITH t AS (SELECT IFNULL(SUM(Amount), 0) AS Invested FROM transactions WHERE PAN = @pan AND Fund = '117' AND TrType IN ('Purchase', 'SIP') AND TrDate > date('now', '-1 year'))
 SELECT @pan AS PAN, Invested, CAST(@amt AS REAL) AS Amount, 50000 AS Limit_Amount, 50000 - Invested AS Balance FROM t;
 
@@ -220,7 +220,7 @@ SELECT 1 AS Error_Code, 'Invalid scheme' AS Error_Message;
 WITH m AS (SELECT CASE WHEN upper(@trtype) LIKE '%SIP%' THEN MinSIPAmt ELSE MinAddAmt END AS MinAmount,
                   CASE lower(@frequency) WHEN 'monthly' THEN 6 WHEN 'quarterly' THEN 4 ELSE 12 END AS MinInstallments FROM schemes WHERE Fund = @fund AND Scheme = @scheme LIMIT 1)
 SELECT CASE WHEN CAST(@amt AS REAL) < MinAmount OR IFNULL(CAST(@inst AS INTEGER), 0) < MinInstallments THEN 1 ELSE 0 END AS Error_Code,
-       CASE WHEN CAST(@amt AS REAL) < MinAmount THEN 'The minimum amount is ' || MinAmount WHEN IFNULL(CAST(@inst AS INTEGER), 0) < MinInstallments THEN 'At least ' || MinInstallments || ' instalments are needed' ELSE 'Valid' END AS Error_Message FROM m;
+       CASE WHEN CAST(@amt AS REAL) < MinAmount THEN 'The minimum amount is ' || CAST(MinAmount AS INTEGER) WHEN IFNULL(CAST(@inst AS INTEGER), 0) < MinInstallments THEN 'At least ' || MinInstallments || ' instalments are needed' ELSE 'Valid' END AS Error_Message FROM m;
 SELECT @scheme AS Scheme, upper(@trtype) AS Trtype, @frequency AS Frequency, CASE WHEN upper(@trtype) LIKE '%SIP%' THEN MinSIPAmt ELSE MinAddAmt END AS MinAmount,
        CASE lower(@frequency) WHEN 'monthly' THEN 6 WHEN 'quarterly' THEN 4 ELSE 12 END AS MinInstallments FROM schemes WHERE Fund = @fund AND Scheme = @scheme LIMIT 1;
 -- END IF
@@ -236,7 +236,7 @@ SELECT 1 AS Error_Code, 'Invalid folio' AS Error_Message;
 
 -- PROCEDURE ktrack_red_guide_load
 SELECT CASE WHEN EXISTS (SELECT 1 FROM guide_texts WHERE Topic = @text) THEN 0 ELSE 1 END AS Error_Code,
-       CASE WHEN EXISTS (SELECT 1 FROM guide_texts WHERE Topic = @text) THEN 'Success' ELSE 'No guide for this topic' END AS Error_Message;
+       CASE WHEN EXISTS (SELECT 1 FROM guide_texts WHERE Topic = @text) THEN 'Success' ELSE 'No guide for this topic' END AS Error_Message, 'N' AS EncryptionFlag;
 SELECT Slno, Line FROM guide_texts WHERE Topic = @text ORDER BY Slno;
 
 -- J41: units are redeemed first in, those held at least the load period are free of the load;
