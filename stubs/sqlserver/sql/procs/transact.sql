@@ -273,7 +273,7 @@ SELECT CASE WHEN EXISTS (SELECT 1 FROM exit_loads WHERE Fund = @fund AND Scheme 
        CASE WHEN EXISTS (SELECT 1 FROM exit_loads WHERE Fund = @fund AND Scheme = @scheme AND Plan = @pln) THEN 'Success' ELSE 'No exit load details for this scheme' END AS Error_Message;
 SELECT Caption, Days, LoadPct FROM exit_loads WHERE Fund = @fund AND Scheme = @scheme AND Plan = @pln ORDER BY Days DESC;
 
--- J42: a PAN with its folio (KOTM) or with any folio in the fund (AOTM), and the folio's holdings.
+-- J42: a PAN with its folio (KOTM) or with any folio in the fund (AOTM, folio "0"), and the holdings.
 -- PROCEDURE ktrack_pancheckKotm_V17
 -- IF EXISTS (SELECT 1 FROM folios WHERE Fund = @fund AND Acno = @acno AND PAN = @pan)
 SELECT 0 AS Error_Code, 'PAN and folio verified' AS Error_Message;
@@ -285,13 +285,13 @@ SELECT 1 AS Error_Code, 'The PAN does not match the folio' AS Error_Message;
 -- END IF
 
 -- PROCEDURE ktrack_pancheckaotm_v17
--- IF EXISTS (SELECT 1 FROM folios WHERE Fund = @fund AND PAN = @pan AND (IFNULL(@acno, '') = '' OR Acno = @acno))
+-- IF EXISTS (SELECT 1 FROM folios WHERE Fund = @fund AND PAN = @pan AND (IFNULL(@acno, '0') = '0' OR Acno = @acno))
 SELECT 0 AS Error_Code, 'PAN verified' AS Error_Message;
 SELECT f.Acno, f.InvName, h.Scheme, h.Plan, h.Opt, s.SchemeName, h.Units, s.NAV FROM folios f JOIN holdings h ON h.Fund = f.Fund AND h.Acno = f.Acno
   JOIN schemes s ON s.Fund = h.Fund AND s.Scheme = h.Scheme AND s.Plan = h.Plan AND s.Opt = h.Opt
- WHERE f.Fund = @fund AND f.PAN = @pan AND (IFNULL(@acno, '') = '' OR f.Acno = @acno) ORDER BY f.Acno, h.Scheme;
+ WHERE f.Fund = @fund AND f.PAN = @pan AND (IFNULL(@acno, '0') = '0' OR f.Acno = @acno) ORDER BY f.Acno, h.Scheme;
 -- END IF
--- IF NOT EXISTS (SELECT 1 FROM folios WHERE Fund = @fund AND PAN = @pan AND (IFNULL(@acno, '') = '' OR Acno = @acno))
+-- IF NOT EXISTS (SELECT 1 FROM folios WHERE Fund = @fund AND PAN = @pan AND (IFNULL(@acno, '0') = '0' OR Acno = @acno))
 SELECT 1 AS Error_Code, 'No folio of this PAN in the fund' AS Error_Message;
 -- END IF
 
@@ -315,13 +315,13 @@ SELECT 1 AS Error_Code, 'No transactions for this mobile number' AS Error_Messag
 
 -- The UPI payment of a KOTM purchase is recorded as initiated; it stays unpaid.
 -- PROCEDURE KTrack_AddPurConfirm_KOTM_v17
+-- IF NOT EXISTS (SELECT 1 FROM pending_txns WHERE RefNo = @i_Appno AND Mode = 'KOTM' AND Status = 'Awaiting payment')
+SELECT 1 AS Error_Code, 'No KOTM purchase awaiting payment with this application number' AS Error_Message;
+-- END IF
 -- IF EXISTS (SELECT 1 FROM pending_txns WHERE RefNo = @i_Appno AND Mode = 'KOTM' AND Status = 'Awaiting payment')
 UPDATE pending_txns SET BankRef = @bank_refno, UpiOrderId = @upi_orderid, Status = 'Payment initiated' WHERE RefNo = @i_Appno;
 SELECT 0 AS Error_Code, 'Purchase confirmed; awaiting the payment' AS Error_Message;
 SELECT refno AS Appno, dd_fund AS Fund, acno, scheme_desc, Amount, Status, UpiOrderId, BankRef FROM pending_txn_view WHERE refno = @i_Appno;
--- END IF
--- IF NOT EXISTS (SELECT 1 FROM pending_txns WHERE RefNo = @i_Appno AND Mode = 'KOTM' AND Status = 'Awaiting payment')
-SELECT 1 AS Error_Code, 'No KOTM purchase awaiting payment with this application number' AS Error_Message;
 -- END IF
 
 -- Mails and SMS of these jobs: the investor's profile, the SMS queue, the link log, the PAN token.
