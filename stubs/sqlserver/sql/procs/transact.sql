@@ -202,12 +202,12 @@ SELECT @Scheme AS Scheme, SchemeName, CASE WHEN @Sipflag = 'Y' THEN MinSIPAmt WH
   FROM schemes WHERE Fund = @Fund AND Scheme = @Scheme LIMIT 1;
 -- END IF
 
--- Purchases of a PAN in fund 117 within the last year may not pass 50000 with the new amount.
+-- The purchases of a PAN in fund 117 may not pass 50000 with the new amount.
 -- PROCEDURE ktrack_taltevia_EB_amt_validation
-WITH t AS (SELECT IFNULL(SUM(Amount), 0) AS Invested FROM transactions WHERE PAN = @pan AND Fund = '117' AND TrType IN ('Purchase', 'SIP') AND TrDate > date('now', '-1 year'))
+WITH t AS (SELECT IFNULL(SUM(Amount), 0) AS Invested FROM transactions WHERE PAN = @pan AND Fund = '117' AND TrType IN ('Purchase', 'SIP'))
 SELECT CASE WHEN Invested + IFNULL(CAST(@amt AS REAL), 0) > 50000 THEN 1 ELSE 0 END AS Error_Code,
        CASE WHEN Invested + IFNULL(CAST(@amt AS REAL), 0) > 50000 THEN 'The amount exceeds the limit; at most ' || CAST(50000 - Invested AS INTEGER) || ' can be invested' ELSE 'Amount within the limit' END AS Error_Message FROM t;
-WITH t AS (SELECT IFNULL(SUM(Amount), 0) AS Invested FROM transactions WHERE PAN = @pan AND Fund = '117' AND TrType IN ('Purchase', 'SIP') AND TrDate > date('now', '-1 year'))
+WITH t AS (SELECT IFNULL(SUM(Amount), 0) AS Invested FROM transactions WHERE PAN = @pan AND Fund = '117' AND TrType IN ('Purchase', 'SIP'))
 SELECT @pan AS PAN, Invested, CAST(@amt AS REAL) AS Amount, 50000 AS Limit_Amount, 50000 - Invested AS Balance FROM t;
 
 -- Minimum amount and number of instalments: SIP by the scheme's SIP minimum, STP and SWP by its
