@@ -328,11 +328,11 @@ Partial Public Class GetData
                 invtokenno = ""
             End If
             Dim dateSplitArray(4) As String
-            dateSplitArray(0) = String.Format(Now.Date, "MM/dd/yyyy").Split("-")(1)
+            dateSplitArray(0) = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(1)
             dateSplitArray(1) = "-"
-            dateSplitArray(2) = String.Format(Now.Date, "MM/dd/yyyy").Split("-")(0)
+            dateSplitArray(2) = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(0)
             dateSplitArray(3) = "-"
-            dateSplitArray(4) = String.Format(Now.Date, "MM/dd/yyyy").Split("-")(2)
+            dateSplitArray(4) = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(2)
             appnoindex = String.Concat(dateSplitArray)
             Mdate = ""
             ' Splitting "dd/MM/yyyy hh:mm:ss tt" on "/" gives three parts. Day and month are

@@ -32,15 +32,23 @@ Public Class TransactTests
                                "Trtype", "SWP", "Entby", "ARN-12345", "Ihno", "", "Refno", "", "Batchno", "", "Remarks", "", "Errno", "", "InvDistFlag", "A"}
         Dim swpWeb = Ask("SWPDetailsSave_WEB", swp.Concat({"Scheduleddt", "2027-01-10", "CustomFund", ""}).ToArray())
         Assert.Equal("Scheduled", Cell(swpWeb, "Table1", "Status"))
+        ' Meena's tax saver into the equity fund, by her distributor through the Taltevia channel (M).
+        Dim meena As String() = Stp("1500")
+        meena(3) = "1170001002" : meena(5) = "TS" : meena(7) = "RG" : meena(13) = "ARN-67890" : meena(17) = "E678901" : meena(67) = "M"
+        Dim stpWeb = Ask("SaveSTPconfirmationWeb", meena.Take(68).Concat({"Scheduleddt", "", "CustomFund", "117"}).ToArray())
+        Assert.Equal("Awaiting confirmation", Cell(stpWeb, "DtData", "Status"))
         Dim mails As String() = MailReceived().Skip(before).ToArray()
-        Assert.Equal(4, mails.Length)
-        Assert.All(mails, Sub(m) Assert.Contains("To: desk@sunrise-invest.example", m))
+        Assert.Equal(6, mails.Length)
+        Assert.All(mails.Take(4), Sub(m) Assert.Contains("To: desk@sunrise-invest.example", m))
         Assert.Contains("_1170001001_" & refno, mails(0))
         Assert.Contains("_1170001001_" & Cell(swpWeb, "Table1", "refno"), mails(3))
+        Assert.Contains("To: meena.iyer@example.com", mails(4))
+        Assert.Contains("To: care@kaveriwealth.example", mails(5))
+        Assert.Contains("Taltevia_PrepareMailPurchaseDistributor_117_1170001002_" & Cell(stpWeb, "DtData", "refno"), mails(5))
 
         Dim swpApp = Ask("SWPDetailsSave", swp)
         Assert.Equal("SWP registered", Cell(swpApp, "Table", "Error_Message"))
-        Assert.Equal(before + 4, MailReceived().Length)
+        Assert.Equal(before + 6, MailReceived().Length)
         Dim noAmount = Ask("SaveSTP", Stp(""))
         Assert.Equal("Enter the STP amount", Cell(noAmount, "Dtinformation", "Error_Message"))
     End Sub
