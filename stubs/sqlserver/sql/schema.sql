@@ -92,7 +92,11 @@ CREATE TABLE IF NOT EXISTS exit_loads (Fund TEXT, Scheme TEXT, Plan TEXT, Days I
 CREATE TABLE IF NOT EXISTS guide_texts (Topic TEXT COLLATE NOCASE, Slno INTEGER, Line TEXT);
 -- SMS rows queued for the SMS gateway (KTrack_Mob_InsertSMSLog_V17), confirmation links mailed and
 -- the distributor's notifications.
-CREATE TABLE IF NOT EXISTS txn_sms (Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, Folio TEXT, TrNo TEXT, TrType TEXT, MobileNo TEXT, OtpNo TEXT, Msg TEXT);
+CREATE TABLE IF NOT EXISTS sms_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT,
+    Fund TEXT, Folio TEXT, TrNo TEXT, TrType TEXT, IHNo TEXT, MobileNo TEXT, OtpNo TEXT, Msg TEXT, CustomFund TEXT,
+    LogDate TEXT DEFAULT (datetime('now'))
+);
 CREATE TABLE IF NOT EXISTS txn_link_log (Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, Ihno TEXT, InvDistFlag TEXT, Url TEXT, Email TEXT, EntBy TEXT, RefNo TEXT);
 CREATE TABLE IF NOT EXISTS dist_notifications (Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, NotifyDate TEXT, TrType TEXT, Header TEXT, Msg TEXT, UserId TEXT, Acno TEXT, RefNo TEXT, PAN TEXT, Url TEXT);
 -- A pending transaction with the columns its confirmation page and mails read.

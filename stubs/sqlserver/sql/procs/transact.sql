@@ -1,6 +1,6 @@
 -- J35–J42: STP/SWP registration, trigger STP, confirmation and payment record, re-initiation,
 -- scheduled transactions, pre-checks, exit load, transact without login (tables pending_txns,
--- trigger_stps, exit_loads, guide_texts, txn_sms, txn_link_log and the views over pending_txns).
+-- trigger_stps, exit_loads, guide_texts, sms_log, txn_link_log, dist_notifications, views over pending_txns).
 
 -- PROCEDURE KTRACK_STPDataInsertNew
 -- IF NOT EXISTS (SELECT 1 FROM holdings WHERE Fund = @i_fund AND Acno = @i_acno AND Scheme = @i_scheme AND Plan = @i_plan) OR IFNULL(CAST(@i_amount AS REAL), 0) <= 0 OR NOT EXISTS (SELECT 1 FROM schemes WHERE Fund = @i_fund AND Scheme = @i_toscheme AND Plan = @i_toplan AND Opt = @i_tooption)
@@ -326,13 +326,25 @@ SELECT refno AS Appno, dd_fund AS Fund, acno, scheme_desc, Amount, Status, UpiOr
 
 -- Mails and SMS of these jobs: the investor's profile, the SMS queue, the link log, the PAN token.
 -- PROCEDURE KTrack_GetProfile_V17
-SELECT 0 AS Error_Code, 'Success' AS Error_Message;
-SELECT InvName AS cm_name, Email AS cm_email, Mobile AS cm_mobile, PAN AS cm_pan FROM folios
- WHERE (Fund = @Fund AND Acno = @Acno) OR PAN = @PAN LIMIT 1;
+-- IF EXISTS (SELECT 1 FROM folios WHERE Fund = @Fund AND (IFNULL(@Acno, '0') = '0' OR Acno = @Acno) AND (IFNULL(@PAN, '') = '' OR PAN = @PAN))
+SELECT 0 AS Error_Code, 'Success' AS Error_Message, 'N' AS EncryptionFlag;
+SELECT f.*, f.InvName AS cm_name, f.Email AS cm_email, f.Mobile AS cm_mobile FROM folios f
+ WHERE f.Fund = @Fund AND (IFNULL(@Acno, '0') = '0' OR f.Acno = @Acno) AND (IFNULL(@PAN, '') = '' OR f.PAN = @PAN) ORDER BY f.Acno;
+-- END IF
+-- IF NOT EXISTS (SELECT 1 FROM folios WHERE Fund = @Fund AND (IFNULL(@Acno, '0') = '0' OR Acno = @Acno) AND (IFNULL(@PAN, '') = '' OR PAN = @PAN))
+SELECT 1 AS Error_Code, 'No folio found' AS Error_Message, 'N' AS EncryptionFlag;
+-- END IF
 
 -- PROCEDURE KTrack_Mob_InsertSMSLog_V17
-INSERT INTO txn_sms (Fund, Folio, TrNo, TrType, MobileNo, OtpNo, Msg) VALUES (@i_Fund, @i_Folio, @i_TrNo, @i_TrType, @i_MobileNo, @i_OtpNo, @i_Msg);
-SELECT 0 AS Error_Code, 'SMS queued' AS Error_Message;
+-- IF IFNULL(@i_MobileNo, '') = '' OR (IFNULL(@i_Folio, '') NOT IN ('', '0') AND EXISTS (SELECT 1 FROM funds WHERE Fund = @i_Fund) AND NOT EXISTS (SELECT 1 FROM folios WHERE Fund = @i_Fund AND Acno = @i_Folio))
+SELECT 1 AS Error_Code, 'Mobile number is empty or the folio is unknown' AS Error_Message, 'N' AS EncryptionFlag;
+-- END IF
+-- IF IFNULL(@i_MobileNo, '') <> '' AND (IFNULL(@i_Folio, '') IN ('', '0') OR NOT EXISTS (SELECT 1 FROM funds WHERE Fund = @i_Fund) OR EXISTS (SELECT 1 FROM folios WHERE Fund = @i_Fund AND Acno = @i_Folio))
+INSERT INTO sms_log (Fund, Folio, TrNo, TrType, IHNo, MobileNo, OtpNo, Msg, CustomFund)
+VALUES (@i_Fund, @i_Folio, @i_TrNo, @i_TrType, @i_IHNo, @i_MobileNo, @i_OtpNo, @i_Msg, @i_customfund);
+SELECT 0 AS Error_Code, 'OTP has been sent to your mobile number' AS Error_Message, 'Y' AS EncryptionFlag;
+SELECT Slno AS SmsRefNo, MobileNo FROM sms_log WHERE Slno = last_insert_rowid();
+-- END IF
 
 -- PROCEDURE ktrack_DIT_txncnfmlink_log_save
 INSERT INTO txn_link_log (Fund, Ihno, InvDistFlag, Url, Email, EntBy, RefNo) VALUES (@kdtl_fund, @kdtl_ihno, @kdtl_invdistflg, @kdtl_cnfm_url, @kdtl_email, @kdtl_entby, @kdtl_refno);
