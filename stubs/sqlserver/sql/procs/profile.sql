@@ -67,14 +67,14 @@ SELECT 1 AS Error_Code, 'Invalid folio number' AS Error_Message, 'N' AS Encrypti
 -- END IF
 
 -- PROCEDURE KTrack_GetProfile_V17
--- IF EXISTS (SELECT 1 FROM folios WHERE Fund = @Fund AND (@Acno = '0' OR Acno = @Acno) AND (IFNULL(@PAN, '') = '' OR PAN = @PAN))
+-- IF EXISTS (SELECT 1 FROM folios WHERE Fund = @Fund AND (IFNULL(@Acno, '0') = '0' OR Acno = @Acno) AND (IFNULL(@PAN, '') = '' OR PAN = @PAN))
 SELECT 0 AS Error_Code, 'Success' AS Error_Message, 'N' AS EncryptionFlag;
 SELECT 'Success' AS Error_Message, f.*, f.InvName AS cm_name, f.Email AS cm_email, f.Mobile AS cm_mobile, f.PAN AS cm_pangir,
        p.Gender, (SELECT COUNT(*) FROM inv_nominees n WHERE n.PAN = f.PAN) AS NomineeCount
   FROM folios f LEFT JOIN inv_profiles p ON p.PAN = f.PAN
- WHERE f.Fund = @Fund AND (@Acno = '0' OR f.Acno = @Acno) AND (IFNULL(@PAN, '') = '' OR f.PAN = @PAN) ORDER BY f.Acno;
+ WHERE f.Fund = @Fund AND (IFNULL(@Acno, '0') = '0' OR f.Acno = @Acno) AND (IFNULL(@PAN, '') = '' OR f.PAN = @PAN) ORDER BY f.Acno;
 -- END IF
--- IF NOT EXISTS (SELECT 1 FROM folios WHERE Fund = @Fund AND (@Acno = '0' OR Acno = @Acno) AND (IFNULL(@PAN, '') = '' OR PAN = @PAN))
+-- IF NOT EXISTS (SELECT 1 FROM folios WHERE Fund = @Fund AND (IFNULL(@Acno, '0') = '0' OR Acno = @Acno) AND (IFNULL(@PAN, '') = '' OR PAN = @PAN))
 SELECT 1 AS Error_Code, 'No Profile Data' AS Error_Message, 'N' AS EncryptionFlag;
 SELECT 'No Profile Data' AS Error_Message;
 -- END IF
