@@ -322,7 +322,7 @@ Partial Public Class GetData
         Try
             ' The connection setting key is fixed and does not depend on any argument.
             Dim prdconstr As String = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "YOUR_TPP_KEY"))
+            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "KBCONSTR"))
             Dim adapter As New SqlClient.SqlDataAdapter("KTrack_Translationdata", cnt)
             adapter.SelectCommand.CommandType = Data.CommandType.StoredProcedure
             adapter.SelectCommand.Parameters.Add("@type", SqlDbType.VarChar, 10).Value = Type

@@ -194,7 +194,7 @@ Public Class TdsSession
             r.U16()                                                              ' option flags
             Dim ps As New List(Of Param)
             While r.Pos < m.Length AndAlso m(r.Pos) < &H80
-                Dim p As New Param With {.Name = r.Str(r.U8())}
+                Dim p As New Param With {.Name = r.Str(r.U8()).TrimEnd()}   ' SQL Server ignores trailing blanks in a name ("@Folio ")
                 p.Output = (r.U8() And 1) <> 0
                 p.Value = ReadValue(r)
                 If Not p.Name.StartsWith("@") AndAlso p.Name <> "" Then p.Name = "@" & p.Name

@@ -74,3 +74,32 @@ CREATE TABLE IF NOT EXISTS nav_history (Fund TEXT, Scheme TEXT, Plan TEXT, Opt T
 CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
+
+-- Notifications, SIP reminders, complaints, branches, WhatsApp opt-ins, free-text SMS,
+-- UI translations, voice search (J61–J68). A notification's Recipient is an investor's UserID or
+-- a distributor's PAN.
+CREATE TABLE IF NOT EXISTS notifications (
+    SlNo INTEGER PRIMARY KEY AUTOINCREMENT,
+    Recipient TEXT COLLATE NOCASE, Fund TEXT, Ihno TEXT, Title TEXT, Message TEXT, NotifDate TEXT, ReadFlag TEXT
+);
+CREATE TABLE IF NOT EXISTS sip_reminders (
+    SipId TEXT PRIMARY KEY, DateNotification TEXT, NotificationFlag TEXT, OneDayFlag TEXT, TwoDaysFlag TEXT,
+    Timestamp TEXT, UserId TEXT, OS TEXT
+);
+CREATE TABLE IF NOT EXISTS complaints (
+    RefNo INTEGER PRIMARY KEY AUTOINCREMENT,
+    Fund TEXT, Acno TEXT, AppNo TEXT, ChqNo TEXT, InvName TEXT, Email TEXT, Mobile TEXT, PAN TEXT, QueryType TEXT,
+    Subject TEXT, TrDate TEXT, Comments TEXT, Agent TEXT, ReqBy TEXT, EntDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS branches (
+    BranchCode TEXT PRIMARY KEY, BranchName TEXT, Address TEXT, City TEXT COLLATE NOCASE, State TEXT, Pincode TEXT,
+    Phone TEXT, Latitude REAL, Longitude REAL
+);
+CREATE TABLE IF NOT EXISTS whatsapp_optins (
+    Mobile TEXT PRIMARY KEY, Opt TEXT, NetcoreOpt TEXT, EntBy TEXT, CustomFund TEXT, Reason TEXT
+);
+CREATE TABLE IF NOT EXISTS sms_messages (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, MobileNo TEXT, Msg TEXT, EntDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS translations (Type TEXT COLLATE NOCASE, Lang TEXT COLLATE NOCASE, TextKey TEXT, Text TEXT);
+CREATE TABLE IF NOT EXISTS voice_keywords (Keyword TEXT, InvDistFlag TEXT COLLATE NOCASE, Action TEXT, Screen TEXT);

@@ -55,3 +55,24 @@ INSERT INTO distributors VALUES
 INSERT INTO bank_branches VALUES
  ('ICBK0000123', '600555002', 'Indus Coast Bank', 'Adyar', '21 LB Road, Adyar', 'Chennai', 'Tamil Nadu'),
  ('DRBK0000456', '560444003', 'Deccan Rural Bank', 'Basavanagudi', '9 Bull Temple Road', 'Bengaluru', 'Karnataka');
+
+-- Notifications, SIP reminders, complaints, branches, WhatsApp, SMS, translations, voice search
+-- (J61–J68). Ihno points at the transaction a notification is about.
+INSERT INTO notifications (Recipient, Fund, Ihno, Title, Message, NotifDate, ReadFlag) VALUES
+ ('ravi.kumar', '117', '2', 'SIP processed', 'Your SIP of Rs 4500 in Taltevia Equity Fund is processed', '2026-11-05', 'N'),
+ ('ravi.kumar', '120', '4', 'Purchase processed', 'Your purchase of Rs 9800 in Ornavel Balanced Advantage Fund is processed', '2026-04-20', 'Y'),
+ ('meena.iyer', '117', '5', 'Purchase processed', 'Your purchase of Rs 10000 in Taltevia Tax Saver Fund is processed', '2026-03-28', 'N'),
+ ('AAAFS1111Q', '117', '1', 'Client purchase', 'Ravi Kumar invested Rs 5000 in Taltevia Equity Fund', '2026-06-15', 'N'),
+ ('AAAFS1111Q', '117', '2', 'Client SIP', 'SIP instalment of Rs 4500 from Ravi Kumar processed', '2026-11-05', 'N'),
+ ('AAAFK2222R', '117', '5', 'Client purchase', 'Meena Iyer invested Rs 10000 in Taltevia Tax Saver Fund', '2026-03-28', 'N');
+INSERT INTO sip_reminders VALUES ('1', '05', 'Y', 'Y', 'N', '09:00', 'ravi.kumar', 'ANDROID');
+INSERT INTO branches VALUES
+ ('CHN01', 'Chennai Adyar', '14 LB Road, Adyar', 'Chennai', 'Tamil Nadu', '600020', '044-40000001', 13.0067, 80.2570),
+ ('CHN02', 'Chennai T Nagar', '52 Usman Road, T Nagar', 'Chennai', 'Tamil Nadu', '600017', '044-40000002', 13.0418, 80.2341),
+ ('BLR01', 'Bengaluru MG Road', '3 MG Road', 'Bengaluru', 'Karnataka', '560001', '080-40000003', 12.9756, 77.6050);
+INSERT INTO translations VALUES
+ ('LOGIN', 'hi', 'lblUserId', 'उपयोगकर्ता आईडी'), ('LOGIN', 'hi', 'btnLogin', 'लॉग इन करें'),
+ ('LOGIN', 'ta', 'lblUserId', 'பயனர் ஐடி'), ('LOGIN', 'ta', 'btnLogin', 'உள்நுழைக');
+INSERT INTO voice_keywords VALUES
+ ('sip', 'I', 'SIP', 'SipDetails'), ('portfolio', 'I', 'PORTFOLIO', 'Portfolio'), ('statement', 'I', 'ACST', 'AccountStatement'),
+ ('client', 'D', 'CLIENTS', 'ClientList'), ('aum', 'D', 'AUM', 'AumSummary');
