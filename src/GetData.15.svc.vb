@@ -438,7 +438,7 @@ Partial Public Class GetData
         Return Result
     End Function
     ''' <summary>
-    ''' No return type is declared and nothing is returned, so the caller always gets Nothing.
+    ''' No return type is declared; once the mail is sent it returns a status table (Error_Code 0).
     ''' Configuration and send failures are not caught and reach the caller.
     ''' </summary>
     Public Function TestMailForCurrency(reqno As String, toMail As String, amount As String)
@@ -479,6 +479,7 @@ Partial Public Class GetData
             mailMessage.Body = body.ToString()
             SmtpConnection.Send(mailMessage)
         End Using
+        Return GetErrorcode(0, "Success")
 
 
     End Function

@@ -396,7 +396,7 @@ Partial Public Class GetData
             Dim ds As New DataSet
             Dim sqlcmd As New SqlClient.SqlCommand
             Dim prdconstr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "YOUR_TPP_KEY"))
+            Dim cnt As New SqlClient.SqlConnection(TamperProofStringDecode(prdconstr, "KBCONSTR"))
             Dim adapter As New SqlClient.SqlDataAdapter("Ktrack_TransactionLinkLog", cnt)
             adapter.SelectCommand.CommandType = Data.CommandType.StoredProcedure
             ' refno is converted to Int when the command runs, so a non-numeric value fails.

@@ -78,7 +78,7 @@ Partial Public Class GetData
             Dim reportViewer As New Microsoft.Reporting.WebForms.ReportViewer
             reportViewer.ProcessingMode = ProcessingMode.Remote
             reportViewer.ServerReport.ReportServerCredentials = New MyReportServerCredentials
-            reportViewer.ServerReport.ReportServerUrl = New Uri("http://10.41.27.36:83/ReportServer")
+            reportViewer.ServerReport.ReportServerUrl = New Uri(ConfigurationManager.AppSettings("ReportServerUrl"))
             ' An empty fund stays empty. Otherwise it is trimmed and upper-cased before the
             ' comparison below, so " 152 " still selects the Axis report.
             If fund <> "" Then
@@ -182,12 +182,12 @@ Partial Public Class GetData
             Dim reportViewer As New Microsoft.Reporting.WebForms.ReportViewer
             reportViewer.ProcessingMode = ProcessingMode.Remote
             reportViewer.ServerReport.ReportServerCredentials = New MyReportServerCredentials
-            reportViewer.ServerReport.ReportServerUrl = New Uri("http://10.41.27.36:83/ReportServer")
+            reportViewer.ServerReport.ReportServerUrl = New Uri(ConfigurationManager.AppSettings("ReportServerUrl"))
 
             Dim reportViewer1 As New Microsoft.Reporting.WebForms.ReportViewer
             reportViewer1.ProcessingMode = ProcessingMode.Remote
             reportViewer1.ServerReport.ReportServerCredentials = New MyReportServerCredentials
-            reportViewer1.ServerReport.ReportServerUrl = New Uri("http://10.41.27.36:83/ReportServer")
+            reportViewer1.ServerReport.ReportServerUrl = New Uri(ConfigurationManager.AppSettings("ReportServerUrl"))
 
             If fund <> "" Then
                 fund = fund.Trim.ToUpper()

@@ -283,7 +283,7 @@ Partial Public Class GetData
             Dim cn As SqlClient.SqlConnection
             Dim sqlcmd As New SqlClient.SqlCommand
             Dim connstr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim decryptedcon As String = TamperProofStringDecode(connstr, "<CONNECTION_STRING_KEY>")
+            Dim decryptedcon As String = TamperProofStringDecode(connstr, "KBCONSTR")
             cn = New SqlClient.SqlConnection(decryptedcon)
 
             adp = New SqlClient.SqlDataAdapter("Ktrack_Password_UpdNew", cn)
@@ -330,7 +330,7 @@ Partial Public Class GetData
             Dim cn As SqlClient.SqlConnection
             Dim sqlcmd As New SqlClient.SqlCommand
             Dim connstr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim decryptedcon As String = TamperProofStringDecode(connstr, "<CONNECTION_STRING_KEY>")
+            Dim decryptedcon As String = TamperProofStringDecode(connstr, "KBCONSTR")
             cn = New SqlClient.SqlConnection(decryptedcon)
 
             adp = New SqlClient.SqlDataAdapter("Ktrack_LoginValidate", cn)
@@ -373,7 +373,7 @@ Partial Public Class GetData
             Dim cn As SqlClient.SqlConnection
             Dim sqlcmd As New SqlClient.SqlCommand
             Dim connstr As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim decryptedcon As String = TamperProofStringDecode(connstr, "<CONNECTION_STRING_KEY>")
+            Dim decryptedcon As String = TamperProofStringDecode(connstr, "KBCONSTR")
             cn = New SqlClient.SqlConnection(decryptedcon)
 
             adp = New SqlClient.SqlDataAdapter("Ktrack_IsPasswordmatch", cn)
@@ -449,7 +449,7 @@ Partial Public Class GetData
             ' The trimmed fund code is itself the AppSettings key, so each fund needs its own
             ' connection string entry. An unknown fund ends in error code 100.
             Dim connstr As String = System.Configuration.ConfigurationManager.AppSettings(Trim(fund)).ToString
-            Dim decryptedcon As String = TamperProofStringDecode(connstr, "<CONNECTION_STRING_KEY>")
+            Dim decryptedcon As String = TamperProofStringDecode(connstr, "KBCONSTR")
             cn = New SqlClient.SqlConnection(decryptedcon)
 
             ' No parameters are sent, so the procedure's result depends only on which fund

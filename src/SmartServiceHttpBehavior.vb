@@ -10,7 +10,9 @@ Imports System.ServiceModel.Dispatcher
 ''' Base64 binds Nothing, as a missing key does (a fault raised while binding would end Mono's
 ''' host process). Registered in web.config as the endpoint behaviour "smartServiceHttp".
 ''' Mono's host fills no RemoteEndpointMessageProperty (the caller's address that the request logs
-''' read); where it is missing, it is made from the X-Real-IP header that nginx sets.
+''' read); where it is missing, it is made from the X-Real-IP header that nginx sets. Nor does it
+''' give the operations the HttpContext that aspNetCompatibilityEnabled gives on IIS (ImageSave_test
+''' reads the query string from it): one is made from the request for the length of the call.
 ''' </summary>
 Public Class SmartServiceHttpBehavior
     Inherits WebHttpBehavior
@@ -32,10 +34,15 @@ Public Class SmartServiceHttpBehavior
                 Dim http As HttpRequestMessageProperty = request.Properties(HttpRequestMessageProperty.Name)
                 request.Properties.Add(RemoteEndpointMessageProperty.Name, New RemoteEndpointMessageProperty(If(http.Headers("X-Real-IP"), ""), 0))
             End If
+            If System.Web.HttpContext.Current Is Nothing AndAlso request.Headers.To IsNot Nothing Then
+                System.Web.HttpContext.Current = New System.Web.HttpContext(New System.Web.HttpRequest("", request.Headers.To.GetLeftPart(UriPartial.Path), request.Headers.To.Query.TrimStart("?"c)), New System.Web.HttpResponse(IO.TextWriter.Null))
+                Return True
+            End If
             Return Nothing
         End Function
 
         Public Sub BeforeSendReply(ByRef reply As Message, ByVal correlationState As Object) Implements IDispatchMessageInspector.BeforeSendReply
+            If correlationState IsNot Nothing Then System.Web.HttpContext.Current = Nothing
         End Sub
     End Class
 
@@ -49,7 +56,7 @@ Public Class SmartServiceHttpBehavior
         Public Overrides Function ConvertStringToValue(ByVal parameter As String, ByVal parameterType As Type) As Object
             If parameterType Is GetType(Byte()) Then
                 Try
-                    Return Convert.FromBase64String(parameter)
+                    Return Convert.FromBase64String(parameter.PadRight(((parameter.Length + 3) \ 4) * 4, "="c))   ' Mono's WCF cuts a query value at its first "="
                 Catch ex As Exception
                     Return Nothing
                 End Try

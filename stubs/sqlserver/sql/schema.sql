@@ -103,3 +103,19 @@ CREATE TABLE IF NOT EXISTS sms_messages (
 );
 CREATE TABLE IF NOT EXISTS translations (Type TEXT COLLATE NOCASE, Lang TEXT COLLATE NOCASE, TextKey TEXT, Text TEXT);
 CREATE TABLE IF NOT EXISTS voice_keywords (Keyword TEXT, InvDistFlag TEXT COLLATE NOCASE, Action TEXT, Screen TEXT);
+
+-- KTrack Go branch desk (J78–J80) and the test operations (J82). Passwd holds the password as
+-- EncryptString_Ktrackgo turns it (each character + 127).
+CREATE TABLE IF NOT EXISTS ktrackgo_users (
+    UserID TEXT PRIMARY KEY COLLATE NOCASE, Fund TEXT, Branch TEXT, UserType TEXT, Passwd TEXT, TPin TEXT, UserName TEXT,
+    SessionId TEXT, LastIP TEXT
+);
+CREATE TABLE IF NOT EXISTS dtr_objections (
+    Ihno TEXT, Fund TEXT, Branch TEXT, TrDate TEXT, Acno TEXT, InvName TEXT, Amount REAL, Objection TEXT, InvStatus TEXT
+);
+CREATE TABLE IF NOT EXISTS ktrackgo_ncts (NctNo TEXT PRIMARY KEY, Fund TEXT, Acno TEXT, NctType TEXT, RecdDate TEXT, Status TEXT);
+CREATE TABLE IF NOT EXISTS transaction_link_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Appno TEXT, Fund TEXT, UserId TEXT, URL TEXT, TrType TEXT, Description TEXT,
+    LinkStatus TEXT, Email TEXT, ErrorDesc TEXT, LogDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS test_employees (id TEXT PRIMARY KEY, name TEXT, sal TEXT, doj TEXT);

@@ -76,3 +76,17 @@ INSERT INTO translations VALUES
 INSERT INTO voice_keywords VALUES
  ('sip', 'I', 'SIP', 'SipDetails'), ('portfolio', 'I', 'PORTFOLIO', 'Portfolio'), ('statement', 'I', 'ACST', 'AccountStatement'),
  ('client', 'D', 'CLIENTS', 'ClientList'), ('aum', 'D', 'AUM', 'AumSummary');
+
+-- KTrack Go (J78–J80): two branch desk users (passwords Desk@117 and Blr#2026, TPINs 4417 and 5521),
+-- DTR objections and pending NCTs of fund 117.
+INSERT INTO ktrackgo_users (UserID, Fund, Branch, UserType, Passwd, TPin, UserName) VALUES
+ ('chn01.desk', '117', 'CHN01', 'BR', 'Ãäòê¿°°¶', '4417', 'Chennai Adyar desk'),
+ ('blr01.desk', '117', 'BLR01', 'BR', 'Áëñ¢±¯±µ', '5521', 'Bengaluru desk');
+INSERT INTO dtr_objections VALUES
+ ('1', '117', 'CHN01', '2026-06-15', '1170001001', 'Ravi Kumar', 5000, 'Signature mismatch', 'P'),
+ ('2', '117', 'CHN01', '2026-11-05', '1170001001', 'Ravi Kumar', 4500, 'Cheque not signed', 'R'),
+ ('5', '117', 'BLR01', '2026-03-28', '1170001002', 'Meena Iyer', 10000, 'PAN proof missing', 'P');
+INSERT INTO ktrackgo_ncts VALUES
+ ('NCT1001', '117', '1170001001', 'Change of address', '2026-12-01', 'Pending'),
+ ('NCT1002', '117', '1170001002', 'Change of bank mandate', '2026-12-03', 'Pending'),
+ ('NCT1003', '117', '1170001001', 'Nominee update', '2026-10-20', 'Completed');
