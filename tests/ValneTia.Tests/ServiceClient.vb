@@ -52,4 +52,18 @@ Public Module ServiceClient
         End Using
         Return table
     End Function
+
+    ''' <summary>A call whose values go as they are (operations that read some values undecoded); the
+    ''' answer's JSON value (a string, True/False or Nothing).</summary>
+    Public Function CallServiceAsIs(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As Object
+        Dim query As New List(Of String)
+        For i As Integer = 0 To namesAndValues.Length - 2 Step 2
+            query.Add(namesAndValues(i) & "=" & Uri.EscapeDataString(namesAndValues(i + 1)))
+        Next
+        Using client As New WebClient()
+            client.Encoding = Text.Encoding.UTF8
+            Dim body As String = client.DownloadString(BaseUrl & operation & "?" & String.Join("&", query))
+            Return If(body = "null", Nothing, New JavaScriptSerializer().DeserializeObject(body))   ' Mono's serializer refuses a bare null
+        End Using
+    End Function
 End Module

@@ -1,0 +1,99 @@
+Imports System.Web.Script.Serialization
+Imports Xunit
+
+''' <summary>J78–J82: the KTrack Go branch desk, the tamper-proof string operations and the test operations.</summary>
+Public Class KtrackGoTests
+
+    Private Shared ReadOnly Codec As New EncodingDecoding
+
+    Private Shared Function Ask(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As Dictionary(Of String, Object)
+        Return CallService(operation, Admin().Concat(namesAndValues).ToArray())
+    End Function
+
+    ''' <summary>The admin and device keys encoded, then the operation's own values as they are.</summary>
+    Private Shared Function AskAsIs(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As Object
+        Dim keys As String() = Admin().Select(Function(v, i) If(i Mod 2 = 0, v, CStr(Codec.Encode(v)))).ToArray()
+        Return CallServiceAsIs(operation, keys.Concat(namesAndValues).ToArray())
+    End Function
+
+    Private Shared Function Tables(ByVal answer As Object) As Dictionary(Of String, Object)
+        Return New JavaScriptSerializer().Deserialize(Of Dictionary(Of String, Object))(CStr(answer))
+    End Function
+
+    <Fact>
+    Public Sub J78_DeskUserLogsInChecksAndChangesThePassword()
+        Dim web = Tables(AskAsIs("ValidateLogin_Ktrackgo", "Fund", "117", "usertype", "BR", "tpin", "", "sessionid", "s1", "Ipadd", "10.0.0.5", "Userid", "blr01.desk", "password", Codec.EncryptString_Ktrackgo("Blr#2026")))
+        Assert.Equal("Bengaluru desk", Cell(web, "DtData", "UserName"))
+        Assert.Equal("0", Cell(Tables(AskAsIs("IsPasswordmatch_Ktrackgo", "fund", "117", "branch", "BLR01", "password", Codec.EncryptString_Ktrackgo("Blr#2026"), "errno", "0")), "Dtinformation", "Error_Code"))
+
+        Dim change = Ask("PasswordUpdate_Ktrackgo", "Fund", "117", "LoginRef", "blr01.desk", "Oldpassword", "Blr#2026", "Newpassword", "Blr#2027", "FromIP", "10.0.0.6", "Errno", "0")
+        Assert.Equal("0", Cell(change, "Dtinformation", "Error_Code"))
+        Dim mobile As String() = {"Fund", "117", "UserId", "blr01.desk", "Password", "Blr#2027", "TPin", "5521", "SessoinId", "s2", "IpAddress", "10.0.0.6", "ErrNo", "0"}
+        Assert.Equal("0", Cell(Ask("Login_mobile_Ktrackgo", mobile), "Dtinformation", "Error_Code"))
+        Assert.Equal("1", Cell(Ask("PasswordUpdate_Ktrackgo", "Fund", "117", "LoginRef", "blr01.desk", "Oldpassword", "Blr#2026", "Newpassword", "x", "FromIP", "", "Errno", "0"), "Dtinformation", "Error_Code"))
+        Ask("PasswordUpdate_Ktrackgo", "Fund", "117", "LoginRef", "blr01.desk", "Oldpassword", "Blr#2027", "Newpassword", "Blr#2026", "FromIP", "10.0.0.6", "Errno", "0")
+        mobile(5) = "Blr#2026" : mobile(7) = "0000"
+        Assert.Equal("1", Cell(Ask("Login_mobile_Ktrackgo", mobile), "Dtinformation", "Error_Code"))
+    End Sub
+
+    <Fact>
+    Public Sub J78_AFailedAdminCheckAnswers130WhateverTheReason()
+        Dim noAdmin = Tables(CallServiceAsIs("ValidateLogin_Ktrackgo", "Adminusername", "", "Adminpassword", "", "IMEI", "", "OS", "", "APKVer", "", "Fund", "117", "Userid", "blr01.desk", "password", "x"))
+        Assert.Equal("130", Cell(noAdmin, "Dtinformation", "Error_Code"))
+    End Sub
+
+    <Fact>
+    Public Sub J79_FolioLookUpsWithinAFund()
+        Assert.Equal("1170001001", Cell(Ask("PANFolio_Ktrackgo", "Fund", "117", "Branch", "CHN01", "Pan", "ABCPK1234F"), "DtData", "Acno"))
+        Assert.Equal("1", Cell(Ask("ValidAcnoCheck_Ktrackgo", "Fund", "117", "Acno", "1179999999"), "Dtinformation", "Error_Code"))
+        Assert.Equal("9876500002", Cell(Ask("Getmobilenobyfolio_Ktrackgo", "Fund", "117", "Acno", "1170001002"), "DtData", "Mobile"))
+        Assert.Equal(2, Ask("GetSchemes_Ktrackgo", "Fund", "117", "Acno", "1170001001", "Pan", "ABCPK1234F")("DtData").Count)
+        Dim cost = Ask("ComputeCost_Acl_Ktrackgo", "Fund", "117", "Acno", "1170001001", "DateVal", "2026-07-01")
+        Assert.Equal(1, cost("DtData").Count)
+        Assert.Equal("5000", Cell(cost, "DtData", "CostOfAcquisition"))
+    End Sub
+
+    <Fact>
+    Public Sub J80_BranchObjectionsDashboardsAndPendingNcts()
+        Dim objections = Ask("Objection_Ktrackgo", "Fund", "117", "Trdate", "2026-01-01", "Todate", "2026-12-31", "Branch", "CHN01", "InvStatus", "", "BtnFlag", "V")
+        Assert.Equal(2, objections("DtData").Count)
+        Assert.Equal("Cheque not signed", Cell(Ask("Objection_Ktrackgo", "Fund", "117", "Trdate", "2026-01-01", "Todate", "2026-12-31", "Branch", "CHN01", "InvStatus", "R", "BtnFlag", "E"), "DtData", "Objection"))
+        Dim monthly = Ask("Dashboard_Krackgo", "Frequency", "m", "UserId", "chn01.desk")
+        Assert.Equal("2026-11", Cell(monthly, "DtData", "Period"))
+        Assert.Equal("1", Cell(Ask("Dashboard_Krackgo", "Frequency", "Q", "UserId", "chn01.desk"), "Dtinformation", "Error_Code"))
+        Assert.Equal("ARN-12345", Cell(Ask("Dashboard_Krackgo_New", "fund", "117", "trdate", "2026-10-01", "branch", "CHN01", "requid", "chn01.desk", "reqsource", "W", "Frequency", "M"), "DtData", "ARN"))
+        Assert.Equal("NCT1001", Cell(Ask("GetNCTKtrackgo", "fund", "117", "requid", "chn01.desk", "reqsource", "W"), "DtData", "NctNo"))
+        ' The report server stand-in refuses to render, so the deposit slip ends in the data layer's error.
+        Assert.Equal("100", Cell(Ask("DepositSlip_Ktrackgo", "Fund", "117", "Trdate", "14/12/2026", "Branch", "CHN01", "RefNo", "R1"), "Dtinformation", "Error_Code"))
+    End Sub
+
+    <Fact>
+    Public Sub J81_ATamperProofStringDecodesOnlyWithItsKey()
+        Dim sealed As String = CStr(AskAsIs("Ktrack_TamperProofStringEncode", "value", Codec.Encode("folio 1170001001"), "key", Codec.Encode("desk-key")))
+        Assert.Equal("folio 1170001001", AskAsIs("Ktrack_TamperProofStringDecode", "value", Codec.Encode(sealed), "key", Codec.Encode("desk-key")))
+        Assert.Equal("115", Cell(Tables(AskAsIs("Ktrack_TamperProofStringDecode", "value", Codec.Encode(sealed), "key", Codec.Encode("other-key"))), "Dtinformation", "Error_Code"))
+        Assert.Equal("Ravi@2026", CallServiceAsIs("DecryptString", "input", "ÎýêõÜ®¬®ª"))
+    End Sub
+
+    <Fact>
+    Public Sub J82_TestOperationsSaveEchoMailAndUpload()
+        Dim saved = Tables(CallServiceAsIs("TestSave", "Adminusername", Codec.Encode(AdminUser), "Adminpassword", Codec.Encode(AdminPassword), "id", "T82", "name", "Asha", "sal", "50000", "doj", "2026-01-02"))
+        Assert.Equal("Asha", StandInRows("SELECT name FROM test_employees WHERE id = '" & Cell(saved, "DtData", "id") & "'").Rows(0)(0))
+        Assert.Equal("Welcome Asha ID :  7", CallServiceAsIs("TestAPI", "EID", "7", "ENAME", "Asha"))
+        Assert.Equal("str=abc", CallServiceAsIs("ImageSave_test", "str", "abc"))
+        Assert.Equal("4 data : YUdr", CallServiceAsIs("Captureimage", "base64img", "aGk"))
+        Assert.Null(CallServiceAsIs("testredirect"))
+
+        Dim before As Integer = MailReceived().Length
+        Assert.Equal("SUCCESS1", CallServiceAsIs("testmail", "email", "meena.iyer@example.com", "content", "probe-82", "credential", "89"))
+        Assert.Equal("0", Cell(Ask("TestMailForCurrency", "ToEmail", "ravi.kumar@example.com", "Amount", "1500"), "Dtinformation", "Error_Code"))
+        Dim mails As String() = MailReceived().Skip(before).ToArray()
+        Assert.Contains("probe-82|Port =25|Username =mailer89", mails(0))
+        Assert.Contains("&#8377.1500", mails(1))
+
+        Assert.Equal(True, CallServiceAsIs("UploadToTempFolder", "pFileBytes", Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("upload J82")), "pFileName", "t82.txt"))
+        Dim uploaded As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "src", "Uploadedfile", "t82.txt")
+        Assert.Equal("upload J82", IO.File.ReadAllText(uploaded))
+    End Sub
+
+End Class
