@@ -32,7 +32,7 @@ Public Class Whatsapp
                 End If
             ElseIf path = "consent" Then
                 Dim number = Field(body, "phone_number")
-                answer = "{""status"":""success"",""data"":{""phone_number"":""" & number & """,""wa_optin"":""" & (OptIns.ContainsKey(number) AndAlso OptIns(number)).ToString().ToLower() & """}}"
+                answer = "{""status"":""success"",""data"":{""wa_optin"":""" & (OptIns.ContainsKey(number) AndAlso OptIns(number)).ToString().ToLower() & """}}"
             ElseIf path = "message" Then
                 Dim template = Field(body, "name")
                 If template = "" Then
