@@ -70,13 +70,20 @@ Public Module ServiceClient
     ''' encoded or as they are.</summary>
     Public Function CallPlain(ByVal operation As String, ByVal encode As Boolean, ByVal ParamArray namesAndValues() As String) As String
         Dim codec As New EncodingDecoding
+        Return CStr(CallServiceAsIs(operation, namesAndValues.Select(Function(v, i) If(encode AndAlso i Mod 2 = 1, CStr(codec.Encode(v)), v)).ToArray()))
+    End Function
+
+    ''' <summary>A call whose values go as they are (operations that read some values undecoded); the
+    ''' answer's JSON value (a string, True/False or Nothing).</summary>
+    Public Function CallServiceAsIs(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As Object
         Dim query As New List(Of String)
         For i As Integer = 0 To namesAndValues.Length - 2 Step 2
-            query.Add(namesAndValues(i) & "=" & Uri.EscapeDataString(If(encode, CStr(codec.Encode(namesAndValues(i + 1))), namesAndValues(i + 1))))
+            query.Add(namesAndValues(i) & "=" & Uri.EscapeDataString(namesAndValues(i + 1)))
         Next
         Using client As New WebClient()
             client.Encoding = Text.Encoding.UTF8
-            Return New JavaScriptSerializer().Deserialize(Of String)(client.DownloadString(BaseUrl & operation & "?" & String.Join("&", query)))
+            Dim body As String = client.DownloadString(BaseUrl & operation & "?" & String.Join("&", query))
+            Return If(body = "null", Nothing, New JavaScriptSerializer().DeserializeObject(body))   ' Mono's serializer refuses a bare null
         End Using
     End Function
 End Module

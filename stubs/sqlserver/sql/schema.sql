@@ -255,3 +255,45 @@ SELECT v.refno, v.trtype, v.Status, v.scheme_desc, v.invname, v.InvDistFlag AS i
        IFNULL(v.BankId, '') AS BANKID, IFNULL(v.UMRN, '') AS UMRN, '' AS nom1, '' AS nom2, '' AS nom3, '' AS nomper1, '' AS nomper2,
        '' AS nomper3, v.Freq AS sip_freq, v.StartDate AS sip_strtdate, v.EndDate AS sip_enddt, '' AS sip_amt
 FROM pending_txn_view v;
+
+
+-- Notifications, SIP reminders, complaints, branches, WhatsApp opt-ins, free-text SMS,
+-- UI translations, voice search (J61–J68). A notification's Recipient is an investor's UserID or
+-- a distributor's PAN.
+CREATE TABLE IF NOT EXISTS notifications (
+    SlNo INTEGER PRIMARY KEY AUTOINCREMENT,
+    Recipient TEXT COLLATE NOCASE, Fund TEXT, Ihno TEXT, Title TEXT, Message TEXT, NotifDate TEXT, ReadFlag TEXT
+);
+CREATE TABLE IF NOT EXISTS sip_reminders (
+    SipId TEXT PRIMARY KEY, DateNotification TEXT, NotificationFlag TEXT, OneDayFlag TEXT, TwoDaysFlag TEXT,
+    Timestamp TEXT, UserId TEXT, OS TEXT
+);
+CREATE TABLE IF NOT EXISTS complaints (
+    RefNo INTEGER PRIMARY KEY AUTOINCREMENT,
+    Fund TEXT, Acno TEXT, AppNo TEXT, ChqNo TEXT, InvName TEXT, Email TEXT, Mobile TEXT, PAN TEXT, QueryType TEXT,
+    Subject TEXT, TrDate TEXT, Comments TEXT, Agent TEXT, ReqBy TEXT, EntDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS branches (
+    BranchCode TEXT PRIMARY KEY, BranchName TEXT, Address TEXT, City TEXT COLLATE NOCASE, State TEXT, Pincode TEXT,
+    Phone TEXT, Latitude REAL, Longitude REAL
+);
+CREATE TABLE IF NOT EXISTS whatsapp_optins (
+    Mobile TEXT PRIMARY KEY, Opt TEXT, NetcoreOpt TEXT, EntBy TEXT, CustomFund TEXT, Reason TEXT
+);
+CREATE TABLE IF NOT EXISTS sms_messages (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, MobileNo TEXT, Msg TEXT, EntDate TEXT DEFAULT (datetime('now'))
+);
+CREATE TABLE IF NOT EXISTS translations (Type TEXT COLLATE NOCASE, Lang TEXT COLLATE NOCASE, TextKey TEXT, Text TEXT);
+CREATE TABLE IF NOT EXISTS voice_keywords (Keyword TEXT, InvDistFlag TEXT COLLATE NOCASE, Action TEXT, Screen TEXT);
+
+-- KTrack Go branch desk (J78–J80) and the test operations (J82). Passwd holds the password as
+-- EncryptString_Ktrackgo turns it (each character + 127).
+CREATE TABLE IF NOT EXISTS ktrackgo_users (
+    UserID TEXT PRIMARY KEY COLLATE NOCASE, Fund TEXT, Branch TEXT, UserType TEXT, Passwd TEXT, TPin TEXT, UserName TEXT,
+    SessionId TEXT, LastIP TEXT
+);
+CREATE TABLE IF NOT EXISTS dtr_objections (
+    Ihno TEXT, Fund TEXT, Branch TEXT, TrDate TEXT, Acno TEXT, InvName TEXT, Amount REAL, Objection TEXT, InvStatus TEXT
+);
+CREATE TABLE IF NOT EXISTS ktrackgo_ncts (NctNo TEXT PRIMARY KEY, Fund TEXT, Acno TEXT, NctType TEXT, RecdDate TEXT, Status TEXT);
+CREATE TABLE IF NOT EXISTS test_employees (id TEXT PRIMARY KEY, name TEXT, sal TEXT, doj TEXT);

@@ -141,3 +141,37 @@ INSERT INTO exit_loads VALUES
 INSERT INTO guide_texts VALUES
  ('REDEMPTION', 1, 'Redemption proceeds are paid to the bank account registered in the folio.'),
  ('REDEMPTION', 2, 'Units held for less than the exit-load period are charged the exit load.');
+-- Notifications, SIP reminders, complaints, branches, WhatsApp, SMS, translations, voice search
+-- (J61–J68). Ihno points at the transaction a notification is about.
+INSERT INTO notifications (Recipient, Fund, Ihno, Title, Message, NotifDate, ReadFlag) VALUES
+ ('ravi.kumar', '117', '2', 'SIP processed', 'Your SIP of Rs 4500 in Taltevia Equity Fund is processed', '2026-11-05', 'N'),
+ ('ravi.kumar', '120', '4', 'Purchase processed', 'Your purchase of Rs 9800 in Ornavel Balanced Advantage Fund is processed', '2026-04-20', 'Y'),
+ ('meena.iyer', '117', '5', 'Purchase processed', 'Your purchase of Rs 10000 in Taltevia Tax Saver Fund is processed', '2026-03-28', 'N'),
+ ('AAAFS1111Q', '117', '1', 'Client purchase', 'Ravi Kumar invested Rs 5000 in Taltevia Equity Fund', '2026-06-15', 'N'),
+ ('AAAFS1111Q', '117', '2', 'Client SIP', 'SIP instalment of Rs 4500 from Ravi Kumar processed', '2026-11-05', 'N'),
+ ('AAAFK2222R', '117', '5', 'Client purchase', 'Meena Iyer invested Rs 10000 in Taltevia Tax Saver Fund', '2026-03-28', 'N');
+INSERT INTO sip_reminders VALUES ('1', '05', 'Y', 'Y', 'N', '09:00', 'ravi.kumar', 'ANDROID');
+INSERT INTO branches VALUES
+ ('CHN01', 'Chennai Adyar', '14 LB Road, Adyar', 'Chennai', 'Tamil Nadu', '600020', '044-40000001', 13.0067, 80.2570),
+ ('CHN02', 'Chennai T Nagar', '52 Usman Road, T Nagar', 'Chennai', 'Tamil Nadu', '600017', '044-40000002', 13.0418, 80.2341),
+ ('BLR01', 'Bengaluru MG Road', '3 MG Road', 'Bengaluru', 'Karnataka', '560001', '080-40000003', 12.9756, 77.6050);
+INSERT INTO translations VALUES
+ ('LOGIN', 'hi', 'lblUserId', 'उपयोगकर्ता आईडी'), ('LOGIN', 'hi', 'btnLogin', 'लॉग इन करें'),
+ ('LOGIN', 'ta', 'lblUserId', 'பயனர் ஐடி'), ('LOGIN', 'ta', 'btnLogin', 'உள்நுழைக');
+INSERT INTO voice_keywords VALUES
+ ('sip', 'I', 'SIP', 'SipDetails'), ('portfolio', 'I', 'PORTFOLIO', 'Portfolio'), ('statement', 'I', 'ACST', 'AccountStatement'),
+ ('client', 'D', 'CLIENTS', 'ClientList'), ('aum', 'D', 'AUM', 'AumSummary');
+
+-- KTrack Go (J78–J80): two branch desk users (passwords Desk@117 and Blr#2026, TPINs 4417 and 5521),
+-- DTR objections and pending NCTs of fund 117.
+INSERT INTO ktrackgo_users (UserID, Fund, Branch, UserType, Passwd, TPin, UserName) VALUES
+ ('chn01.desk', '117', 'CHN01', 'BR', 'Ãäòê¿°°¶', '4417', 'Chennai Adyar desk'),
+ ('blr01.desk', '117', 'BLR01', 'BR', 'Áëñ¢±¯±µ', '5521', 'Bengaluru desk');
+INSERT INTO dtr_objections VALUES
+ ('1', '117', 'CHN01', '2026-06-15', '1170001001', 'Ravi Kumar', 5000, 'Signature mismatch', 'P'),
+ ('2', '117', 'CHN01', '2026-11-05', '1170001001', 'Ravi Kumar', 4500, 'Cheque not signed', 'R'),
+ ('5', '117', 'BLR01', '2026-03-28', '1170001002', 'Meena Iyer', 10000, 'PAN proof missing', 'P');
+INSERT INTO ktrackgo_ncts VALUES
+ ('NCT1001', '117', '1170001001', 'Change of address', '2026-12-01', 'Pending'),
+ ('NCT1002', '117', '1170001002', 'Change of bank mandate', '2026-12-03', 'Pending'),
+ ('NCT1003', '117', '1170001001', 'Nominee update', '2026-10-20', 'Completed');
