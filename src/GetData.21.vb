@@ -78,7 +78,7 @@ Partial Public Class GetData
             Dim reportViewer As New Microsoft.Reporting.WebForms.ReportViewer
             reportViewer.ProcessingMode = ProcessingMode.Remote
             reportViewer.ServerReport.ReportServerCredentials = New MyReportServerCredentials
-            reportViewer.ServerReport.ReportServerUrl = New Uri("http://10.41.27.36:83/ReportServer")
+            reportViewer.ServerReport.ReportServerUrl = New Uri(ConfigurationManager.AppSettings("ReportServerUrl"))
             ' An empty fund stays empty. Otherwise it is trimmed and upper-cased before the
             ' comparison below, so " 152 " still selects the Axis report.
             If fund <> "" Then
@@ -182,12 +182,12 @@ Partial Public Class GetData
             Dim reportViewer As New Microsoft.Reporting.WebForms.ReportViewer
             reportViewer.ProcessingMode = ProcessingMode.Remote
             reportViewer.ServerReport.ReportServerCredentials = New MyReportServerCredentials
-            reportViewer.ServerReport.ReportServerUrl = New Uri("http://10.41.27.36:83/ReportServer")
+            reportViewer.ServerReport.ReportServerUrl = New Uri(ConfigurationManager.AppSettings("ReportServerUrl"))
 
             Dim reportViewer1 As New Microsoft.Reporting.WebForms.ReportViewer
             reportViewer1.ProcessingMode = ProcessingMode.Remote
             reportViewer1.ServerReport.ReportServerCredentials = New MyReportServerCredentials
-            reportViewer1.ServerReport.ReportServerUrl = New Uri("http://10.41.27.36:83/ReportServer")
+            reportViewer1.ServerReport.ReportServerUrl = New Uri(ConfigurationManager.AppSettings("ReportServerUrl"))
 
             If fund <> "" Then
                 fund = fund.Trim.ToUpper()
@@ -404,7 +404,7 @@ Partial Public Class GetData
             Dim FBFConString As String = ConfigurationManager.AppSettings("KBOLT").ToString
             ' The connection string is stored encoded in the KBOLT app setting and decoded before
             ' use. Fill opens and closes the connection itself.
-            Dim con As New SqlClient.SqlConnection(Encode.TamperProofStringDecode(FBFConString, "$KBCONSTR"))
+            Dim con As New SqlClient.SqlConnection(Encode.TamperProofStringDecode(FBFConString, "KBCONSTR"))
             Dim da As New SqlClient.SqlDataAdapter("Ktrack_Txndata_schedule_v17", con)
 
             da.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -453,7 +453,7 @@ Partial Public Class GetData
 
             ' A fund code with no matching app setting throws here and ends in the error result.
             Dim FBFConString As String = ConfigurationManager.AppSettings(Trim(Fund)).ToString
-            Dim con As New SqlClient.SqlConnection(Encode.TamperProofStringDecode(FBFConString, "$KBCONSTR"))
+            Dim con As New SqlClient.SqlConnection(Encode.TamperProofStringDecode(FBFConString, "KBCONSTR"))
             Dim da As New SqlClient.SqlDataAdapter("Ktrack_SIPCancellationReportingdet_Revised", con)
 
             da.SelectCommand.CommandType = CommandType.StoredProcedure

@@ -58,4 +58,32 @@ Public Module ServiceClient
         Return Text.RegularExpressions.Regex.Replace(message, "(?<=Content-Transfer-Encoding: base64\r?\n(?:[^\r\n]+\r?\n)*\r?\n)[A-Za-z0-9+/=\r\n]+",
             Function(m) Text.Encoding.UTF8.GetString(Convert.FromBase64String(m.Value)))
     End Function
+
+    ''' <summary>The DataSet an older operation answers (plain values, no admin keys).</summary>
+    Public Function CallDataSet(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As DataSet
+        Dim ds As New DataSet
+        ds.ReadXml(New IO.StringReader(CallPlain(operation, False, namesAndValues)))
+        Return ds
+    End Function
+
+    ''' <summary>Calls an operation that answers a plain string (or a DataSet as XML), with its values
+    ''' encoded or as they are.</summary>
+    Public Function CallPlain(ByVal operation As String, ByVal encode As Boolean, ByVal ParamArray namesAndValues() As String) As String
+        Dim codec As New EncodingDecoding
+        Return CStr(CallServiceAsIs(operation, namesAndValues.Select(Function(v, i) If(encode AndAlso i Mod 2 = 1, CStr(codec.Encode(v)), v)).ToArray()))
+    End Function
+
+    ''' <summary>A call whose values go as they are (operations that read some values undecoded); the
+    ''' answer's JSON value (a string, True/False or Nothing).</summary>
+    Public Function CallServiceAsIs(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As Object
+        Dim query As New List(Of String)
+        For i As Integer = 0 To namesAndValues.Length - 2 Step 2
+            query.Add(namesAndValues(i) & "=" & Uri.EscapeDataString(namesAndValues(i + 1)))
+        Next
+        Using client As New WebClient()
+            client.Encoding = Text.Encoding.UTF8
+            Dim body As String = client.DownloadString(BaseUrl & operation & "?" & String.Join("&", query))
+            Return If(body = "null", Nothing, New JavaScriptSerializer().DeserializeObject(body))   ' Mono's serializer refuses a bare null
+        End Using
+    End Function
 End Module

@@ -66,3 +66,119 @@ INSERT INTO nfo_schemes VALUES ('117', 'MC', 'Taltevia Midcap Opportunities Fund
 INSERT INTO countries VALUES ('IN', 'India'), ('AE', 'United Arab Emirates'), ('SG', 'Singapore'), ('US', 'United States');
 INSERT INTO cities VALUES ('Chennai', 'Tamil Nadu', 'IN'), ('Coimbatore', 'Tamil Nadu', 'IN'), ('Bengaluru', 'Karnataka', 'IN'), ('Mysuru', 'Karnataka', 'IN'), ('Mumbai', 'Maharashtra', 'IN'), ('Pune', 'Maharashtra', 'IN');
 INSERT INTO iti_links (slno, ARN, growth, payout, reinvest) VALUES (1, 'ARN-12345', '9101', '9102', '9103'), (2, 'ARN-67890', '9201', '9202', '9203');
+-- Investor profile (J43-J50). Ravi: gender, an extra bank account, two nominees, a FATCA
+-- declaration, and two minors, Aarav with his own folio 1170001003; Meena: gender only.
+INSERT INTO folios VALUES
+ ('117', '1170001003', 'AKMPK9012M', 'Aarav Kumar', NULL, NULL, NULL, '2015-06-01', 'Minor', 'Single',
+  '12 Lake View Road', 'Chennai', 'Tamil Nadu', '600041', 'Indus Coast Bank', '501100220033', 'SB', 'ICBK0000123', '600555002', 'Adyar', '');
+INSERT INTO inv_profiles (PAN, Gender, PlaceOfBirth, Country, Occupation) VALUES
+ ('ABCPK1234F', 'M', 'Madurai', 'India', 'Service'), ('ABCPI5678K', 'F', 'Mysuru', 'India', 'Professional');
+INSERT INTO inv_banks (PAN, IFSC, MICR, BankName, BankAcno, BranchName, AcType, BankAddress) VALUES
+ ('ABCPK1234F', 'DRBK0000456', '560444003', 'Deccan Rural Bank', '33007788990', 'Basavanagudi', 'SB', '9 Bull Temple Road, Bengaluru');
+INSERT INTO inv_nominees (PAN, NomName, NomRelation, NomDOB, NomAddress1, NomCity, NomState, NomCountry, NomPin) VALUES
+ ('ABCPK1234F', 'Lakshmi Kumar', 'Spouse', '1986-09-20', '12 Lake View Road', 'Chennai', 'Tamil Nadu', 'India', '600041'),
+ ('ABCPK1234F', 'Sarojini Kumar', 'Mother', '1958-01-14', '3 North Car Street', 'Madurai', 'Tamil Nadu', 'India', '625001');
+INSERT INTO inv_fatca (PAN, PlaceOfBirth, CountryOfBirth, Nationality, GrossIncome, Occupation, PEP, SourceOfWealth, TaxResident) VALUES
+ ('ABCPK1234F', 'Madurai', 'India', 'Indian', '10-25 Lacs', 'Service', 'N', 'Salary', 'N');
+INSERT INTO inv_minors (PAN, MinorName, DOB, FolioCreationDate, Gender, Fund, Acno) VALUES
+ ('ABCPK1234F', 'Aarav Kumar', '01/06/2015', '10/02/2024', 'M', '117', '1170001003'),
+ ('ABCPK1234F', 'Diya Kumar', '18/11/2019', '', 'F', NULL, NULL);
+-- Folio links, dividends and NAV alerts (J11-J17): Ravi's request 5001 (OTP 731904) links the folios
+-- of his PAN; dividends paid on three folios; Meena is subscribed to NAV mails.
+INSERT INTO folio_link_requests VALUES (5001, 'ravi.kumar', 'ABCPK1234F', '731904');
+INSERT INTO dividends VALUES
+ ('117', '1170001001', 'EQ', 'DR', 'GR', '2026-11-20', 1.50, 190.5450, 285.82, 'Payout'),
+ ('120', '1200002002', 'BF', 'DR', 'GR', '2026-09-25', 0.80, 322.0000, 257.60, 'Reinvest'),
+ ('117', '1170001002', 'TS', 'RG', 'GR', '2026-06-19', 2.00, 113.4800, 226.96, 'Payout');
+INSERT INTO nav_subscriptions VALUES ('meena.iyer@example.com', '2026-11-02 09:15:00');
+-- KYC, bank checks and penny drop (J51-J55).
+INSERT INTO kra_status VALUES
+ ('07', 'KYC REGISTERED', 'KYC registered with the KRA', 'N'),
+ ('02', 'KYC VALIDATED', 'KYC validated by the KRA', 'N'),
+ ('05', 'NOT REGISTERED', 'PAN is not registered with any KRA: complete the eKYC', 'Y');
+INSERT INTO kyc_fund_codes VALUES ('117', 'TAL117', '2703', 'CVL'), ('117', 'TAL117E', '2704', 'NDML'), ('120', 'ORN120', '2703', 'CVL');
+INSERT INTO penny_drop_dest VALUES ('117', 'KTRACK', 'pdtaltevia', 'Pd#2026');
+INSERT INTO pan_bank_accounts VALUES
+ ('ABCPK1234F', '117', '501100220033', 'SB', 'ICBK0000123', 'Y'), ('ABCPK1234F', '117', '33004400111', 'SB', 'DRBK0000456', 'N'),
+ ('ABCPK1234F', '120', '501100220033', 'SB', 'ICBK0000123', 'Y'), ('ABCPI5678K', '117', '33004455667', 'SB', 'DRBK0000456', 'Y');
+-- Issue 7 (passwords, registration, OTPs): two accounts the tests change. Passwords Arjun@2026 and
+-- Kiran@2026 (converted as above); Kiran's is for custom fund 117's portal.
+INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) VALUES ('arjun.nair', 'ÝîöéòÜ®¬®ª', 'Arjun Nair', 'ABCPN2468L', 'arjun.nair@example.com', '9876500003', '');
+INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) VALUES ('kiran.rao', '×õîýòÜ®¬®ª', 'Kiran Rao', 'ABCPR1357M', 'kiran.rao@example.com', '9876500004', '117');
+-- An investor with a folio and no online account yet (registration).
+INSERT INTO folios VALUES
+ ('120', '1200002003', 'ABCPM9753N', 'Suresh Menon', 'suresh.menon@example.com', '9876500005', '', '1979-11-02', 'Individual', 'Single',
+  '7 Canal Road', 'Kochi', 'Kerala', '682011', 'Indus Coast Bank', '501100990077', 'SB', 'ICBK0000123', '600555002', 'Adyar', '');
+-- Verification references waiting for their link to be followed.
+INSERT INTO contact_verification (Refno, Fund, Mobile, Email, Verified) VALUES
+ ('VR1001', '117', '9876500001', 'ravi.kumar@example.com', 'N'), ('VR1002', '117', '9876500002', 'meena.iyer@example.com', 'N');
+-- Custom fund 176, whose OTPs check the PAN first.
+INSERT INTO custom_funds (CustomFund, FundDesc) VALUES ('176', 'Elvonex Mutual Fund');
+-- The terms an investor accepts, and an earlier app rating.
+INSERT INTO terms VALUES (1, 'Transactions are processed at the applicable NAV of the day of receipt.'), (2, 'You keep your user ID, password and OTPs to yourself.');
+INSERT INTO app_ratings (UserID, Rating, Comment, RatedOn) VALUES ('ravi.kumar', '4', 'Easy to use', '2026-11-20 10:00:00');
+-- Statements, capital gains, mail-backs (J18-J26): Ravi's CAN and two earlier requests of his.
+INSERT INTO mfu_cans VALUES ('15012345AB', 'ABCPK1234F');
+INSERT INTO statement_requests (Kind, Fund, Folio, PAN, Email, FromDate, ToDate, ReqBy, UserID, Status, ReqDate) VALUES
+ ('SOA', '117', '1170001001', 'ABCPK1234F', 'ravi.kumar@example.com', '01/04/2026', '30/09/2026', 'I', 'ravi.kumar', 'Mailed', '2026-10-02 10:15:00'),
+ ('CG', '', '', 'ABCPK1234F', 'ravi.kumar@example.com', '01/04/2025', '31/03/2026', 'I', 'ravi.kumar', 'Mailed', '2026-04-08 18:40:00');
+-- Transactions and SIPs (J27-J34): three more SIPs of Ravi (two due on today's day of the month, one
+-- paused), one of Meena.
+INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN, PauseFrom, PauseTo) VALUES
+ ('117', '1170001001', 'TS', 'RG', 'GR', 500.00, 'Monthly', '2026-03-01', '2029-02-01', 1, 'Paused', 'ARN-12345', '2026-12-01', '2027-02-01');
+INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN) VALUES
+ ('120', '1200002002', 'BF', 'DR', 'GR', 3000.00, 'Monthly', date('now', '-3 months'), '2030-06-30', CAST(strftime('%d', 'now') AS INTEGER), 'Active', ''),
+ ('117', '1170001001', 'LF', 'DR', 'GR', 1500.00, 'Monthly', date('now', '-2 months'), '2030-06-30', CAST(strftime('%d', 'now') AS INTEGER), 'Active', 'ARN-12345'),
+ ('117', '1170001002', 'EQ', 'DR', 'GR', 1000.00, 'Monthly', '2026-02-20', '2029-01-20', 20, 'Active', 'ARN-67890');
+INSERT INTO transactions (Fund, Acno, Scheme, Plan, Opt, PAN, TrType, TrDate, Amount, Units, NAV, Status, RefNo, ARN, Mode) VALUES
+ ('117', '1170001001', 'EQ', 'DR', 'GR', 'ABCPK1234F', 'SIPC', '2025-12-20', 2000.00, 0, 0, 'Processed', 'SIPC0001', 'ARN-12345', 'Online');
+-- J35–J42: transactions awaiting payment (PUR), a distributor's purchase to re-initiate, scheduled
+-- ones (SCH), purchases started without login (KOTM); exit loads and the redemption guide.
+INSERT INTO pending_txns (RefNo, Fund, Acno, Scheme, Plan, Opt, TScheme, TPlan, TOpt, TrType, Amount, Freq, CycleDay, StartDate, EndDate, NoOfInst, PayMode, ScheduleDate, InvDistFlag, ARN, EUIN, Mode, Status, EntBy) VALUES
+ ('PUR5001', '117', '1170001001', 'EQ', 'DR', 'GR', '', '', '', 'P', 10000, '', '', '', '', 0, 'NEFT', '', 'A', 'ARN-12345', 'E123456', 'Online', 'Awaiting payment', 'ARN-12345'),
+ ('PUR5002', '117', '1170001002', 'TS', 'RG', 'GR', '', '', '', 'P', 3000, '', '', '', '', 0, 'UPI', '', 'M', 'ARN-67890', 'E678901', 'Online', 'Link expired', 'ARN-67890'),
+ ('SCH6001', '117', '1170001001', 'EQ', 'DR', 'GR', '', '', '', 'ISIP', 2000, 'Monthly', '10', '2027-01-10', '2029-12-10', 36, 'OTM', '2027-01-10', 'I', '', '', 'Online', 'Scheduled', 'ravi.kumar'),
+ ('SCH6002', '117', '1170001001', 'LF', 'DR', 'GR', 'EQ', 'DR', 'GR', 'STP', 1000, 'Monthly', '15', '2027-01-15', '2027-12-15', 12, '', '2027-01-15', 'I', '', '', 'Online', 'Scheduled', 'ravi.kumar'),
+ ('KOTM7001', '117', '1170001001', 'EQ', 'DR', 'GR', '', '', '', 'P', 5000, '', '', '', '', 0, 'UPI', '', 'I', '', '', 'KOTM', 'Awaiting payment', 'ravi.kumar'),
+ ('KOTM7002', '120', '1200002002', 'BF', 'DR', 'GR', '', '', '', 'P', 2500, '', '', '', '', 0, 'UPI', '', 'I', '', '', 'KOTM', 'Awaiting payment', 'ravi.kumar');
+INSERT INTO exit_loads VALUES
+ ('117', 'EQ', 'DR', 365, 1.0, 'Exit load 1% if redeemed within 365 days of allotment'),
+ ('117', 'EQ', 'DR', 0, 0, 'Nil after 365 days of allotment'),
+ ('120', 'BF', 'DR', 180, 1.0, 'Exit load 1% if redeemed within 180 days of allotment');
+INSERT INTO guide_texts VALUES
+ ('REDEMPTION', 1, 'Redemption proceeds are paid to the bank account registered in the folio.'),
+ ('REDEMPTION', 2, 'Units held for less than the exit-load period are charged the exit load.');
+-- Notifications, SIP reminders, complaints, branches, WhatsApp, SMS, translations, voice search
+-- (J61–J68). Ihno points at the transaction a notification is about.
+INSERT INTO notifications (Recipient, Fund, Ihno, Title, Message, NotifDate, ReadFlag) VALUES
+ ('ravi.kumar', '117', '2', 'SIP processed', 'Your SIP of Rs 4500 in Taltevia Equity Fund is processed', '2026-11-05', 'N'),
+ ('ravi.kumar', '120', '4', 'Purchase processed', 'Your purchase of Rs 9800 in Ornavel Balanced Advantage Fund is processed', '2026-04-20', 'Y'),
+ ('meena.iyer', '117', '5', 'Purchase processed', 'Your purchase of Rs 10000 in Taltevia Tax Saver Fund is processed', '2026-03-28', 'N'),
+ ('AAAFS1111Q', '117', '1', 'Client purchase', 'Ravi Kumar invested Rs 5000 in Taltevia Equity Fund', '2026-06-15', 'N'),
+ ('AAAFS1111Q', '117', '2', 'Client SIP', 'SIP instalment of Rs 4500 from Ravi Kumar processed', '2026-11-05', 'N'),
+ ('AAAFK2222R', '117', '5', 'Client purchase', 'Meena Iyer invested Rs 10000 in Taltevia Tax Saver Fund', '2026-03-28', 'N');
+INSERT INTO sip_reminders VALUES ('1', '05', 'Y', 'Y', 'N', '09:00', 'ravi.kumar', 'ANDROID');
+INSERT INTO branches VALUES
+ ('CHN01', 'Chennai Adyar', '14 LB Road, Adyar', 'Chennai', 'Tamil Nadu', '600020', '044-40000001', 13.0067, 80.2570),
+ ('CHN02', 'Chennai T Nagar', '52 Usman Road, T Nagar', 'Chennai', 'Tamil Nadu', '600017', '044-40000002', 13.0418, 80.2341),
+ ('BLR01', 'Bengaluru MG Road', '3 MG Road', 'Bengaluru', 'Karnataka', '560001', '080-40000003', 12.9756, 77.6050);
+INSERT INTO translations VALUES
+ ('LOGIN', 'hi', 'lblUserId', 'उपयोगकर्ता आईडी'), ('LOGIN', 'hi', 'btnLogin', 'लॉग इन करें'),
+ ('LOGIN', 'ta', 'lblUserId', 'பயனர் ஐடி'), ('LOGIN', 'ta', 'btnLogin', 'உள்நுழைக');
+INSERT INTO voice_keywords VALUES
+ ('sip', 'I', 'SIP', 'SipDetails'), ('portfolio', 'I', 'PORTFOLIO', 'Portfolio'), ('statement', 'I', 'ACST', 'AccountStatement'),
+ ('client', 'D', 'CLIENTS', 'ClientList'), ('aum', 'D', 'AUM', 'AumSummary');
+
+-- KTrack Go (J78–J80): two branch desk users (passwords Desk@117 and Blr#2026, TPINs 4417 and 5521),
+-- DTR objections and pending NCTs of fund 117.
+INSERT INTO ktrackgo_users (UserID, Fund, Branch, UserType, Passwd, TPin, UserName) VALUES
+ ('chn01.desk', '117', 'CHN01', 'BR', 'Ãäòê¿°°¶', '4417', 'Chennai Adyar desk'),
+ ('blr01.desk', '117', 'BLR01', 'BR', 'Áëñ¢±¯±µ', '5521', 'Bengaluru desk');
+INSERT INTO dtr_objections VALUES
+ ('1', '117', 'CHN01', '2026-06-15', '1170001001', 'Ravi Kumar', 5000, 'Signature mismatch', 'P'),
+ ('2', '117', 'CHN01', '2026-11-05', '1170001001', 'Ravi Kumar', 4500, 'Cheque not signed', 'R'),
+ ('5', '117', 'BLR01', '2026-03-28', '1170001002', 'Meena Iyer', 10000, 'PAN proof missing', 'P');
+INSERT INTO ktrackgo_ncts VALUES
+ ('NCT1001', '117', '1170001001', 'Change of address', '2026-12-01', 'Pending'),
+ ('NCT1002', '117', '1170001002', 'Change of bank mandate', '2026-12-03', 'Pending'),
+ ('NCT1003', '117', '1170001001', 'Nominee update', '2026-10-20', 'Completed');
