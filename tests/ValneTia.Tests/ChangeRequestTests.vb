@@ -69,8 +69,7 @@ Public Class ChangeRequestTests
                       "bank_ifsc", "DRBK0000456", "userid", "meena.iyer", "pan", "ABCPI5678K", "txnamount", "10000", "startdate", "2027-01-01", "enddate", "2030-12-31",
                       "siamount", "10000", "InvDistFlag", "M", "arncode", "ARN-67890", "modulename", "ENACH", "requid", "meena.iyer", "reqsource", "APP", "branch", "BLR",
                       "customfund", "117", "acno", "1170001002", "frequency", "M", "BankName", "Deccan Rural Bank"}
-        Dim lowerCaseAdmin = {"adminusername", AdminUser, "adminpassword", AdminPassword, "imei", "imei-test", "os", "ANDROID", "apkver", "17"}
-        Dim made = CallService("enachregdbilldesk", lowerCaseAdmin.Concat(values).ToArray())
+        Dim made = CallService("enachregdbilldesk", AdminLower().Concat(values).ToArray())
         Dim ihno As String = Cell(made, "DtData", "en_ihno")
         Dim link As String = "http://127.0.0.1:8080/ShowEnachdata_Common.aspx?qparam=" & CStr(New EncodingDecoding().Encode(ihno))
 
@@ -82,7 +81,7 @@ Public Class ChangeRequestTests
         Dim mandates = CallService("GetBankManadateFunds", Admin().Concat({"Fund", "117", "ARN", "", "Pan", "ABCPI5678K", "BankAcNo", "33004455667"}).ToArray())
         Assert.Equal(ihno, Cell(mandates, "DtData", "MandateRefNo"))
 
-        Dim noPan = CallService("enachregdbilldesk", lowerCaseAdmin.Concat(values.Select(Function(v) If(v = "ABCPI5678K", "", v))).ToArray())
+        Dim noPan = CallService("enachregdbilldesk", AdminLower().Concat(values.Select(Function(v) If(v = "ABCPI5678K", "", v))).ToArray())
         Assert.Equal("1", Cell(noPan, "Dtinformation", "Error_code"))
     End Sub
 

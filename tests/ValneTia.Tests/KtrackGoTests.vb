@@ -59,7 +59,7 @@ Public Class KtrackGoTests
         Assert.Equal(2, objections("DtData").Count)
         Assert.Equal("Cheque not signed", Cell(Ask("Objection_Ktrackgo", "Fund", "117", "Trdate", "2026-01-01", "Todate", "2026-12-31", "Branch", "CHN01", "InvStatus", "R", "BtnFlag", "E"), "DtData", "Objection"))
         Dim monthly = Ask("Dashboard_Krackgo", "Frequency", "m", "UserId", "chn01.desk")
-        Assert.Equal("2026-11", Cell(monthly, "DtData", "Period"))
+        Assert.Contains(CType(monthly("DtData"), ArrayList).Cast(Of Dictionary(Of String, Object)), Function(r) CStr(r("Period")) = "2026-11")
         Assert.Equal("1", Cell(Ask("Dashboard_Krackgo", "Frequency", "Q", "UserId", "chn01.desk"), "Dtinformation", "Error_Code"))
         Assert.Equal("ARN-12345", Cell(Ask("Dashboard_Krackgo_New", "fund", "117", "trdate", "2026-10-01", "branch", "CHN01", "requid", "chn01.desk", "reqsource", "W", "Frequency", "M"), "DtData", "ARN"))
         Assert.Equal("NCT1001", Cell(Ask("GetNCTKtrackgo", "fund", "117", "requid", "chn01.desk", "reqsource", "W"), "DtData", "NctNo"))

@@ -19,6 +19,11 @@ Public Module ServiceClient
         Return {"Adminusername", user, "Adminpassword", AdminPassword, "IMEI", "imei-test", "OS", "ANDROID", "APKVer", "17"}
     End Function
 
+    ''' <summary>The same keys in lower case, as some operations name them.</summary>
+    Public Function AdminLower() As String()
+        Return Admin().Select(Function(v, i) If(i Mod 2 = 0, v.ToLower(), v)).ToArray()
+    End Function
+
     Public Function CallService(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As Dictionary(Of String, Object)
         Dim codec As New EncodingDecoding
         Dim query As New List(Of String)

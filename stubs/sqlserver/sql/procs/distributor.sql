@@ -21,6 +21,7 @@ SELECT u.UserName AS UserId, d.ARN, d.Name, d.Email, d.Mobile FROM dist_users u 
 -- PROCEDURE Ktrack_Distributor_adduser
 -- IF NOT EXISTS (SELECT 1 FROM distributors WHERE ARN = @distCode) OR EXISTS (SELECT 1 FROM dist_users WHERE UserName = @UserName)
 SELECT 1 AS Error_Code, 'Unknown distributor or the user name is taken' AS Error_Message, 'N' AS EncryptionFlag;
+SELECT @UserName AS UserName;
 -- END IF
 -- IF EXISTS (SELECT 1 FROM distributors WHERE ARN = @distCode) AND NOT EXISTS (SELECT 1 FROM dist_users WHERE UserName = @UserName)
 INSERT INTO dist_users (UserName, ARN, FullName, Add1, Add2, City, Email, Passwd, TPin, IsPrimary)
@@ -32,6 +33,7 @@ SELECT UserName, ARN, FullName, Email FROM dist_users WHERE UserName = @UserName
 -- PROCEDURE Ktrack_Distributor_adduserreg
 -- IF NOT EXISTS (SELECT 1 FROM dist_users WHERE UserName = @UserName AND ARN = @distCode AND TPin = @tpin)
 SELECT 1 AS Error_Code, 'User, distributor and TPIN do not match' AS Error_Message, 'N' AS EncryptionFlag;
+SELECT @UserName AS UserName;
 -- END IF
 -- IF EXISTS (SELECT 1 FROM dist_users WHERE UserName = @UserName AND ARN = @distCode AND TPin = @tpin)
 UPDATE dist_users SET Funds = @funds WHERE UserName = @UserName;
@@ -192,14 +194,9 @@ SELECT 1 AS Error_Code, 'No transactions found' AS Error_Message, 'N' AS Encrypt
 -- END IF
 
 -- PROCEDURE ktrack_mfsd248
--- IF ifnull(@arncode, '') = '' OR ifnull(@stDt, '') = ''
-SELECT 1 AS Error_Code, 'ARN and period are required' AS Error_Message, 'N' AS EncryptionFlag;
--- END IF
--- IF ifnull(@arncode, '') <> '' AND ifnull(@stDt, '') <> ''
+-- Returns no rows: SOAMailBackReport answers its own status table.
 INSERT INTO dist_report_requests (ReportNo, ReportType, Fund, FromDate, ToDate, ARN, PAN, Acno, UserId, Frequency)
 VALUES ('MFSD248', @reptype, @fund, @stDt, @endDt, @arncode, @Pan, @acno, @uid, @freq);
-SELECT 0 AS Error_Code, 'Your request has been registered' AS Error_Message, 'N' AS EncryptionFlag, last_insert_rowid() AS RefNo;
--- END IF
 
 -- PROCEDURE ValneTia_MobileRequestsVer13
 -- IF ifnull(@iReportNo, '') = '' OR ifnull(@iAgent, '') = ''
@@ -318,7 +315,7 @@ SELECT last_insert_rowid() AS SmsNo;
 -- PROCEDURE WB99_117_INSERT_EmpanelOTP_LOG
 UPDATE empanel_otps SET Active = 'N' WHERE ARN = @i_arncode;
 INSERT INTO empanel_otps (ARN, OTP, Mobile, Email, Active, IPAddress) VALUES (@i_arncode, @i_otp, @i_mobile, @i_email, 'Y', @i_ipaddress);
-SELECT @i_arncode AS ARN, @i_mobile AS Mobile;
+SELECT 0 AS Error_Code, 'OTP sent' AS Error_Message, 'N' AS EncryptionFlag, @i_arncode AS ARN, @i_mobile AS Mobile;
 
 -- PROCEDURE WB99_117_Validate_EmpanelOTP
 -- IF NOT EXISTS (SELECT 1 FROM empanel_otps WHERE ARN = @i_arncode AND OTP = @i_OTP AND Active = 'Y')
@@ -337,7 +334,7 @@ SELECT 1 AS Error_Code, 'Invalid ARN' AS Error_Message, 'N' AS EncryptionFlag;
 -- IF EXISTS (SELECT 1 FROM distributors WHERE ARN = @dl_agentid)
 INSERT INTO dist_links (ARN, SubBroker, EUIN, Scheme, Plan, Opt, IPAddress) VALUES (@dl_agentid, @dl_subbroker, @dl_euin, @dl_scheme, @dl_plan, @dl_option, @dl_ipaddress);
 SELECT 0 AS Error_Code, 'Link generated' AS Error_Message, 'N' AS EncryptionFlag;
-SELECT LinkId, ARN, Scheme, Plan, Opt, 'http://127.0.0.1:8080/ReqPurchOMGS.aspx?Mob=DIST&qparam=' || LinkId AS Link FROM dist_links WHERE LinkId = last_insert_rowid();
+SELECT LinkId, ARN, EUIN, Scheme, Plan, Opt, EntDate FROM dist_links WHERE LinkId = last_insert_rowid();
 -- END IF
 
 -- PROCEDURE ktrack_nfo_schemes
@@ -372,3 +369,32 @@ SELECT i.slno, i.growth, i.payout, i.reinvest, d.Name AS agentname, d.Email AS e
 
 -- PROCEDURE KTrack_get_NFOLink_iti
 UPDATE iti_links SET SentOn = datetime('now') WHERE slno = @slno;
+
+-- J75: a purchase or SIP keyed in by a distributor waits in pending_txns for the investor's
+-- confirmation; the four result sets are what the mails read (status, transaction, investor, distributor).
+-- PROCEDURE WB99_117_Kbolt_NewPurSave
+-- PROCEDURE WB99_117_Kbolt_NewPurSave_ISIP
+-- IF ifnull(@i_pangno, '') = '' OR ifnull(CAST(@i_amount AS REAL), 0) <= 0
+SELECT 1 AS Error_Code, 'PAN and a positive amount are required' AS Error_Message, 'N' AS EncryptionFlag;
+-- END IF
+-- IF ifnull(@i_pangno, '') <> '' AND ifnull(CAST(@i_amount AS REAL), 0) > 0
+INSERT INTO pending_txns (RefNo, Fund, Acno, Scheme, Plan, Opt, TrType, Amount, NoOfInst, StartDate, EndDate, InvDistFlag, ARN, EUIN, Mode, Status, EntBy)
+VALUES (@i_appno, @i_fund, @i_macno, @i_scheme, @i_plan, @i_option, CASE WHEN @i_noofinst IS NULL THEN @i_trtype ELSE 'ISIP' END, @i_amount,
+        @i_noofinst, @i_sipstartdt, @i_sipenddt, 'M', @i_disitributorid, @i_EUINno, 'DIT', 'Awaiting confirmation', @i_entby);
+SELECT 0 AS Error_Code, 'Transaction saved; awaiting the investor''s confirmation' AS Error_Message, 'N' AS EncryptionFlag;
+SELECT Ihno AS ihno, TrType, RefNo AS appno, Amount, CASE WHEN TrType = 'ISIP' THEN Amount ELSE 0 END AS dd_sipamount, 'DIT' || Ihno AS URNNo,
+       @i_lname AS dd_lname FROM pending_txns WHERE Ihno = last_insert_rowid();
+SELECT @i_email AS Email, @i_pangno AS app_pangno, trim(ifnull(@i_fname, '') || ' ' || ifnull(@i_lname, '')) AS Investor_name,
+       (SELECT SchemeName FROM schemes WHERE Fund = @i_fund AND Scheme = @i_scheme AND Plan = @i_plan LIMIT 1) AS schdesc;
+SELECT Email AS Distributor_Email, Name AS Distributor_name FROM distributors WHERE ARN = @i_disitributorid;
+-- END IF
+
+-- PROCEDURE WB99_TALTEVIA_NewGetAddPurMinAmount
+-- IF EXISTS (SELECT 1 FROM schemes WHERE Fund = @Fund AND Scheme = @Scheme AND Plan = @Plan)
+SELECT 0 AS Error_Code, 'Success' AS Error_Message, 'N' AS EncryptionFlag;
+SELECT Scheme, Plan, SchemeName, NAV, NAVDate, CASE WHEN upper(@Trtype) IN ('SIP', 'ISIP') THEN MinSIPAmt WHEN upper(@Trtype) = 'ADD' THEN MinAddAmt ELSE MinAmt END AS MinAmount
+  FROM schemes WHERE Fund = @Fund AND Scheme = @Scheme AND Plan = @Plan;
+-- END IF
+-- IF NOT EXISTS (SELECT 1 FROM schemes WHERE Fund = @Fund AND Scheme = @Scheme AND Plan = @Plan)
+SELECT 1 AS Error_Code, 'Scheme not found' AS Error_Message, 'N' AS EncryptionFlag;
+-- END IF
