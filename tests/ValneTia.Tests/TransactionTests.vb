@@ -60,20 +60,20 @@ Public Class TransactionTests
     <Fact>
     Public Sub NewInvestorApplicationBecomesAFolioWithAPurchaseAndASip()
         Dim noAdmin = {"Adminusername", AdminUser, "Adminpassword", AdminPassword}
-        Dim tab1 = CallService("KTRACK_Newpurchasesave_New11", noAdmin.Concat({"i_id", "", "i_tab", "1", "i_pan", "ABCPN4321Q", "i_fund", "117", "i_name", "Nila Raman", "i_dob", "05/06/1992", "i_mobile", "9876500003", "i_email", "nila@example.com", "i_entdate", "14/12/2026"}).ToArray())
+        Dim tab1 = CallService("KTRACK_Newpurchasesave_New11", noAdmin.Concat({"i_id", "", "i_tab", "1", "i_pan", "ABCPN4321Q", "i_fund", "117", "i_name", "Nila Raman", "i_dob", "06/05/1992", "i_mobile", "9876500003", "i_email", "nila@example.com", "i_entdate", "12/14/2026"}).ToArray())
         Dim id As String = Cell(tab1, "DtData", "ID")
-        CallService("KTRACK_Newpurchasesave_New11_New", noAdmin.Concat({"i_id", id, "i_tab", "2", "i_pan", "ABCPN4321Q", "i_dob", "05/06/1992", "i_ifsccode", "ICBK0000123", "i_bankacno", "501199887766", "i_entdate", "14/12/2026"}).ToArray())
-        Dim tab3 = CallService("KTRACK_Newpurchasesave_New22", noAdmin.Concat({"i_id", id, "i_tab", "3", "i_pan", "ABCPN4321Q", "i_dob", "05/06/1992", "i_Scheme", "LF", "i_plan", "DR", "i_amount", "5000", "i_entdate", "14/12/2026"}).ToArray())
+        CallService("KTRACK_Newpurchasesave_New11_New", noAdmin.Concat({"i_id", id, "i_tab", "2", "i_pan", "ABCPN4321Q", "i_dob", "06/05/1992", "i_ifsccode", "ICBK0000123", "i_bankacno", "501199887766", "i_entdate", "12/14/2026"}).ToArray())
+        Dim tab3 = CallService("KTRACK_Newpurchasesave_New22", noAdmin.Concat({"i_id", id, "i_tab", "3", "i_pan", "ABCPN4321Q", "i_dob", "06/05/1992", "i_Scheme", "LF", "i_plan", "DR", "i_amount", "5000", "i_entdate", "12/14/2026"}).ToArray())
         Assert.Equal("Nila Raman", Cell(tab3, "DtData", "InvName"))
 
         Dim folio = Call2("NewpurFolioCreation", "Trantype", "KYC", "Id", id)
         Dim acno As String = Cell(folio, "DtData", "Acno")
         Assert.Equal("Payment Pending", Cell(folio, "DtData", "Status"))
-        Assert.Equal("501199887766", StandInRows("SELECT BankAcno FROM folios WHERE Acno = '" & acno & "'").Rows(0)(0))
+        Assert.Equal("501199887766 1992-06-05", StandInRows("SELECT BankAcno || ' ' || DOB FROM folios WHERE Acno = '" & acno & "'").Rows(0)(0))
         Dim sip = Call2("NewpurFolioCreation", "Trantype", "ISIP", "Id", id)
         Assert.Equal(acno, Cell(sip, "DtData", "Acno"))
 
-        Dim badPan = CallService("KTRACK_Newpurchasesave_New11", noAdmin.Concat({"i_id", "", "i_tab", "1", "i_pan", "NOTAPAN", "i_dob", "05/06/1992", "i_entdate", "14/12/2026"}).ToArray())
+        Dim badPan = CallService("KTRACK_Newpurchasesave_New11", noAdmin.Concat({"i_id", "", "i_tab", "1", "i_pan", "NOTAPAN", "i_dob", "06/05/1992", "i_entdate", "12/14/2026"}).ToArray())
         Assert.Equal("1", Cell(badPan, "Dtinformation", "Error_Code"))
     End Sub
 
@@ -95,7 +95,7 @@ Public Class TransactionTests
         Assert.Equal("05/12/2027", Cell(Call2("CalcSIPEnddt", "Fund", "117", "Frequency", "Monthly", "StartDate", "20270105", "Installments", "12", "trtype", "ISIP", "sch", "EQ"), "DtData", "SIPEndDate"))
         Dim before As Integer = MailReceived().Length
         Dim saved = Call2("SIPSave", "i_fund", "117", "i_folio", "1170001002", "i_SchemeCode", "LF", "i_brokercode", "ARN-67890", "i_frequency", "Monthly", "i_SIPday", "10", "i_NoofInstalment", "12",
-                          "i_SIPStartDate", "01/10/2027", "i_PerpetialSIP", "N", "i_Amount", "2500", "Option", "GR", "i_InvDistFlag", "A", "i_EntBy", "ARN-67890")
+                          "i_SIPStartDate", "10/01/2027", "i_PerpetialSIP", "N", "i_Amount", "2500", "Option", "GR", "i_InvDistFlag", "A", "i_EntBy", "ARN-67890")
         Assert.Equal("2027-01-10", Cell(saved, "DtData", "dd_sipstartdt"))
         Assert.Equal("2027-12-10", Cell(saved, "DtData", "dd_sipenddt"))
         Dim mails As String() = MailReceived().Skip(before).ToArray()

@@ -2,7 +2,7 @@
 -- e-mail OTP for a new address is kept in email_otp. Both hold the OTP as sent.
 
 -- PROCEDURE KTrack_get_email_v17
-SELECT Email FROM folios WHERE Fund = @Fund AND Acno = @Folio AND (IFNULL(@pan, '') = '' OR PAN = @pan);
+SELECT Email FROM folios WHERE (Fund = @Fund OR NOT EXISTS (SELECT 1 FROM funds WHERE Fund = @Fund)) AND Acno = @Folio AND (IFNULL(@pan, '') = '' OR PAN = @pan);
 
 -- PROCEDURE KTrack_Mob_InsertSMSLog_V17
 -- IF IFNULL(@i_MobileNo, '') = '' OR (IFNULL(@i_Folio, '') NOT IN ('', '0') AND EXISTS (SELECT 1 FROM funds WHERE Fund = @i_Fund) AND NOT EXISTS (SELECT 1 FROM folios WHERE Fund = @i_Fund AND Acno = @i_Folio))
