@@ -59,9 +59,10 @@ Public Class KtrackGoTests
         Assert.Equal(2, objections("DtData").Count)
         Assert.Equal("Cheque not signed", Cell(Ask("Objection_Ktrackgo", "Fund", "117", "Trdate", "2026-01-01", "Todate", "2026-12-31", "Branch", "CHN01", "InvStatus", "R", "BtnFlag", "E"), "DtData", "Objection"))
         Dim monthly = Ask("Dashboard_Krackgo", "Frequency", "m", "UserId", "chn01.desk")
-        Assert.Equal("2026-11", Cell(monthly, "DtData", "Period"))
+        Assert.Contains(CType(monthly("DtData"), ArrayList).Cast(Of Dictionary(Of String, Object)), Function(r) CStr(r("Period")) = "2026-11" AndAlso CStr(r("TrType")) = "SIP" AndAlso CStr(r("Amount")) = "4500")
         Assert.Equal("1", Cell(Ask("Dashboard_Krackgo", "Frequency", "Q", "UserId", "chn01.desk"), "Dtinformation", "Error_Code"))
-        Assert.Equal("ARN-12345", Cell(Ask("Dashboard_Krackgo_New", "fund", "117", "trdate", "2026-10-01", "branch", "CHN01", "requid", "chn01.desk", "reqsource", "W", "Frequency", "M"), "DtData", "ARN"))
+        Dim byArn = Ask("Dashboard_Krackgo_New", "fund", "117", "trdate", "2026-10-01", "branch", "CHN01", "requid", "chn01.desk", "reqsource", "W", "Frequency", "M")
+        Assert.Contains(CType(byArn("DtData"), ArrayList).Cast(Of Dictionary(Of String, Object)), Function(r) CStr(r("ARN")) = "ARN-12345" AndAlso CStr(r("TrType")) = "SIP")
         Assert.Equal("NCT1001", Cell(Ask("GetNCTKtrackgo", "fund", "117", "requid", "chn01.desk", "reqsource", "W"), "DtData", "NctNo"))
         ' The report server stand-in refuses to render, so the deposit slip ends in the data layer's error.
         Assert.Equal("100", Cell(Ask("DepositSlip_Ktrackgo", "Fund", "117", "Trdate", "14/12/2026", "Branch", "CHN01", "RefNo", "R1"), "Dtinformation", "Error_Code"))

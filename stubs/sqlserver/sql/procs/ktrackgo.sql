@@ -78,13 +78,13 @@ SELECT 1 AS Error_Code, 'No such folio for this PAN' AS Error_Message;
 -- END IF
 
 -- PROCEDURE ktrack_ComputeCost_Acl
--- IF EXISTS (SELECT 1 FROM transactions WHERE Fund = @i_Fund AND Acno = @i_Acno AND TrDate <= @i_Date)
+-- IF EXISTS (SELECT 1 FROM transactions WHERE Fund = @i_Fund AND Acno = @i_Acno AND TrDate <= @i_Date AND TrType IN ('Purchase', 'SIP', 'Switch In'))
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;
 SELECT t.Scheme, s.SchemeName, ROUND(SUM(t.Units), 4) AS Units, ROUND(SUM(t.Amount), 2) AS CostOfAcquisition
   FROM transactions t JOIN schemes s USING (Fund, Scheme, Plan, Opt)
- WHERE t.Fund = @i_Fund AND t.Acno = @i_Acno AND t.TrDate <= @i_Date GROUP BY t.Scheme, s.SchemeName ORDER BY t.Scheme;
+ WHERE t.Fund = @i_Fund AND t.Acno = @i_Acno AND t.TrDate <= @i_Date AND t.TrType IN ('Purchase', 'SIP', 'Switch In') GROUP BY t.Scheme, s.SchemeName ORDER BY t.Scheme;
 -- END IF
--- IF NOT EXISTS (SELECT 1 FROM transactions WHERE Fund = @i_Fund AND Acno = @i_Acno AND TrDate <= @i_Date)
+-- IF NOT EXISTS (SELECT 1 FROM transactions WHERE Fund = @i_Fund AND Acno = @i_Acno AND TrDate <= @i_Date AND TrType IN ('Purchase', 'SIP', 'Switch In'))
 SELECT 1 AS Error_Code, 'No transactions in this folio up to this date' AS Error_Message;
 -- END IF
 
