@@ -194,11 +194,11 @@ Partial Public Class GetData
                 invtoken = ""
             End If
             Dim trdate_array(4) As String
-            trdate_array(0) = String.Format(Now.Date, "MM/dd/yyyy").Split("-")(1)
+            trdate_array(0) = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(1)
             trdate_array(1) = "-"
-            trdate_array(2) = String.Format(Now.Date, "MM/dd/yyyy").Split("-")(0)
+            trdate_array(2) = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(0)
             trdate_array(3) = "-"
-            trdate_array(4) = String.Format(Now.Date, "MM/dd/yyyy").Split("-")(2)
+            trdate_array(4) = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(2)
             Dim dtapp_date As String
             dtapp_date = String.Concat(trdate_array)
 
@@ -250,7 +250,7 @@ Partial Public Class GetData
             Automail.From = fromEmailid_Miraedistributor
             Dim NewInv_name As String
             NewInv_name = ""
-            Automail.To = Mailidnew
+            Automail.To = dist_mail_id
             Automail.bcc = ConfigurationManager.AppSettings("TalteviaBccMailids")
             ' For example: "Distributor Initiated New Purchase With SIP Transaction – Ref : "
             ' followed by appno.

@@ -212,10 +212,8 @@ Partial Public Class GetData
                 InvTokenNo = ""
             End If
 
-            ' Takes the current date's short text with "-" separators and swaps its first two
-            ' parts, so dd-MM-yyyy becomes MM-dd-yyyy. Fewer than three parts throws into the
-            ' Catch.
-            EachInvestor = String.Format(Now.Date, "MM/dd/yyyy").Split("-")(1) & "-" & String.Format(Now.Date, "MM/dd/yyyy").Split("-")(0) & "-" & String.Format(Now.Date, "MM/dd/yyyy").Split("-")(2)
+            ' Takes the current date as dd-MM-yyyy and swaps its first two parts into MM-dd-yyyy.
+            EachInvestor = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(1) & "-" & String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(0) & "-" & String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(2)
             Dim Trdate As String = ""
 
             If trandate <> "" Then

@@ -58,10 +58,12 @@ Public Module ServiceClient
         Return table
     End Function
 
-    ''' <summary>A received message with its base64 parts decoded.</summary>
+    ''' <summary>A received message with its base64 and quoted-printable parts decoded.</summary>
     Public Function MailText(ByVal message As String) As String
-        Return Text.RegularExpressions.Regex.Replace(message, "(?<=Content-Transfer-Encoding: base64\r?\n(?:[^\r\n]+\r?\n)*\r?\n)[A-Za-z0-9+/=\r\n]+",
+        message = Text.RegularExpressions.Regex.Replace(message, "(?<=Content-Transfer-Encoding: base64\r?\n(?:[^\r\n]+\r?\n)*\r?\n)[A-Za-z0-9+/=\r\n]+",
             Function(m) Text.Encoding.UTF8.GetString(Convert.FromBase64String(m.Value)))
+        Return Text.RegularExpressions.Regex.Replace(message, "(?<=Content-Transfer-Encoding: quoted-printable\r?\n(?:[^\r\n]+\r?\n)*\r?\n)(?s:.*?)(?=\r?\n--|$)",
+            Function(m) Text.RegularExpressions.Regex.Replace(m.Value.Replace("=" & vbCrLf, ""), "=([0-9A-F]{2})", Function(c) ChrW(Convert.ToInt32(c.Groups(1).Value, 16))))
     End Function
 
     ''' <summary>The DataSet an older operation answers (plain values, no admin keys).</summary>
