@@ -22,7 +22,7 @@ Partial Public Class GetData
             Dim cmd As New SqlCommand
             Dim constr1, apkVersn As String
             constr1 = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim VersCon = New SqlConnection(TamperProofStringDecode(constr1, "CONSTR_DECODE_KEY"))
+            Dim VersCon = New SqlConnection(TamperProofStringDecode(constr1, "KBCONSTR"))
             Dim VersAdp = New SqlDataAdapter("ktrack_updateapkver_pk", VersCon)
             VersAdp.SelectCommand.Parameters.Add("@ver", SqlDbType.VarChar, 10).Value = Version
             VersAdp.SelectCommand.CommandType = CommandType.StoredProcedure

@@ -25,7 +25,7 @@ Public Class Translation
             Dim WC As New WebClient()
             Dim result As Byte()
             Dim JsonResponse As String
-            Dim URL As String = "https://translation.googleapis.com/language/translate/v2?key=YOUR_API_KEY"
+            Dim URL As String = ConfigurationManager.AppSettings("TranslateApiUrl")
             URL = URL & "&source=" & SelectedLang
             URL = URL & "&target=" & TargetLang
             URL = URL & "&q=" & HttpUtility.UrlEncode(InputString)

@@ -297,3 +297,9 @@ CREATE TABLE IF NOT EXISTS dtr_objections (
 );
 CREATE TABLE IF NOT EXISTS ktrackgo_ncts (NctNo TEXT PRIMARY KEY, Fund TEXT, Acno TEXT, NctType TEXT, RecdDate TEXT, Status TEXT);
 CREATE TABLE IF NOT EXISTS test_employees (id TEXT PRIMARY KEY, name TEXT, sal TEXT, doj TEXT);
+
+-- Pages P06–P14: the app version set by VersionUpdate.aspx, the FAQ, the ITI NFO links to mail to
+-- distributors (SentOn set once mailed).
+CREATE TABLE IF NOT EXISTS app_version (Ver TEXT);
+CREATE TABLE IF NOT EXISTS faqs (QNo INTEGER PRIMARY KEY, Question TEXT, Answer TEXT);
+CREATE TABLE IF NOT EXISTS iti_nfo_links (Slno INTEGER PRIMARY KEY, ARN TEXT, Growth TEXT, Payout TEXT, Reinvest TEXT, SentOn TEXT);

@@ -175,3 +175,12 @@ INSERT INTO ktrackgo_ncts VALUES
  ('NCT1001', '117', '1170001001', 'Change of address', '2026-12-01', 'Pending'),
  ('NCT1002', '117', '1170001002', 'Change of bank mandate', '2026-12-03', 'Pending'),
  ('NCT1003', '117', '1170001001', 'Nominee update', '2026-10-20', 'Completed');
+
+-- Pages P06–P14: a SIP of Meena's for the cancellation page, the app version, the FAQ, two ITI NFO links.
+INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN) VALUES
+ ('117', '1170001002', 'LF', 'DR', 'GR', 1200.00, 'Monthly', '2026-05-15', '2028-04-15', 15, 'Active', 'ARN-67890');
+INSERT INTO app_version VALUES ('17.0');
+INSERT INTO faqs VALUES
+ (1, 'How do I cancel a SIP?', 'Choose the SIP under My SIPs, tap Cancel and confirm with the OTP sent to you.'),
+ (2, 'When is the NAV applied?', 'Requests received before 3 pm get the same day''s NAV.');
+INSERT INTO iti_nfo_links VALUES (1, 'ARN-12345', '2417', '2418', '2419', NULL), (2, 'ARN-67890', '2420', '2421', '2422', NULL);
