@@ -4,6 +4,7 @@
 <head id="Head1" runat="server"><title>Cancellation confirmation</title></head>
 <body>
 <form id="form1" runat="server">
+<asp:ScriptManager ID="ScriptManager1" runat="server" />
 <div id="divtrtype" runat="server">
 <asp:Label ID="lblErrorMsg" runat="server" />
 <table>

@@ -3,8 +3,7 @@
 
 -- PROCEDURE ktrack_Sip_cancellation
 -- IF EXISTS (SELECT 1 FROM transactions WHERE RefNo = 'SIP' || @Refno AND TrType = @Trtype AND Fund = @Fund AND Status = 'Awaiting investor confirmation')
-SELECT 0 AS Error_code, 'Success' AS Error_Message;
-SELECT @Refno AS Refno, t.TrDate AS Transactiondate, IFNULL(d.Name, '') AS Agentname, t.ARN AS Agentcode, f.InvName AS Invname, t.Acno,
+SELECT 0 AS Error_code, 'Success' AS Error_Message, @Refno AS Refno, t.TrDate AS Transactiondate, IFNULL(d.Name, '') AS Agentname, t.ARN AS Agentcode, f.InvName AS Invname, t.Acno,
        t.TrType AS Trtype, t.Scheme, t.Plan, t.Opt AS Option, t.Amount AS Sipamount, s.StartDate AS Sipstartdate, s.EndDate AS Sipenddate,
        '' AS Urn, f.Email
   FROM transactions t JOIN folios f ON f.Fund = t.Fund AND f.Acno = t.Acno JOIN sips s ON 'SIP' || s.SipId = t.RefNo LEFT JOIN distributors d ON d.ARN = t.ARN
