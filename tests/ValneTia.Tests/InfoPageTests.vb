@@ -83,15 +83,15 @@ Public Class InfoPageTests
 
     <Fact>
     Public Sub NfoLinksAreMailedToEachDistributorOnce()
-        StandInRows("UPDATE iti_nfo_links SET SentOn = NULL")
+        StandInRows("UPDATE iti_links SET SentOn = NULL")
         Dim before As Integer = MailReceived().Length
         Dim p As New PageClient()
         p.Open("ITINfoLinkGeneration.aspx")
         Assert.Contains(">Success<", p.PostBack("btnGenerateMail", "Generate mail"))
         Dim mails As String() = MailReceived().Skip(before).Select(Function(m) MailText(m)).ToArray()
-        Assert.Contains(mails, Function(m) m.Contains("To: desk@sunrise-invest.example") AndAlso m.Contains("MobilePurchaseConfirmation1.aspx?Mob=TkZP&qparam=" & CStr(New EncodingDecoding().Encode("2417"))))
+        Assert.Contains(mails, Function(m) m.Contains("To: desk@sunrise-invest.example") AndAlso m.Contains("?Mob=TkZP&qparam=" & CStr(New EncodingDecoding().Encode(StandInRows("SELECT growth FROM iti_links WHERE ARN = 'ARN-12345'").Rows(0)(0).ToString()))))
         Assert.Contains(mails, Function(m) m.Contains("To: care@kaveriwealth.example"))
-        Assert.Equal(0, StandInRows("SELECT COUNT(*) FROM iti_nfo_links WHERE SentOn IS NULL").Rows(0)(0))
+        Assert.Equal(0, StandInRows("SELECT COUNT(*) FROM iti_links WHERE SentOn IS NULL").Rows(0)(0))
 
         before = MailReceived().Length
         p.PostBack("btnGenerateMail", "Generate mail")

@@ -302,4 +302,4 @@ CREATE TABLE IF NOT EXISTS test_employees (id TEXT PRIMARY KEY, name TEXT, sal T
 -- distributors (SentOn set once mailed).
 CREATE TABLE IF NOT EXISTS app_version (Ver TEXT);
 CREATE TABLE IF NOT EXISTS faqs (QNo INTEGER PRIMARY KEY, Question TEXT, Answer TEXT);
-CREATE TABLE IF NOT EXISTS iti_nfo_links (Slno INTEGER PRIMARY KEY, ARN TEXT, Growth TEXT, Payout TEXT, Reinvest TEXT, SentOn TEXT);
+CREATE TABLE IF NOT EXISTS iti_links (slno INTEGER PRIMARY KEY, ARN TEXT, growth TEXT, payout TEXT, reinvest TEXT, SentOn TEXT);

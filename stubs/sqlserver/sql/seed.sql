@@ -183,4 +183,4 @@ INSERT INTO app_version VALUES ('17.0');
 INSERT INTO faqs VALUES
  (1, 'How do I cancel a SIP?', 'Choose the SIP under My SIPs, tap Cancel and confirm with the OTP sent to you.'),
  (2, 'When is the NAV applied?', 'Requests received before 3 pm get the same day''s NAV.');
-INSERT INTO iti_nfo_links VALUES (1, 'ARN-12345', '2417', '2418', '2419', NULL), (2, 'ARN-67890', '2420', '2421', '2422', NULL);
+INSERT INTO iti_links (slno, ARN, growth, payout, reinvest) VALUES (1, 'ARN-12345', '9101', '9102', '9103'), (2, 'ARN-67890', '9201', '9202', '9203');

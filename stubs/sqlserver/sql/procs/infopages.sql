@@ -46,8 +46,8 @@ SELECT Answer AS answer FROM faqs WHERE QNo = @qno;
 SELECT QNo AS qno, Question AS question, Answer AS answer FROM faqs ORDER BY QNo;
 
 -- PROCEDURE ktrack_iti_link_get
-SELECT l.Slno AS slno, l.Growth AS growth, l.Payout AS payout, l.Reinvest AS reinvest, d.Name AS agentname, d.Email AS email, d.Mobile AS mobile
-  FROM iti_nfo_links l JOIN distributors d ON d.ARN = l.ARN WHERE l.SentOn IS NULL ORDER BY l.Slno;
+SELECT i.slno, i.growth, i.payout, i.reinvest, d.Name AS agentname, d.Email AS email, d.Mobile AS mobile
+  FROM iti_links i JOIN distributors d ON d.ARN = i.ARN WHERE i.SentOn IS NULL;
 
 -- PROCEDURE KTrack_get_NFOLink_iti
-UPDATE iti_nfo_links SET SentOn = datetime('now') WHERE Slno = CAST(@slno AS INTEGER);
+UPDATE iti_links SET SentOn = datetime('now') WHERE slno = @slno;
