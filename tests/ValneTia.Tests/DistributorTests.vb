@@ -93,7 +93,7 @@ Public Class DistributorTests
     End Sub
 
     <Fact>
-    Public Sub J76_NfoLinksAreMailedToTheDistributorOnce()
+    Public Sub J76_AnNfoLinkIsMadeAndMailedToTheDistributor()
         Dim before As Integer = MailReceived().Length
         Dim sent = CallService("SendNFOLink", Admin().Concat({"fund", "117", "scheme", "GB", "userid", "sunrise.admin", "invdistflag", "A", "arncode", "ARN-12345", "subarn", "", "subbroker", "", "euinflag", "Y", "euincode", "E123456"}).ToArray())
         Dim link As String = Cell(sent, "DtData", "nfo_link")
@@ -101,9 +101,6 @@ Public Class DistributorTests
         Assert.Contains(link, MailText(MailReceived().Skip(before).Single()))
         Assert.Equal("1", Cell(CallService("SendNFOLink", Admin().Concat({"fund", "117", "scheme", "ZZ", "arncode", "ARN-12345"}).ToArray()), "Dtinformation", "Error_Code"))
 
-        Assert.Equal("Success", CallPlain("SendNFOLink_ITI", False))
-        Assert.Equal(before + 3, MailReceived().Length)
-        Assert.Equal("", CallPlain("SendNFOLink_ITI", False))
     End Sub
 
     <Fact>

@@ -326,3 +326,7 @@ CREATE TABLE IF NOT EXISTS nfo_links (
 CREATE TABLE IF NOT EXISTS countries (CountryCode TEXT PRIMARY KEY, CountryName TEXT);
 CREATE TABLE IF NOT EXISTS cities (City TEXT, State TEXT, CountryCode TEXT);
 CREATE TABLE IF NOT EXISTS iti_links (slno INTEGER PRIMARY KEY, ARN TEXT, growth TEXT, payout TEXT, reinvest TEXT, SentOn TEXT);
+
+-- Pages P06–P14: the app version set by VersionUpdate.aspx, the FAQ.
+CREATE TABLE IF NOT EXISTS app_version (Ver TEXT);
+CREATE TABLE IF NOT EXISTS faqs (QNo INTEGER PRIMARY KEY, Question TEXT, Answer TEXT);
