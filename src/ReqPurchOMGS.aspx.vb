@@ -163,7 +163,7 @@ Public Class RequestPage
 
                 Session("TrnxRefNo") = dsgetdata.Tables("DtData").Rows(0)("TRefno").ToString
 
-                savePurchaseData(Fund, Scheme, Plan, Opt, TXT_AccountNo, Amount, Agent, SubBroker, "", "", "", "", TXT_BankAccountNo, UserId, "", "", "", TXT_customerName, "", "", TXT_Email, "", "", "", EntDt, "", EUINCode, EUINflag, EUINopt, SubArn, "", "", "", "", "", "")
+                savePurchaseData(Fund, Scheme, Plan, Opt, TXT_FolioNo, Amount, Agent, SubBroker, "", "", "", "", TXT_BankAccountNo, UserId, "", "", "", TXT_customerName, "", "", TXT_Email, "", "", "", EntDt, "", EUINCode, EUINflag, EUINopt, SubArn, "", "", "", "", "", "")
 
 
                 Session("dsgetdata") = dsgetdata

@@ -81,7 +81,7 @@ Public Class RequestPage_1
             ' Case-insensitive here. For any other type, no request is sent and msg stays empty.
             If (TXT_requesttype.Text.ToUpper() = "T") Then
 
-                msg = URL.SendRequest("T", "YOUR_MERCHANT_CODE", "1122018111418", "testuser", "1.00", "INR", "1122018111418", "http://localhost:13778/ResponsePage.aspx", "", "", "FIRST_1.00_0.0", "01-12-2018", "testuser@mail.example", "9000000000", "", "democustomer", "", "", "YOUR_ENCRYPTION_KEY", "YOUR_ENCRYPTION_IV")
+                msg = URL.SendRequest("T", "YOUR_MERCHANT_CODE", "1122018111418", "testuser", "1.00", "INR", "1122018111418", System.Configuration.ConfigurationManager.AppSettings("proceedurl") & "ResponsePage.aspx", "", "", "FIRST_1.00_0.0", "01-12-2018", "testuser@mail.example", "9000000000", "", "democustomer", "", "", "YOUR_ENCRYPTION_KEY", "YOUR_ENCRYPTION_IV")
 
             End If
 

@@ -102,7 +102,7 @@ Public Class ResponsePage
         Dim strFinal As String
         strFinal = "Response :: " & strPGResponse & Environment.NewLine & Environment.NewLine & strVal
         File.WriteAllText(IO.Path.Combine(System.Web.Hosting.HostingEnvironment.MapPath("~/Response/"), "Response_" + kt_isno + ".txt"), strFinal)
-        HttpContext.Current.Response.Redirect("mobilePaymentConfirmation.aspx")
+        HttpContext.Current.Response.Redirect("mobilePaymentConfirmation.aspx?msg=" & HttpUtility.UrlEncode(strPGResponse))
 
     End Sub
 

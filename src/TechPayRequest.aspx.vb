@@ -32,7 +32,7 @@ Public Class TechPayRequest
             Dim txtItc As String = ""
             Dim txtAmount As String = "1.00"
             Dim txtCurrencycode As String = "INR"
-            Dim txtReturnURL As String = "http://localhost:64785/ResponsePage.aspx"
+            Dim txtReturnURL As String = System.Configuration.ConfigurationManager.AppSettings("proceedurl") & "ResponsePage.aspx"
             Dim txtTPSLTXNID As String = ""
             Dim ReferenceNo As String = "30112018190914"
             Dim TxtEchoField As String = ""

@@ -245,7 +245,7 @@ Partial Public Class mobilePurchaseConfirmation_new
                         If System.Configuration.ConfigurationManager.AppSettings("EnvironmentFlag") = "LIVE" Then
                             RU = "https://www.fundservices.example/live/InvestorServices/OnlinePurchase/mobilePaymentConfirmation_new.aspx"
                         Else
-                            RU = "https://www.fundservices.example/onlinetest/InvestorServices/OnlinePurchase/mobilePaymentConfirmation_new.aspx"
+                            RU = System.Configuration.ConfigurationManager.AppSettings("proceedurl") & "mobilePaymentConfirmation_new.aspx"
                         End If
 
                         txtBankID = ds.Tables(0).Rows(0)("BANKID").ToString
@@ -348,7 +348,7 @@ Partial Public Class mobilePurchaseConfirmation_new
                             MerchantTxnRefNo = hdnQparam.Value
                             IsKey = "YOUR_ENCRYPTION_KEY"
                             IsIv = "YOUR_ENCRYPTION_IV"
-                            RU = "https://api.fundservices.example/25/mobilePaymentConfirmation.aspx"
+                            RU = System.Configuration.ConfigurationManager.AppSettings("proceedurl") & "mobilePaymentConfirmation.aspx"
 
                             Email = Convert.ToString(ds.Tables(0).Rows(0)("Email"))
                             mobile = Convert.ToString(ds.Tables(0).Rows(0)("mobile"))

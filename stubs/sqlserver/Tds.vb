@@ -215,8 +215,9 @@ Public Class TdsSession
             Case "sp_executesql"                  ' @stmt, @params, then the statement's own parameters
                 sql = If(ps.Count > 0, AsText(ps(0).Value), "")
                 For Each p In ps.Skip(2) : args(p.Name) = p.Value : Next
-                ' "[EXEC] Name @p = @v, ..." calls procedure Name: its block runs with @p bound to @v.
-                Dim m = Regex.Match(sql, "^\s*(?:exec(?:ute)?\s+)?([\w.\[\]]+)((?:\s*,?\s*@\w+\s*=\s*@\w+)*)\s*;?\s*$", RegexOptions.IgnoreCase)
+                ' "[EXEC] Name @p = @v, ..." calls procedure Name: its block runs with @p bound to @v;
+                ' "SELECT dbo.Name (@p)" calls the scalar function Name: its block runs with @p.
+                Dim m = Regex.Match(sql, "^\s*(?:exec(?:ute)?\s+|select\s+)?([\w.\[\]]+)\s*\(?((?:\s*,?\s*@\w+(?:\s*=\s*@\w+)?)*)\s*\)?\s*;?\s*$", RegexOptions.IgnoreCase)
                 If m.Success AndAlso FindProc(m.Groups(1).Value) IsNot Nothing Then
                     sql = FindProc(m.Groups(1).Value)
                     For Each a As Match In Regex.Matches(m.Groups(2).Value, "(@\w+)\s*=\s*(@\w+)")

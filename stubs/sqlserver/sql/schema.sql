@@ -253,7 +253,8 @@ SELECT v.refno, v.trtype, v.Status, v.scheme_desc, v.invname, v.InvDistFlag AS i
        v.invname AS i_Fname, v.euincode AS EuinCode, CASE WHEN v.euincode = '' THEN 'N' ELSE 'Y' END AS EuinValid,
        'N' AS euindeclaration, '' AS SubbrokerArn, v.EntDate AS EntDt, IFNULL(v.PaymentType, '') AS Paymenttype,
        IFNULL(v.BankId, '') AS BANKID, IFNULL(v.UMRN, '') AS UMRN, '' AS nom1, '' AS nom2, '' AS nom3, '' AS nomper1, '' AS nomper2,
-       '' AS nomper3, v.Freq AS sip_freq, v.StartDate AS sip_strtdate, v.EndDate AS sip_enddt, '' AS sip_amt
+       '' AS nomper3, v.Freq AS sip_freq, v.StartDate AS sip_strtdate, v.EndDate AS sip_enddt, '' AS sip_amt,
+       v.email AS Email, v.dd_mobileno AS Mobile, v.refno AS TRefno, v.arncode AS i_Agent, '' AS subarn
 FROM pending_txn_view v;
 
 
@@ -297,3 +298,11 @@ CREATE TABLE IF NOT EXISTS dtr_objections (
 );
 CREATE TABLE IF NOT EXISTS ktrackgo_ncts (NctNo TEXT PRIMARY KEY, Fund TEXT, Acno TEXT, NctType TEXT, RecdDate TEXT, Status TEXT);
 CREATE TABLE IF NOT EXISTS test_employees (id TEXT PRIMARY KEY, name TEXT, sal TEXT, doj TEXT);
+
+-- Purchase payment pages (P04-P05): the payment gateway's merchant per fund; each payment request,
+-- gateway answer, confirmation and failure.
+CREATE TABLE IF NOT EXISTS payment_merchants (Fund TEXT PRIMARY KEY, FundName TEXT, Mid TEXT, Mchksumid TEXT);
+CREATE TABLE IF NOT EXISTS payment_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Kind TEXT, Fund TEXT, RefNo TEXT, Ihno TEXT, Text TEXT, Status TEXT, Amount TEXT,
+    Remark TEXT, SavedOn TEXT DEFAULT (datetime('now'))
+);

@@ -175,3 +175,14 @@ INSERT INTO ktrackgo_ncts VALUES
  ('NCT1001', '117', '1170001001', 'Change of address', '2026-12-01', 'Pending'),
  ('NCT1002', '117', '1170001002', 'Change of bank mandate', '2026-12-03', 'Pending'),
  ('NCT1003', '117', '1170001001', 'Nominee update', '2026-10-20', 'Completed');
+
+-- Purchase payment pages (P04-P05): fund 166 (paid through the payment kit; not among the active funds), Lakshmi Rao's folio there
+-- and her purchase PUR5166, awaiting payment by debit card.
+INSERT INTO schemes VALUES
+ ('166', 'GF', 'DR', 'GR', 'Pravelo Growth Fund - Direct Growth', 'Equity', 'INF000P01GF1', 41.2500, '2026-12-11', 1000, 500, 500, 'Y', 'Nil');
+INSERT INTO folios VALUES
+ ('166', '1660003001', 'ABCPR2468L', 'Lakshmi Rao', 'lakshmi.rao@example.com', '9876500007', '', '1990-01-15', 'Individual', 'Single',
+  '4 Hill Street', 'Bengaluru', 'Karnataka', '560001', 'Indus Coast Bank', '501100330044', 'SB', 'ICBK0000123', '600555002', 'Adyar', '');
+INSERT INTO payment_merchants VALUES ('117', 'Taltevia Asset Mutual Fund', 'TALTEVIAMF', 'tal-chk-117'), ('166', 'Pravelo Mutual Fund', 'PRAVELOMF', 'prv-chk-166');
+INSERT INTO pending_txns (RefNo, Fund, Acno, Scheme, Plan, Opt, TrType, Amount, PayMode, InvDistFlag, ARN, EUIN, Mode, Status, PaymentType, BankId, EntBy) VALUES
+ ('PUR5166', '166', '1660003001', 'GF', 'DR', 'GR', 'P', 5000, 'DCB', 'I', '', '', 'Online', 'Payment pending', 'DCB', 'ICBK~DC~501100330044', 'lakshmi.rao');

@@ -1,0 +1,76 @@
+Imports Xunit
+
+''' <summary>P04–P05: the purchase payment pages, through the payment kit and the gateway stand-in
+''' (which answers unpaid unless told beforehand that the next answer is paid).</summary>
+Public Class PaymentPageTests
+
+    Private Shared Function Encoded(ByVal text As String) As String
+        Return Uri.EscapeDataString(CStr(New EncodingDecoding().Encode(text)))
+    End Function
+
+    Private Shared Function PurchaseStatus(ByVal refno As String) As String
+        Return CStr(StandInRows("SELECT Status FROM pending_txns WHERE RefNo = '" & refno & "'").Rows(0)(0))
+    End Function
+
+    <Fact>
+    Public Sub PurchaseLinkGoesThroughTheGatewayAndIsPaidOnlyWhenTheGatewaySaysSo()
+        ' The link J27/J37 build for Lakshmi's purchase PUR5166 in fund 166 (paid through the kit).
+        Dim link As String = "MobilePurchaseConfirmation1.aspx?Mob=" & Encoded("P") & "&qparam=" & Encoded("PUR5166")
+        Dim p As New PageClient()
+        p.Open(link)
+        Assert.Contains("PaymentGateway.ashx?requestType=T&merchantCode=YOUR_MERCHANT_CODE&merchantTxnRefNo=", p.Html)
+        Assert.Contains("&amount=5000&", p.Html)
+        p.PostBack()                            ' the page's self-posting form, to the gateway
+        p.PostBack()                            ' the gateway's answer, to the return page
+        Assert.EndsWith("/mobilePaymentConfirmation.aspx", p.Url)
+        Assert.Contains("Payment not received", p.Html)
+        Assert.Contains("<div id=""divFailure"" style=""display:;"">", p.Html)
+        Assert.Contains("<div id=""divSucess"" style=""display:none"">", p.Html)
+        Assert.Equal("Payment pending", PurchaseStatus("PUR5166"))
+        Assert.Equal("Fail", CStr(StandInRows("SELECT Kind FROM payment_log ORDER BY Slno DESC LIMIT 1").Rows(0)(0)))
+
+        Using client As New Net.WebClient()
+            client.DownloadString("http://127.0.0.1:8081/PaymentGateway.ashx?next=paid")
+        End Using
+        p.Open(link) : p.PostBack() : p.PostBack()
+        Assert.Contains("<div id=""divSucess"" style=""display:;"">", p.Html)
+        Dim ihno As String = CStr(StandInRows("SELECT Ihno FROM pending_txns WHERE RefNo = 'PUR5166'").Rows(0)(0))
+        Assert.Contains("<span id=""lblRefno"">" & ihno & "</span>, <span id=""lblScheme"">Pravelo Growth Fund - Direct Growth</span>, <span id=""lblFund"">Pravelo Mutual Fund</span>", p.Html)
+        Assert.Equal("Paid", PurchaseStatus("PUR5166"))
+        StandInRows("UPDATE pending_txns SET Status = 'Payment pending' WHERE RefNo = 'PUR5166'")
+    End Sub
+
+    <Fact>
+    Public Sub KitPagesSaveThePurchaseAndAnswerThroughTheResponsePage()
+        Dim p As New PageClient()
+        p.Open("ReqPurchOMGS.aspx?Mob=P&qparam=" & Encoded("PUR5166"))
+        p.PostBack("btnConfirmpay", "Confirm")
+        Assert.EndsWith("/mobilePurchaseConfirmation_Tech.aspx", p.Url)
+        Dim saved As DataRow = StandInRows("SELECT Fund, Scheme, Status, BankId FROM pending_txns WHERE Acno = '1660003001' ORDER BY Ihno DESC LIMIT 1").Rows(0)
+        Assert.Equal({"166", "GF", "Payment pending", "501100330044"}, saved.ItemArray.Select(Function(v) CStr(v)).ToArray())
+
+        For Each page As String In {"RequestPage.aspx", "TechPayRequest.aspx"}
+            p.Open(page)
+            p.PostBack("BTN_Submit", "Submit")  ' the kit's request, posted to the gateway
+            p.PostBack()
+            p.PostBack()                        ' the answer, through ResponsePage on to mobilePaymentConfirmation
+            Assert.Contains("/mobilePaymentConfirmation.aspx?msg=txn_status%3d0399", p.Url)
+            Assert.Contains("Payment not received", p.Html)
+        Next
+
+        p.Open("RequestPage_Script.aspx")
+        p.PostBack("Button1", "Token")
+        Assert.Matches("name=""hdnToken"" value=""[0-9a-f]{40}""", p.Html)
+        Assert.Contains("id=""frmPurchase""", p.Open("Sample.aspx"))
+        Assert.Contains("id=""form1""", p.Open("FinproPaymentConfirm.aspx"))
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyRequestTypeSendsNoRequestAndSaysSo()
+        Dim p As New PageClient()
+        p.Open("RequestPage.aspx")
+        p.PostBack("TXT_requesttype", "", "BTN_Submit", "Submit")
+        Assert.Contains("Transaction Fail ERROR:", p.Html)
+        Assert.DoesNotContain("PaymentGateway.ashx", p.Html)
+    End Sub
+End Class
