@@ -28,6 +28,13 @@ Public Class PaymentPageTests
         Assert.Contains("<div id=""divSucess"" style=""display:none"">", p.Html)
         Assert.Equal("Payment pending", PurchaseStatus("PUR5166"))
         Assert.Equal("Fail", CStr(StandInRows("SELECT Kind FROM payment_log ORDER BY Slno DESC LIMIT 1").Rows(0)(0)))
+        ' The page's BillDesk-style "msg" (its Pay button posts it), answered on mobilePaymentConfirmation_new.aspx.
+        Dim msg As String = PageClient.Attribute(Text.RegularExpressions.Regex.Match(p.Open(link), "<input name=""msg""[^>]*>").Value, "value")
+        Assert.StartsWith("PRAVELOMF|GFDRGR", msg)
+        p.Open("http://127.0.0.1:8081/PaymentGateway.ashx?msg=" & Uri.EscapeDataString(msg))
+        p.PostBack()
+        Assert.EndsWith("/mobilePaymentConfirmation_new.aspx", p.Url)
+        Assert.Contains("<div id=""divFailure"" style=""display:;"">", p.Html)
 
         Using client As New Net.WebClient()
             client.DownloadString("http://127.0.0.1:8081/PaymentGateway.ashx?next=paid")
