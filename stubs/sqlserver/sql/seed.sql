@@ -190,3 +190,13 @@ INSERT INTO app_version VALUES ('17.0');
 INSERT INTO faqs VALUES
  (1, 'How do I cancel a SIP?', 'Choose the SIP under My SIPs, tap Cancel and confirm with the OTP sent to you.'),
  (2, 'When is the NAV applied?', 'Requests received before 3 pm get the same day''s NAV.');
+-- Purchase payment pages (P04-P05): fund 166 (paid through the payment kit; not among the active funds), Lakshmi Rao's folio there
+-- and her purchase PUR5166, awaiting payment by debit card.
+INSERT INTO schemes VALUES
+ ('166', 'GF', 'DR', 'GR', 'Pravelo Growth Fund - Direct Growth', 'Equity', 'INF000P01GF1', 41.2500, '2026-12-11', 1000, 500, 500, 'Y', 'Nil');
+INSERT INTO folios VALUES
+ ('166', '1660003001', 'ABCPR2468L', 'Lakshmi Rao', 'lakshmi.rao@example.com', '9876500007', '', '1990-01-15', 'Individual', 'Single',
+  '4 Hill Street', 'Bengaluru', 'Karnataka', '560001', 'Indus Coast Bank', '501100330044', 'SB', 'ICBK0000123', '600555002', 'Adyar', '');
+INSERT INTO payment_merchants VALUES ('117', 'Taltevia Asset Mutual Fund', 'TALTEVIAMF', 'tal-chk-117'), ('166', 'Pravelo Mutual Fund', 'PRAVELOMF', 'prv-chk-166');
+INSERT INTO pending_txns (RefNo, Fund, Acno, Scheme, Plan, Opt, TrType, Amount, PayMode, InvDistFlag, ARN, EUIN, Mode, Status, PaymentType, BankId, EntBy) VALUES
+ ('PUR5166', '166', '1660003001', 'GF', 'DR', 'GR', 'P', 5000, 'DCB', 'I', '', '', 'Online', 'Payment pending', 'DCB', 'ICBK~DC~501100330044', 'lakshmi.rao');
