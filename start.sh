@@ -38,8 +38,11 @@ echo $! > "$RUN/sqlserver.pid"
 dotnet "$RUN/bin/mail/Mail.dll" 2525 "$RUN/mail" > "$RUN/mail.log" 2>&1 &
 echo $! > "$RUN/mail.pid"
 
+# Mono's ASP.NET compiles Language="vb" markup with "vbnc", which Debian no longer ships: the SDK's vbc stands in.
+printf '#!/bin/sh\nexec dotnet %s -sdkpath:/usr/lib/mono/4.5 "$@"\n' "$(ls "$(dirname "$(readlink -f "$(command -v dotnet)")")"/sdk/*/Roslyn/bincore/vbc.dll | tail -1)" > "$RUN/bin/vbnc"
+chmod +x "$RUN/bin/vbnc"
 cd "$ROOT/src"
-fastcgi-mono-server4 /applications=/:"$ROOT/src" /socket=tcp:127.0.0.1:9000 /printlog=True > "$RUN/fastcgi.log" 2>&1 &
+PATH="$RUN/bin:$PATH" fastcgi-mono-server4 /applications=/:"$ROOT/src" /socket=tcp:127.0.0.1:9000 /printlog=True > "$RUN/fastcgi.log" 2>&1 &
 echo $! > "$RUN/fastcgi.pid"
 (cd "$ROOT/stubs/services" && exec fastcgi-mono-server4 /applications=/:"$ROOT/stubs/services" /socket=tcp:127.0.0.1:9001 /printlog=True) > "$RUN/services.log" 2>&1 &
 echo $! > "$RUN/services.pid"

@@ -77,13 +77,13 @@ Public Class ShowEnachData
                 dsgetdata = Session("dsgetdata")
                 Dim dsgetbanknames As New DataSet
                 dsgetbanknames = GetBankDetails("", Pan)
-                ddlBankNames.DataSource = dsgetbanknames
+                ddlBankNames.DataSource = dsgetbanknames.Tables(1)
                 If dsgetbanknames.Tables.Count > 0 Then
-                    If dsgetbanknames.Tables(0).Columns.Contains("KeyVal") Then
-                        Keys = dsgetbanknames.Tables(0).Rows(0)("KeyVal")
+                    If dsgetbanknames.Tables(1).Columns.Contains("KeyVal") Then
+                        Keys = dsgetbanknames.Tables(1).Rows(0)("KeyVal")
                     End If
-                    If dsgetbanknames.Tables(0).Columns.Contains("bankname") Then
-                        bankname = dsgetbanknames.Tables(0).Rows(0)("bankname")
+                    If dsgetbanknames.Tables(1).Columns.Contains("bankname") Then
+                        bankname = dsgetbanknames.Tables(1).Rows(0)("bankname")
                     End If
                 End If
 

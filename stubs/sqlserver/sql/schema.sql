@@ -90,7 +90,7 @@ CREATE TABLE IF NOT EXISTS enach_mandates (
     en_bankid TEXT, en_accountnumber TEXT, en_accounttype TEXT, en_ifsccode TEXT, en_status TEXT, en_siamount TEXT,
     en_userid TEXT, en_pan TEXT COLLATE NOCASE, en_txnamount TEXT, en_startdate TEXT, en_enddate TEXT, en_frequency TEXT,
     en_arncode TEXT, en_branch TEXT, en_invdistflag TEXT, en_customfund TEXT, en_acno TEXT, en_bankname TEXT,
-    en_entdt TEXT DEFAULT (datetime('now'))
+    en_entdt TEXT DEFAULT (datetime('now')), en_umrn TEXT
 );
 CREATE TABLE IF NOT EXISTS link_log (
     Slno INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Appno TEXT, Fund TEXT, UserId TEXT, URL TEXT, TrType TEXT,
@@ -297,3 +297,9 @@ CREATE TABLE IF NOT EXISTS dtr_objections (
 );
 CREATE TABLE IF NOT EXISTS ktrackgo_ncts (NctNo TEXT PRIMARY KEY, Fund TEXT, Acno TEXT, NctType TEXT, RecdDate TEXT, Status TEXT);
 CREATE TABLE IF NOT EXISTS test_employees (id TEXT PRIMARY KEY, name TEXT, sal TEXT, doj TEXT);
+
+-- e-NACH pages (P01-P03): the e-mandate gateway's requests and answers as the pages log them.
+CREATE TABLE IF NOT EXISTS enach_gateway_log (
+    Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, RequestString TEXT, ResponseString TEXT, UserId TEXT, Pan TEXT, Ihno TEXT,
+    StatusCode TEXT, LogDate TEXT DEFAULT (datetime('now'))
+);

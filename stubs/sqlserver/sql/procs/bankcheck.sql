@@ -96,11 +96,13 @@ SELECT 1 AS Error_Code, 'No bank branch for this IFSC or MICR' AS Error_Message;
 -- END IF
 
 -- PROCEDURE ktrack_getbanknames_bypan
--- IF EXISTS (SELECT 1 FROM pan_bank_accounts WHERE PAN = @pan AND Fund = @fund)
+-- IF EXISTS (SELECT 1 FROM pan_bank_accounts WHERE PAN = @pan AND (Fund = @fund OR ifnull(@fund, '') = ''))
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;
-SELECT b.BankName, a.BankAcno, a.BankAcType, a.IFSC, b.MICR, b.Branch AS BankBranch, a.DefaultFlag
-  FROM pan_bank_accounts a JOIN bank_branches b ON b.IFSC = a.IFSC WHERE a.PAN = @pan AND a.Fund = @fund ORDER BY a.DefaultFlag DESC;
+SELECT DISTINCT b.BankName, a.BankAcno, a.BankAcType, a.IFSC, b.MICR, b.Branch AS BankBranch, a.DefaultFlag,
+       b.BankName || '|' || substr(a.IFSC, 1, 4) || '|' || a.BankAcno || '|' || a.IFSC AS KeyVal
+  FROM pan_bank_accounts a JOIN bank_branches b ON b.IFSC = a.IFSC WHERE a.PAN = @pan AND (a.Fund = @fund OR ifnull(@fund, '') = '')
+ ORDER BY a.DefaultFlag DESC;
 -- END IF
--- IF NOT EXISTS (SELECT 1 FROM pan_bank_accounts WHERE PAN = @pan AND Fund = @fund)
+-- IF NOT EXISTS (SELECT 1 FROM pan_bank_accounts WHERE PAN = @pan AND (Fund = @fund OR ifnull(@fund, '') = ''))
 SELECT 1 AS Error_Code, 'No bank accounts for this PAN in the fund' AS Error_Message;
 -- END IF
