@@ -3,14 +3,14 @@
 -- PROCEDURE ktrack_EnachBilldesk_get_taltevia
 -- IF EXISTS (SELECT 1 FROM enach_mandates WHERE en_ihno = @ihno AND en_customfund = @customfund AND en_umrn IS NULL)
 SELECT 0 AS Error_code, 'Success' AS Error_Message;
-SELECT en_ihno, en_fund, en_customername, en_pan, en_contact, en_email, en_accountnumber, en_siamount, en_bankid, en_ifsccode,
-       en_bankname AS Bankname, strftime('%d/%m/%Y', en_startdate) AS en_StartDate, strftime('%d/%m/%Y', en_enddate) AS en_EndDate, en_acno,
-       '' AS en_euincode
-  FROM enach_mandates WHERE en_ihno = @ihno;
 -- END IF
 -- IF NOT EXISTS (SELECT 1 FROM enach_mandates WHERE en_ihno = @ihno AND en_customfund = @customfund AND en_umrn IS NULL)
 SELECT 1 AS Error_code, 'URL expired.' AS Error_Message;
 -- END IF
+SELECT en_ihno, en_fund, en_customername, en_pan, en_contact, en_email, en_accountnumber, en_siamount, en_bankid, en_ifsccode,
+       en_bankname AS Bankname, strftime('%d/%m/%Y', en_startdate) AS en_StartDate, strftime('%d/%m/%Y', en_enddate) AS en_EndDate, en_acno,
+       '' AS en_euincode
+  FROM enach_mandates WHERE en_ihno = @ihno;
 
 -- PROCEDURE ktrack_EnachBilldesk_update
 UPDATE enach_mandates SET en_customername = @name, en_pan = @pan, en_contact = @contact, en_email = @email, en_bankname = @bankname,
