@@ -180,8 +180,8 @@ INSERT INTO ktrackgo_ncts VALUES
 INSERT INTO enach_mandates (en_ihno, en_fund, en_customername, en_email, en_contact, en_bankid, en_accountnumber, en_accounttype, en_ifsccode,
     en_status, en_siamount, en_userid, en_pan, en_txnamount, en_startdate, en_enddate, en_frequency, en_arncode, en_branch, en_invdistflag,
     en_customfund, en_acno, en_bankname) VALUES
- (9001, '117', 'Meena Iyer', 'meena.iyer@example.com', '9876500002', 'DRBK', '33004455667', 'SB', 'DRBK0000456', 'Initiated', '10000',
-  'meena.iyer', 'ABCPI5678K', '10000', '2027-01-01', '2030-12-31', 'M', 'ARN-67890', 'KW99', 'M', '117', '1170001002', 'Deccan Rural Bank'),
+ (9001, '117', 'Ravi Kumar', 'ravi.kumar@example.com', '9876500001', 'DRBK', '33004400111', 'SB', 'DRBK0000456', 'Initiated', '10000',
+  'ravi.kumar', 'ABCPK1234F', '10000', '2027-01-01', '2030-12-31', 'M', 'ARN-67890', 'KW99', 'M', '117', '1170001001', 'Deccan Rural Bank'),
  (9002, '120', 'Ravi Kumar', 'ravi.kumar@example.com', '9876500001', 'ICBK', '501100220033', 'SB', 'ICBK0000123', 'Initiated', '25000',
   'ravi.kumar', 'ABCPK1234F', '25000', '2027-02-01', '2031-01-31', 'M', 'ARN-12345', 'CHN01', 'I', '', '1200002002', 'Indus Coast Bank'),
  (9003, '120', 'Ravi Kumar', 'ravi.kumar@example.com', '9876500001', 'ICBK', '501100220033', 'SB', 'ICBK0000123', 'Initiated', '5000',
