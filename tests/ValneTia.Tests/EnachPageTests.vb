@@ -89,13 +89,17 @@ Public Class EnachPageTests
         Assert.StartsWith("ELVONEXB|9003|501100220033:SB:5000.00:Max:20270301:20290228:", RequestMsg(p))
         p.Open(Link("EnachRegd_Trust.aspx", "refno", "9003"))
         Assert.StartsWith("TRUSTMFB|9003|", RequestMsg(p))
-        Dim declined As String = ToGateway(p)
+        ToGateway(p)
         p.PostBack()
         Assert.Contains("<span id=""lblRefNo"">9003</span> failed: <span id=""lblError"">Mandate registration declined by the bank</span>", p.Html)
-        p.Html = declined.Replace("EnachResponse_Trust.aspx", "EnachResponse1.aspx")
-        p.PostBack()
-        Assert.Contains("<span id=""lblRefNo"">9003</span> failed:", p.Html)
         Assert.True(IsDBNull(StandInRows("SELECT en_umrn FROM enach_mandates WHERE en_ihno = 9003").Rows(0)(0)))
+        p.Open(Link("EnachRegd_Trust.aspx", "refno", "9003"))
+        p.Html = ToGateway(p, True).Replace("EnachResponse_Trust.aspx", "EnachResponse1.aspx")
+        p.PostBack()
+        Assert.Matches("9003\(UMRN NO : VNTA\d+\)", p.Html)
+        Dim mails As String() = MailReceived().Skip(before + 1).Select(AddressOf MailText).ToArray()
+        Assert.Contains("To: ravi.kumar@example.com", mails(0))
+        Assert.Contains("To: desk@sunrise-invest.example", mails(1))
     End Sub
 
     <Fact>

@@ -21,8 +21,9 @@ SELECT m.en_ihno, m.en_customername, m.en_email, m.en_contact, m.en_pan, m.en_ac
 -- PROCEDURE ktrack_EnachBilldesk_get
 -- IF EXISTS (SELECT 1 FROM enach_mandates WHERE en_ihno = @ihno)
 SELECT 0 AS Error_Code, 'Success' AS Error_Message, 'N' AS EncryptionFlag;
-SELECT m.*, f.FundName, m.en_branch AS branch, d.Name AS agent_name, d.Email AS agentemail
+SELECT m.*, f.FundName, m.en_branch AS branch, d.Name AS agent_name, d.Name AS agentname, d.Email AS agentemail
   FROM enach_mandates m LEFT JOIN funds f ON f.Fund = m.en_fund LEFT JOIN distributors d ON d.ARN = m.en_arncode WHERE m.en_ihno = @ihno;
+SELECT FundName AS fund_desc FROM funds ORDER BY Fund;
 -- END IF
 -- IF NOT EXISTS (SELECT 1 FROM enach_mandates WHERE en_ihno = @ihno)
 SELECT 1 AS Error_Code, 'No eNACH registration with this number' AS Error_Message, 'N' AS EncryptionFlag;
