@@ -30,8 +30,12 @@ Public Class EnachPageTests
         Assert.Contains("value=""XXXXXXX0111""", p.Html)
         p.PostBack("__EVENTTARGET", "Txtcnfbankacno", "Txtcnfbankacno", "33004400112")
         Assert.Contains("alert('Please Enter valid Account Number')", p.Html)
+        p.PostBack("__EVENTTARGET", "", "Txtcnfbankacno", "33004400111", "txtenddate", "31/12/2027", "btnConfirm", "Confirm")
+        p.PostBack("btnConfirm", "Confirm")
+        Assert.Contains("alert('Gap between start date and end date should be minimum one year')", p.Html)
 
-        p.PostBack("__EVENTTARGET", "", "Txtcnfbankacno", "33004400111", "Txtconfirmamount", "12000", "btnConfirm", "Confirm")
+        p.Open(Link("ShowEnachdata_Common.aspx", "qparam", "9001"))
+        p.PostBack("Txtcnfbankacno", "33004400111", "Txtconfirmamount", "12000", "btnConfirm", "Confirm")
         Assert.StartsWith(PageClient.SiteUrl & "ConfirmenachShowdata.aspx", p.Url)
         Assert.Contains("<span id=""lblamt"">12000</span>", p.Html)
         p.PostBack("btnConfirm", "Confirm")

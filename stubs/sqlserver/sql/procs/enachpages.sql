@@ -13,6 +13,11 @@ SELECT en_ihno, en_fund, en_customername, en_pan, en_contact, en_email, en_accou
   FROM enach_mandates WHERE en_ihno = @ihno;
 
 -- PROCEDURE ktrack_EnachBilldesk_update
+-- The dates come as MM/dd/yyyy.
+-- IF substr(@enddate, 7, 4) || substr(@enddate, 1, 2) || substr(@enddate, 4, 2) < (substr(@startdate, 7, 4) + 1) || substr(@startdate, 1, 2) || substr(@startdate, 4, 2)
+SELECT 0 AS Error_Code, 'Gap between start date and end date should be minimum one year' AS Error_Message;
+-- END IF
+-- IF substr(@enddate, 7, 4) || substr(@enddate, 1, 2) || substr(@enddate, 4, 2) >= (substr(@startdate, 7, 4) + 1) || substr(@startdate, 1, 2) || substr(@startdate, 4, 2)
 UPDATE enach_mandates SET en_customername = @name, en_pan = @pan, en_contact = @contact, en_email = @email, en_bankname = @bankname,
     en_ifsccode = @ifsccode, en_txnamount = @txnamount, en_accountnumber = @Acno,
     en_startdate = substr(@startdate, 7, 4) || '-' || substr(@startdate, 1, 2) || '-' || substr(@startdate, 4, 2),
@@ -20,6 +25,7 @@ UPDATE enach_mandates SET en_customername = @name, en_pan = @pan, en_contact = @
  WHERE en_ihno = @ihno;
 SELECT 0 AS Error_Code, 'Mandate details saved' AS Error_Message;
 SELECT en_ihno AS IHNO FROM enach_mandates WHERE en_ihno = @ihno;
+-- END IF
 
 -- PROCEDURE ktrack_get_enachbilldeskvalues
 -- IF EXISTS (SELECT 1 FROM enach_mandates WHERE en_ihno = @refno)
