@@ -25,7 +25,7 @@ wait_port() {
 
 if [ "$1" = "stop" ]; then stop; exit 0; fi
 stop
-mkdir -p "$RUN/mail" "$RUN/nginx" "$ROOT/src/App_Data" "$ROOT/src/LogFile" "$ROOT/src/DStatement" "$ROOT/src/KtrackGo_Statements" "$ROOT/src/KtrackUploadDoc"
+mkdir -p "$RUN/mail" "$RUN/nginx" "$ROOT/src/App_Data" "$ROOT/src/LogFile" "$ROOT/src/DStatement" "$ROOT/src/KtrackGo_Statements" "$ROOT/src/KtrackUploadDoc" "$ROOT/src/Ktrackgo_DepositSlip"
 rm -f "$RUN"/mail/*.eml
 
 dotnet build "$ROOT/src/ValneTia.vbproj" -nologo -v q

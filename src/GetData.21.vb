@@ -118,7 +118,7 @@ Partial Public Class GetData
             stream.Write(bytes, 0, bytes.Length)
             stream.Close()
             Dim arrFileName() As String = Split(pdf_file_path, "\")
-            Dim str_File_Name() As String = Split(pdf_file_path, "\")
+            Dim str_File_Name() As String = Split(pdf_file_path, IO.Path.DirectorySeparatorChar)
 
 
             ' Only the last path segment, the bare file name, is appended to the
@@ -228,8 +228,8 @@ Partial Public Class GetData
             stream1.Write(bytes1, 0, bytes1.Length)
             stream.Close()
             stream1.Close()
-            Dim str_File_Name() As String = Split(pdf_file_pathaxis, "\")
-            Dim str_File_Name1() As String = Split(pdf_file_pathhdfc, "\")
+            Dim str_File_Name() As String = Split(pdf_file_pathaxis, IO.Path.DirectorySeparatorChar)
+            Dim str_File_Name1() As String = Split(pdf_file_pathhdfc, IO.Path.DirectorySeparatorChar)
             Dim Pathaxis As String = ConfigurationManager.AppSettings("KtrackGoDepositSlip") & str_File_Name(UBound(str_File_Name))
             Dim pathhdfc As String = ConfigurationManager.AppSettings("KtrackGoDepositSlip") & str_File_Name1(UBound(str_File_Name1))
 

@@ -1,7 +1,7 @@
 ' Stand-in for Microsoft.Office.Interop.Excel.dll (COM interop with Microsoft Excel, a host program
-' that this machine lacks). Only what GetData.21.vb and SmartService.53.svc.vb use. Blank workbooks,
-' sheet names and cells live in memory; opening a workbook from a file and saving one need Excel, so
-' they throw NotSupportedException.
+' that this machine lacks). Only what GetData.21.vb and SmartService.53.svc.vb use. Workbooks, sheet
+' names and cells live in memory; a workbook is opened from, and saved as, an XML Spreadsheet 2003
+' file (the form the ReportViewer stand-in renders).
 Namespace Microsoft.Office.Interop.Excel
 
     ' Only named by an Imports alias in SmartService.53.svc.vb.
@@ -21,12 +21,10 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class Workbooks
         Private ReadOnly items As New List(Of Workbook)
 
-        ' A blank workbook; a template file cannot be opened without Excel.
+        ' A blank workbook, or one made from the sheets of a template file.
         Public Function Add(Optional ByVal Template As Object = Nothing) As Workbook
-            If Template IsNot Nothing Then
-                Throw New NotSupportedException("Excel is not available in this environment: cannot open workbook '" & Template.ToString() & "'.")
-            End If
             Dim wb As New Workbook(Me)
+            If Template IsNot Nothing Then wb.Load(CStr(Template))
             items.Add(wb)
             Return wb
         End Function
@@ -72,8 +70,32 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         Public Sub SaveCopyAs(ByVal Filename As Object)
-            Throw New NotSupportedException("Excel is not available in this environment: cannot save workbook as '" & Convert.ToString(Filename) & "'.")
+            Dim xml As New XElement(Ss + "Workbook", New XAttribute(XNamespace.Xmlns + "ss", Ss.NamespaceName),
+                allSheets.items.Select(Function(ws) New XElement(Ss + "Worksheet", New XAttribute(Ss + "Name", ws.Name), New XElement(Ss + "Table",
+                    ws.Rows().Select(Function(r) New XElement(Ss + "Row", r.Select(Function(v) New XElement(Ss + "Cell",
+                        New XElement(Ss + "Data", New XAttribute(Ss + "Type", "String"), Convert.ToString(v))))))))))
+            IO.File.WriteAllText(CStr(Filename), "<?xml version=""1.0""?>" & xml.ToString())
         End Sub
+
+        ' The sheets of an XML Spreadsheet file, in its order, in place of the blank one.
+        Friend Sub Load(ByVal path As String)
+            allSheets.items.Clear()
+            For Each sheet In XDocument.Load(path).Root.Elements(Ss + "Worksheet")
+                Dim ws As New Worksheet(allSheets, sheet.Attribute(Ss + "Name").Value)
+                allSheets.items.Add(ws)
+                Dim r As Integer = 0
+                For Each row In sheet.Descendants(Ss + "Row")
+                    r += 1
+                    Dim c As Integer = 0
+                    For Each cell In row.Elements(Ss + "Cell")
+                        c += 1
+                        ws.Cells(r, c) = cell.Value
+                    Next
+                Next
+            Next
+        End Sub
+
+        Private Shared ReadOnly Ss As XNamespace = "urn:schemas-microsoft-com:office:spreadsheet"
 
         ' Nothing is ever saved here, so SaveChanges has no effect.
         Public Sub Close(Optional ByVal SaveChanges As Object = Nothing, Optional ByVal Filename As Object = Nothing, Optional ByVal RouteWorkbook As Object = Nothing)
@@ -149,6 +171,12 @@ Namespace Microsoft.Office.Interop.Excel
             Dim at As Integer = target.owner.items.IndexOf(target)
             target.owner.items.Insert(If(Before Is Nothing, at + 1, at), copyOf)
         End Sub
+
+        ' The filled rows, each as its cells from column 1 to the last filled one.
+        Friend Function Rows() As IEnumerable(Of Object())
+            If values.Count = 0 Then Return Enumerable.Empty(Of Object())()
+            Return Enumerable.Range(1, CInt(values.Keys.Max() >> 20)).Select(Function(r) Enumerable.Range(1, CInt(values.Keys.Where(Function(k) (k >> 20) = r).Select(Function(k) k And &HFFFFF).DefaultIfEmpty(0).Max())).Select(Function(c) Cells(r, c)).ToArray())
+        End Function
 
         Private Shared Function CellKey(ByVal row As Integer, ByVal column As Integer) As Long
             If row < 1 OrElse column < 1 Then Throw New ArgumentOutOfRangeException("Cells", "Rows and columns start at 1.")

@@ -1,6 +1,7 @@
 ' Stand-in for Microsoft.ReportViewer.WebForms.dll (the ReportViewer control for SQL Server Reporting
 ' Services). Only what GetData.21.vb uses, plus the credentials interface its MyReportServerCredentials
-' implements. No report server exists here: ServerReport.Render throws instead of returning a report.
+' implements. No report server exists here: ServerReport.Render renders plainly, as an Excel (XML
+' Spreadsheet 2003) workbook with one sheet named after the report that lists its path and parameters.
 Imports System.Net
 Imports System.Security.Principal
 
@@ -53,10 +54,24 @@ Namespace Microsoft.Reporting.WebForms
                                ByRef mimeType As String, ByRef encoding As String,
                                ByRef fileNameExtension As String, ByRef streams As String(),
                                ByRef warnings As Warning()) As Byte()
-            Throw New NotSupportedException(String.Format(
-                "Report server not available in this environment: cannot render report '{0}' from {1} as {2}.",
-                ReportPath, If(ReportServerUrl Is Nothing, "(no server URL)", ReportServerUrl.ToString()), format))
+            If Not String.Equals(format, "Excel", StringComparison.OrdinalIgnoreCase) Then
+                Throw New NotSupportedException("Only the Excel rendering is made here, not " & format & ".")
+            End If
+            Dim rows = {New String() {"Report", ReportPath}}.Concat(parameters.Select(Function(p) New String() {p.Name, p.Value}))
+            Dim name As String = ReportPath.Split("/"c).Last()
+            Dim xml As New XElement(Ss + "Workbook", New XAttribute(XNamespace.Xmlns + "ss", Ss.NamespaceName),
+                New XElement(Ss + "Worksheet", New XAttribute(Ss + "Name", name.Substring(0, Math.Min(31, name.Length))),
+                    New XElement(Ss + "Table", rows.Select(Function(r) New XElement(Ss + "Row",
+                        r.Select(Function(v) New XElement(Ss + "Cell", New XElement(Ss + "Data", New XAttribute(Ss + "Type", "String"), v))))))))
+            mimeType = "application/vnd.ms-excel"
+            encoding = "utf-8"
+            fileNameExtension = "xls"
+            streams = New String() {}
+            warnings = New Warning() {}
+            Return System.Text.Encoding.UTF8.GetBytes("<?xml version=""1.0""?>" & xml.ToString())
         End Function
+
+        Private Shared ReadOnly Ss As XNamespace = "urn:schemas-microsoft-com:office:spreadsheet"
     End Class
 
 End Namespace

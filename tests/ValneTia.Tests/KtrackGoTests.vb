@@ -64,8 +64,15 @@ Public Class KtrackGoTests
         Dim byArn = Ask("Dashboard_Krackgo_New", "fund", "117", "trdate", "2026-10-01", "branch", "CHN01", "requid", "chn01.desk", "reqsource", "W", "Frequency", "M")
         Assert.Contains(CType(byArn("DtData"), ArrayList).Cast(Of Dictionary(Of String, Object)), Function(r) CStr(r("ARN")) = "ARN-12345" AndAlso CStr(r("TrType")) = "SIP")
         Assert.Equal("NCT1001", Cell(Ask("GetNCTKtrackgo", "fund", "117", "requid", "chn01.desk", "reqsource", "W"), "DtData", "NctNo"))
-        ' The report server stand-in refuses to render, so the deposit slip ends in the data layer's error.
-        Assert.Equal("100", Cell(Ask("DepositSlip_Ktrackgo", "Fund", "117", "Trdate", "14/12/2026", "Branch", "CHN01", "RefNo", "R1"), "Dtinformation", "Error_Code"))
+        ' The deposit slip is rendered by the report server stand-in and served from the deposit-slip folder; the
+        ' test variant merges the two banks' slips into one workbook.
+        Dim slip As String = Cell(Ask("DepositSlip_Ktrackgo", "Fund", "117", "Trdate", "14/12/2026", "Branch", "CHN01", "RefNo", "R1"), "Dtinformation", "Path")
+        Using client As New Net.WebClient()
+            Assert.Contains("<ss:Data ss:Type=""String"">12/14/2026</ss:Data>", client.DownloadString(slip))
+        End Using
+        Dim merged As String = IO.File.ReadAllText(Cell(Ask("DepositSlip_Ktrackgo_Test", "Fund", "117", "Trdate", "14/12/2026", "Branch", "CHN01", "RefNo", "R1", "email", ""), "Dtinformation", "Path"))
+        Assert.Contains("ss:Name=""HDFC Bank Hard Copy""", merged)
+        Assert.Contains("ss:Name=""Kbolt Go - Axis Bank Hard Copy""", merged)
     End Sub
 
     <Fact>
