@@ -259,6 +259,7 @@ Partial Public Class GetData
             request.ContentLength = byteArray.Length
             Dim datastream As Stream = request.GetRequestStream()
             datastream.Write(byteArray, 0, byteArray.Length)
+            datastream.Close()
 
             Dim response As HttpWebResponse
             response = request.GetResponse()
@@ -266,6 +267,7 @@ Partial Public Class GetData
             Dim reader As StreamReader = New StreamReader(response.GetResponseStream)
 
             Dim readData As String = reader.ReadToEnd()
+            reader.Close()
             Dim status As String = readData.Split(",")(0).Split(":")(1).Trim(""""c)
             Dim Reason As String
             Dim optins As String
@@ -343,6 +345,7 @@ Partial Public Class GetData
             request.ContentLength = byteArray.Length
             Dim datastream As Stream = request.GetRequestStream()
             datastream.Write(byteArray, 0, byteArray.Length)
+            datastream.Close()
 
             Dim response As HttpWebResponse
             response = request.GetResponse()
@@ -350,6 +353,7 @@ Partial Public Class GetData
             Dim reader As StreamReader = New StreamReader(response.GetResponseStream)
 
             Dim readData As String = reader.ReadToEnd()
+            reader.Close()
 
             Return readData
 

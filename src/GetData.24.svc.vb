@@ -180,12 +180,14 @@ Partial Public Class GetData
             request.ContentLength = byteArray.Length
             Dim dataStream As Stream = request.GetRequestStream()
             dataStream.Write(byteArray, 0, byteArray.Length)
+            dataStream.Close()
             ' A non-success HTTP status throws a WebException here, which the catch turns into
             ' error code 100. The raw response text is returned without being parsed.
             Dim response As HttpWebResponse = request.GetResponse()
             Dim responseStream As Stream = response.GetResponseStream()
             Dim reader = New StreamReader(responseStream)
             Dim ResMsg As String = reader.ReadToEnd()
+            reader.Close()
 
             Return ResMsg
         Catch ex As Exception
