@@ -199,7 +199,7 @@ Partial Public Class SmartService
 
                 ' Every field, including Password and Soapwd, is decoded individually before the
                 ' insert. The encoded forms are what appear in the request log.
-                encDataset = obj.InsertSOARequestByValues(dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, obj1.Decode(Fund), obj1.Decode(EmailID), obj1.Decode(Folio), obj1.Decode(Pan), obj1.Decode(Soapwd), obj1.Decode(Soaflag), obj1.Decode(Broker), obj1.Decode(Brokermail), obj1.Decode(Userid), obj1.Decode(Loginflag), obj1.Decode(Password), obj1.Decode(Source), obj1.Decode(reqip), obj1.Decode(reqBy), obj1.Decode(remarks), obj1.Decode(Device))
+                encDataset = obj.InsertSOARequestByValues(dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, obj1.Decode(Fund), obj1.Decode(EmailID), obj1.Decode(Folio), obj1.Decode(Pan), obj1.Decode(Soapwd), obj1.Decode(Soaflag), obj1.Decode(Broker), obj1.Decode(Brokermail), obj1.Decode(Userid), obj1.Decode(Loginflag), obj1.Decode(Password), obj1.Decode(Source), obj1.Decode(Device), obj1.Decode(reqip), obj1.Decode(reqBy), obj1.Decode(remarks))
 
                 If encDataset.Tables.Count > 1 Then
 

@@ -175,9 +175,7 @@ Partial Public Class SmartService
                                         Soapwd3 = obj1.Decode(Soapwd)
                                         Pan_No = obj1.Decode(Pan)
 
-                                        ' This branch passes ReqBy as received, while the A and C
-                                        ' branches pass the decoded Req_by.
-                                        encDataset = obj.getAccountstatement(Emailid3, Soapwd3, Ad_Password1, Pan_No, Fund_Code, Folio_No, Broker_Code, Broker_Email, User_Id, ReqBy, Login_flag, obj1.Decode(FromDate), obj1.Decode(ToDate), obj1.Decode(StmtFlag))
+                                        encDataset = obj.getAccountstatement(Emailid3, Soapwd3, Ad_Password1, Pan_No, Fund_Code, Folio_No, Broker_Code, Broker_Email, User_Id, Req_by, Login_flag, obj1.Decode(FromDate), obj1.Decode(ToDate), obj1.Decode(StmtFlag))
 
                                         If encDataset.Tables.Count > 0 Then
                                             If encDataset.Tables(0).Rows(0)("Error_Code").ToString() = "0" Then

@@ -44,6 +44,9 @@ Public Class AccountTests
         Assert.Contains("To: suresh.menon@example.com", mails(0))
         Assert.Contains("application/pdf", mails(0))
         Assert.Contains("Subject: Taltevia Asset Mutual Fund -  Registration Acknowledgment", mails(1))
+        Dim login = Function(user As String, password As String) Cell(CallService("GetUserLoginnew_v17", Admin().Concat({"username", user, "password", password, "ReqBy", "I", "LoginMode", "N", "Token", "t", "CustomFund", ""}).ToArray()), "Dtinformation", "Error_Code")
+        Assert.Equal("0", login("suresh.menon", "Suresh@1"))   ' each account logs in with the password it was registered with
+        Assert.Equal("0", login("lata.shah", "Lata@1"))
 
         Dim fund = CallService("Ktrack_registration_Customfund", Admin().Concat({"UserId", "suresh.menon", "CustomFund", "117"}).ToArray())
         Assert.Equal("117", Cell(fund, "DtData", "CustomFund"))

@@ -23,6 +23,24 @@ Public Class FolioTests
     End Sub
 
     <Fact>
+    Public Sub TheMailedReferenceAndOtpLinkAFamilyMembersFoliosAndTheOwnersOwn()
+        Dim link = Sub(userId As String, pan As String, relation As String)
+                       Dim before As Integer = MailReceived().Length
+                       Assert.Equal("0", Cell(Ask("GetOnlinePIN", "Userid", userId, "pan", pan, "mobile", "", "relation", relation), "Dtinformation", "Error_Code"))
+                       Dim mail As String = MailText(MailReceived().Skip(before).Single())
+                       Assert.Contains("To: meena.iyer@example.com", mail)   ' the folio holder's address
+                       Dim refno As String = New EncodingDecoding().Decode(Text.RegularExpressions.Regex.Match(mail, "refno=([^&]+)&").Groups(1).Value)
+                       Dim otp As String = Text.RegularExpressions.Regex.Match(mail, "OTP \((\d+)\)").Groups(1).Value
+                       Assert.Equal("1", Cell(Ask("AssociateFolio", "refno", refno, "otp", "000000", "modulename", "K", "customfund", ""), "Dtinformation", "Error_Code"))
+                       Assert.Equal("0", Cell(Ask("AssociateFolio", "refno", refno, "otp", otp, "modulename", "K", "customfund", ""), "Dtinformation", "Error_Code"))
+                       Assert.Contains("1170001002", Column(Ask("GetFoliobyUserid", "Fund", "", "Userid", userId), "DtData", "Acno"))
+                   End Sub
+        link("ravi.kumar", "ABCPI5678K", "SPOUSE")
+        link("meena.iyer", "ABCPI5678K", "SELF")
+        Assert.Equal("1", Cell(Ask("GetOnlinePIN", "Userid", "ravi.kumar", "pan", "ZZZPZ0000Z", "mobile", "", "relation", "SPOUSE"), "Dtinformation", "Error_Code"))
+    End Sub
+
+    <Fact>
     Public Sub FolioLookupsListFoliosSchemesAndTheFolioMail()
         Dim folios = Column(Ask("GetFoliosByPan", "Fund", "", "PAN", "ABCPK1234F", "Customfund", "", "ModuleName", "K"), "DtData", "Acno")
         Assert.Contains("1170001001", folios)
@@ -42,6 +60,9 @@ Public Class FolioTests
         Assert.Equal("10000.51", Cell(p, "DtData", "CurrentValue"))
         Assert.Equal("200.51", Cell(p, "DtData", "Gain"))
         Assert.Equal("2.05", Cell(p, "DtData", "AbsoluteReturn"))
+        Assert.Equal("3.2", Cell(p, "DtData", "XIRR"))   ' one purchase: its yearly rate
+        Dim eq = Ask("PortfolioInvestmentDetails", "Fund", "117", "Scheme", "EQ", "Plan", "DR", "Opt", "GR", "Folio", "1170001001")
+        Assert.Equal("18.12", Cell(eq, "DtData", "XIRR"))   ' -5000 on 15 Jun, -4500 on 5 Nov, 9999.99 at the NAV of 11 Dec
     End Sub
 
     <Fact>

@@ -15,6 +15,13 @@ Public Class StatementTests
         Dim row As DataRow = Requests("Kind = 'SOA' AND Email = 'meena.iyer@example.com'").Rows(0)
         Assert.Equal("1170001002", row("Folio"))
         Assert.Contains("Request " & row("ReqNo").ToString() & " registered", Cell(ok, "Dtinformation", "Error_Message"))
+        Assert.Equal("I", row("ReqBy"))
+        Dim soa = CallService("InsertSOARequest", Admin().Concat({"Fund", "117", "EmailID", "meena.iyer@example.com", "Folio", "1170001002", "Pan", "ABCPI5678K", "Soapwd", "pdf2", "Soaflag", "O", "Broker", "", "Brokermail", "",
+                                                                  "Userid", "meena.iyer", "Loginflag", "Y", "Password", "", "Source", "APP", "reqip", "10.0.0.1", "reqBy", "I", "remarks", "for the tax return", "Device", "ANDROID"}).ToArray())
+        Assert.Equal("0", Cell(soa, "Dtinformation", "Error_Code"))
+        row = Requests("Kind = 'SOA' AND Pwd = 'pdf2'").Rows(0)
+        Assert.Equal("I", row("ReqBy"))
+        Assert.Equal("for the tax return", row("Remarks"))
 
         Assert.Equal("1", Cell(ask("nobody@example.com", "O"), "Dtinformation", "Error_Code"))
         Assert.Equal("109", Cell(ask("meena.iyer@example.com", ""), "Dtinformation", "Error_Code"))

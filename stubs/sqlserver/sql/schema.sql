@@ -22,7 +22,7 @@ CREATE TABLE IF NOT EXISTS inv_users (
     UserID TEXT PRIMARY KEY COLLATE NOCASE,
     Passwd TEXT, InvName TEXT, PAN TEXT, Email TEXT COLLATE NOCASE, Mobile TEXT, CustomFund TEXT,
     LastLogin TEXT, LastIMEI TEXT, LastOS TEXT,
-    ResetOTP TEXT, OnlinePIN TEXT, PdfPwd TEXT, Refno TEXT
+    ResetOTP TEXT, OnlinePIN TEXT, PdfPwd TEXT
 );
 
 -- Custom funds and the name their mails are signed with (GetCustomFundDesc).
@@ -194,7 +194,7 @@ CREATE TABLE IF NOT EXISTS app_ratings (
 CREATE TABLE IF NOT EXISTS statement_requests (
     ReqNo INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Kind TEXT, Fund TEXT, Folio TEXT, Scheme TEXT,
     PAN TEXT COLLATE NOCASE, Email TEXT COLLATE NOCASE, Pwd TEXT, FromDate TEXT, ToDate TEXT, ReqBy TEXT,
-    UserID TEXT COLLATE NOCASE, Status TEXT DEFAULT 'Queued', ReqDate TEXT DEFAULT (datetime('now'))
+    UserID TEXT COLLATE NOCASE, Status TEXT DEFAULT 'Queued', ReqDate TEXT DEFAULT (datetime('now')), Remarks TEXT
 );
 -- Running reference numbers by type (WB99_GetNextRefno_Cons).
 CREATE TABLE IF NOT EXISTS ref_counters (RefType TEXT PRIMARY KEY, LastNo INTEGER);

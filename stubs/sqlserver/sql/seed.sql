@@ -7,8 +7,8 @@ INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) 
 INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) VALUES ('meena.iyer', 'Ñùùòý¿««', 'Meena Iyer', 'ABCPI5678K', 'meena.iyer@example.com', '9876500002', '117');
 
 -- Their online PINs, and the PDF password of the PIN letter (the PAN), stored converted as above.
-UPDATE inv_users SET OnlinePIN = '4821', PdfPwd = 'ÝÞßÌ×­®¯¨Ú', Refno = 'PIN0001' WHERE UserID = 'ravi.kumar';
-UPDATE inv_users SET OnlinePIN = '7305', PdfPwd = 'ÝÞßÌÕ©ª«¤×', Refno = 'PIN0002' WHERE UserID = 'meena.iyer';
+UPDATE inv_users SET OnlinePIN = '4821', PdfPwd = 'ÝÞßÌ×­®¯¨Ú' WHERE UserID = 'ravi.kumar';
+UPDATE inv_users SET OnlinePIN = '7305', PdfPwd = 'ÝÞßÌÕ©ª«¤×' WHERE UserID = 'meena.iyer';
 
 INSERT INTO custom_funds (CustomFund, FundDesc) VALUES ('117', 'Taltevia Asset Mutual Fund');
 

@@ -106,18 +106,28 @@ SELECT 1 AS Error_Code, 'Invalid folio' AS Error_Message;
 -- END IF
 
 -- Holdings of a folio (one scheme, or all when @scheme is empty) with gain, absolute return and
--- the annualised return since the first transaction as XIRR.
+-- XIRR: the rate at which the holding's processed flows (money in negative, money out and the value at
+-- the NAV date positive), each grown to the NAV date, sum to nothing; Newton's method from 10 %.
 -- PROCEDURE ktrack_calculation_absolute_xirr_V17
 -- IF EXISTS (SELECT 1 FROM holdings WHERE Fund = @fund AND Acno = @folio AND (IFNULL(@scheme, '') = '' OR (Scheme = @scheme AND Plan = @plan AND Opt = @opt)))
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;
-SELECT Scheme, Plan, Opt, SchemeName, Units, NAV, Cost, Value AS CurrentValue, ROUND(Value - Cost, 2) AS Gain,
-       ROUND((Value - Cost) * 100 / Cost, 2) AS AbsoluteReturn,
-       ROUND((pow(Value / Cost, 365.0 / MAX(Days, 1)) - 1) * 100, 2) AS XIRR
-  FROM (SELECT h.Scheme, h.Plan, h.Opt, s.SchemeName, h.Units, s.NAV, h.Cost, ROUND(h.Units * s.NAV, 2) AS Value,
-               julianday(s.NAVDate) - (SELECT julianday(MIN(t.TrDate)) FROM transactions t WHERE t.Fund = h.Fund AND t.Acno = h.Acno AND t.Scheme = h.Scheme) AS Days
-          FROM holdings h JOIN schemes s USING (Fund, Scheme, Plan, Opt)
-         WHERE h.Fund = @fund AND h.Acno = @folio AND (IFNULL(@scheme, '') = '' OR (h.Scheme = @scheme AND h.Plan = @plan AND h.Opt = @opt)))
- ORDER BY Scheme;
+WITH h AS (SELECT h.Fund, h.Acno, h.Scheme, h.Plan, h.Opt, s.SchemeName, h.Units, s.NAV, s.NAVDate, h.Cost, ROUND(h.Units * s.NAV, 2) AS Value
+             FROM holdings h JOIN schemes s USING (Fund, Scheme, Plan, Opt)
+            WHERE h.Fund = @fund AND h.Acno = @folio AND (IFNULL(@scheme, '') = '' OR (h.Scheme = @scheme AND h.Plan = @plan AND h.Opt = @opt))),
+flows AS (SELECT h.Scheme, h.Plan, h.Opt, CASE WHEN t.TrType IN ('Redemption', 'Switch Out') THEN t.Amount ELSE -t.Amount END AS Amount,
+                 (julianday(h.NAVDate) - julianday(t.TrDate)) / 365.0 AS Years
+            FROM h JOIN transactions t ON t.Fund = h.Fund AND t.Acno = h.Acno AND t.Scheme = h.Scheme AND t.Plan = h.Plan AND t.Opt = h.Opt
+           WHERE t.Status = 'Processed' AND t.TrType IN ('Purchase', 'SIP', 'Switch In', 'Redemption', 'Switch Out')
+          UNION ALL SELECT Scheme, Plan, Opt, Value, 0 FROM h),
+xirr(Scheme, Plan, Opt, n, r) AS (SELECT Scheme, Plan, Opt, 0, 0.1 FROM h
+          UNION ALL SELECT x.Scheme, x.Plan, x.Opt, x.n + 1,
+                 x.r - (SELECT SUM(Amount * pow(1 + x.r, Years)) FROM flows f WHERE f.Scheme = x.Scheme AND f.Plan = x.Plan AND f.Opt = x.Opt)
+                     / (SELECT SUM(Amount * Years * pow(1 + x.r, Years - 1)) FROM flows f WHERE f.Scheme = x.Scheme AND f.Plan = x.Plan AND f.Opt = x.Opt)
+            FROM xirr x WHERE x.n < 40)
+SELECT h.Scheme, h.Plan, h.Opt, h.SchemeName, h.Units, h.NAV, h.Cost, h.Value AS CurrentValue, ROUND(h.Value - h.Cost, 2) AS Gain,
+       ROUND((h.Value - h.Cost) * 100 / h.Cost, 2) AS AbsoluteReturn, ROUND(x.r * 100, 2) AS XIRR
+  FROM h JOIN xirr x ON x.Scheme = h.Scheme AND x.Plan = h.Plan AND x.Opt = h.Opt AND x.n = 40
+ ORDER BY h.Scheme;
 -- END IF
 -- IF NOT EXISTS (SELECT 1 FROM holdings WHERE Fund = @fund AND Acno = @folio AND (IFNULL(@scheme, '') = '' OR (Scheme = @scheme AND Plan = @plan AND Opt = @opt)))
 SELECT 1 AS Error_Code, 'No holdings found for this folio' AS Error_Message;

@@ -1,6 +1,7 @@
 -- J04: register an online account (an investor with folios, or one without), register a user
 -- for a custom fund, record a user's answer to the account migration, attach an e-mail to a user.
 
+-- The password is stored in the form login compares (GetConvertedLogin: each character XOR 156).
 -- PROCEDURE ValneTia_InvRegisterV14_V17
 -- IF EXISTS (SELECT 1 FROM inv_users WHERE UserID = @i_UserID)
 SELECT 1 AS Error_Code, 'User ID already exists' AS Error_Message;
@@ -9,9 +10,10 @@ SELECT 1 AS Error_Code, 'User ID already exists' AS Error_Message;
 SELECT 1 AS Error_Code, 'No folio is held under this PAN' AS Error_Message;
 -- END IF
 -- IF NOT EXISTS (SELECT 1 FROM inv_users WHERE UserID = @i_UserID) AND EXISTS (SELECT 1 FROM folios WHERE PAN = @i_PAN)
-WITH RECURSIVE x(i, s) AS (SELECT 0, '' UNION ALL SELECT i + 1, s || char((unicode(substr(upper(@i_PAN), i + 1, 1)) | 156) - (unicode(substr(upper(@i_PAN), i + 1, 1)) & 156)) FROM x WHERE i < length(@i_PAN))
+WITH RECURSIVE x(i, s) AS (SELECT 0, '' UNION ALL SELECT i + 1, s || char((unicode(substr(upper(@i_PAN), i + 1, 1)) | 156) - (unicode(substr(upper(@i_PAN), i + 1, 1)) & 156)) FROM x WHERE i < length(@i_PAN)),
+p(i, s) AS (SELECT 0, '' UNION ALL SELECT i + 1, s || char((unicode(substr(@i_passwd, i + 1, 1)) | 156) - (unicode(substr(@i_passwd, i + 1, 1)) & 156)) FROM p WHERE i < length(@i_passwd))
 INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund, OnlinePIN, PdfPwd)
-SELECT @i_UserID, @i_passwd, trim(@i_Fname || ' ' || @i_lname), upper(@i_PAN), @i_mailid, @i_mobile, '', printf('%04d', abs(random()) % 10000), s FROM x WHERE i = length(@i_PAN);
+SELECT @i_UserID, p.s, trim(@i_Fname || ' ' || @i_lname), upper(@i_PAN), @i_mailid, @i_mobile, '', printf('%04d', abs(random()) % 10000), x.s FROM x, p WHERE x.i = length(@i_PAN) AND p.i = length(@i_passwd);
 SELECT 0 AS Error_Code, 'Registration successful' AS Error_Message;
 SELECT UserID, InvName, PAN, OnlinePIN AS pwd, PdfPwd AS pdfpwd, Email AS FolioMailid FROM inv_users WHERE UserID = @i_UserID;
 -- END IF
@@ -21,8 +23,9 @@ SELECT UserID, InvName, PAN, OnlinePIN AS pwd, PdfPwd AS pdfpwd, Email AS FolioM
 SELECT 1 AS Error_Code, 'User ID already exists' AS Error_Message;
 -- END IF
 -- IF NOT EXISTS (SELECT 1 FROM inv_users WHERE UserID = @i_UserID)
+WITH RECURSIVE p(i, s) AS (SELECT 0, '' UNION ALL SELECT i + 1, s || char((unicode(substr(@i_passwd, i + 1, 1)) | 156) - (unicode(substr(@i_passwd, i + 1, 1)) & 156)) FROM p WHERE i < length(@i_passwd))
 INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund)
-VALUES (@i_UserID, @i_passwd, trim(@i_Fname || ' ' || @i_lname), upper(@i_PAN), @i_mailid, @i_mobile, @i_customfund);
+SELECT @i_UserID, s, trim(@i_Fname || ' ' || @i_lname), upper(@i_PAN), @i_mailid, @i_mobile, @i_customfund FROM p WHERE i = length(@i_passwd);
 SELECT 0 AS Error_Code, 'Registration successful' AS Error_Message;
 SELECT UserID, InvName, CustomFund, Email AS FolioMailid FROM inv_users WHERE UserID = @i_UserID;
 -- END IF

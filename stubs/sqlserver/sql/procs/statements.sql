@@ -13,8 +13,8 @@ SELECT 1 AS Error_Code, 'No folio is registered with these details' AS Error_Mes
 
 -- PROCEDURE mfstrack_InsertSOArequest_smartService
 -- IF EXISTS (SELECT 1 FROM folios WHERE Email = @i_Emailid AND (IFNULL(@i_folio, 0) = 0 OR Acno = @i_folio))
-INSERT INTO statement_requests (Kind, Folio, PAN, Email, Pwd, ReqBy, UserID)
-VALUES ('SOA', @i_folio, @i_pan, @i_Emailid, @i_soapwd, @reqBy, @i_Userid);
+INSERT INTO statement_requests (Kind, Folio, PAN, Email, Pwd, ReqBy, UserID, Remarks)
+VALUES ('SOA', @i_folio, @i_pan, @i_Emailid, @i_soapwd, @reqBy, @i_Userid, @remarks);
 SELECT 0 AS Error_Code, 'Your statement request is registered' AS Error_Message;
 SELECT ReqNo, Email, Status FROM statement_requests WHERE ReqNo = last_insert_rowid();
 -- END IF
