@@ -4,8 +4,9 @@
 '   "PaymentGatewayStandIn", with the request fields in its query string (key and IV left out), or a
 '   text starting "ERROR" when that setting is empty, as the kit reports failures;
 ' - VerifyPGResponse answers the gateway's response as it came (the stand-in does not encrypt), in the
-'   pipe-separated "name=value" form the callers split. A response not in that form becomes a failed
-'   answer, so a payment counts as paid only when the response itself says so.
+'   pipe-separated "name=value" form the callers split, when the stand-in gateway says it gave that
+'   answer (as the real kit's decryption with the merchant's key refuses any other). Any other
+'   response becomes a failed answer, so a payment counts as paid only when the gateway said so.
 Imports System.Configuration
 Imports System.Text
 
@@ -54,17 +55,30 @@ Namespace DotNetIntegrationKit
 
         ' Key-file form: the stand-in gateway does not encrypt, so the file is not read.
         Public Function VerifyPGResponse(ByVal response As String, ByVal keyFilePath As String) As String
-            Return AsPlainResponse(response)
+            Return AsPlainResponse(response, GivenByTheGateway(response))
         End Function
 
         ' Key and IV form: the stand-in gateway does not encrypt, so key and IV are not used.
         Public Function VerifyPGResponse(ByVal response As String, ByVal key As String, ByVal iv As String) As String
-            Return AsPlainResponse(response)
+            Return AsPlainResponse(response, GivenByTheGateway(response))
         End Function
 
-        ' The response itself when it holds the twelve fields in order; otherwise the twelve fields
-        ' rebuilt from whatever "name=value" pairs it holds, with a failed status unless it gives one.
-        Private Shared Function AsPlainResponse(ByVal response As String) As String
+        ' Whether the stand-in gateway gave this response (it answers "?given=<rqst_token>" with the
+        ' answer it posted under that token).
+        Private Shared Function GivenByTheGateway(ByVal response As String) As Boolean
+            Dim gateway As String = ConfigurationManager.AppSettings("PaymentGatewayStandIn")
+            Dim token As String = Text.RegularExpressions.Regex.Match(If(response, ""), "rqst_token=(\w+)").Groups(1).Value
+            If String.IsNullOrWhiteSpace(gateway) OrElse token = "" Then Return False
+            Using client As New Net.WebClient()
+                Dim given As String = client.DownloadString(gateway.Trim() & If(gateway.Contains("?"), "&", "?") & "given=" & token)
+                Return given <> "" AndAlso given = response.Trim()
+            End Using
+        End Function
+
+        ' The gateway's response itself when it holds the twelve fields in order; otherwise the twelve
+        ' fields rebuilt from whatever "name=value" pairs it holds ("NA" for one it lacks), failed when
+        ' the gateway did not give it or it gives no status.
+        Private Shared Function AsPlainResponse(ByVal response As String, ByVal fromGateway As Boolean) As String
             Dim text As String = If(response, "").Trim()
             Dim parts As String() = text.Split("|"c)
             Dim given As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
@@ -78,22 +92,19 @@ Namespace DotNetIntegrationKit
                 End If
                 If eq > 0 AndAlso Not given.ContainsKey(name) Then given(name) = parts(i).Substring(eq + 1)
             Next
-            If inOrder Then Return text
+            If inOrder AndAlso fromGateway Then Return text
 
-            Dim failed As Boolean = Not given.ContainsKey("txn_status") OrElse given("txn_status").Trim() = ""
+            Dim failed As Boolean = Not fromGateway OrElse Not given.ContainsKey("txn_status") OrElse given("txn_status").Trim() = ""
             Dim fields As New List(Of String)
             For Each name As String In ResponseFields
                 Dim value As String = Nothing
-                If Not given.TryGetValue(name, value) OrElse value = "" Then
-                    value = ""
-                    If name = "txn_amt" Then value = "0"
-                    If failed Then
-                        Select Case name
-                            Case "txn_status" : value = FailedStatus
-                            Case "txn_msg" : value = "failure"
-                            Case "txn_err_msg" : value = "response not in the expected form"
-                        End Select
-                    End If
+                If Not given.TryGetValue(name, value) OrElse value = "" Then value = If(name = "txn_amt", "0", "NA")
+                If failed Then
+                    Select Case name
+                        Case "txn_status" : value = FailedStatus
+                        Case "txn_msg" : value = "failure"
+                        Case "txn_err_msg" : value = If(fromGateway, "response not in the expected form", "not an answer of the gateway")
+                    End Select
                 End If
                 fields.Add(name & "=" & value)
             Next

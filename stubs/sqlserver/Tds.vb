@@ -15,6 +15,7 @@ Public Class TdsSession
     Private ReadOnly client As TcpClient, net As NetworkStream, spid As Integer
     Private ReadOnly o As New MemoryStream          ' tokens of the answer being built
     Private packetSize As Integer = 4096
+    Private database As String = "master"           ' the Initial Catalog of the login
 
     Private Class Param
         Public Name As String, Output As Boolean, Value As Object
@@ -156,7 +157,7 @@ Public Class TdsSession
         Dim version = BitConverter.GetBytes(BitConverter.ToUInt32(m, 4)).Reverse().ToArray()
         packetSize = Math.Max(512, Math.Min(32767, BitConverter.ToInt32(m, 8)))
         Dim field = Function(at As Integer) Encoding.Unicode.GetString(m, BitConverter.ToUInt16(m, at), 2 * BitConverter.ToUInt16(m, at + 2))
-        Dim database = field(68)
+        database = field(68)
         If database = "" Then database = "master"
         Log($"login user={field(40)} database={database} packet size={packetSize}")
         EnvChange(1, database, "master")
@@ -237,7 +238,7 @@ Public Class TdsSession
         End If
         Dim sets As List(Of ResultSet)
         Try
-            sets = RunBlock(sql, args)
+            sets = RunBlock(sql, args, database)
         Catch ex As Exception
             Log("error: " & ex.Message)
             ErrorToken(50000, ex.Message, ProcKey(name)) : Done(&HFE, 2 Or more, 0, 0)

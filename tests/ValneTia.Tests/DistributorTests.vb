@@ -50,6 +50,11 @@ Public Class DistributorTests
         Assert.Equal((before + 2).ToString(), Cell(request, "DtData", "Refno"))
         Dim brokerage = CallService("GetBrokerageDetails", Admin().Concat({"Fund", "117", "ReqBy", "D", "Agent", "ARN-12345"}).ToArray())
         Assert.Equal(Math.Round(CDec(Cell(brokerage, "DtData", "Amount")) * 0.005D, 2), CDec(Cell(brokerage, "DtData", "Brokerage")))
+
+        Dim reports = Function(fund As String) CallService("GetDistMailbackList", Admin().Concat({"CustomFund", fund}).ToArray())
+        Assert.Equal(4, Rows(reports(""), "DtData").Count)
+        Assert.Equal("SIP registrations", Cell(reports("117"), "DtData", "ReportName", 2))
+        Assert.Equal("1", Cell(reports("999"), "Dtinformation", "Error_Code"))
     End Sub
 
     <Fact>

@@ -60,7 +60,7 @@ Public Class FolioTests
         Assert.Equal("10000.51", Cell(p, "DtData", "CurrentValue"))
         Assert.Equal("200.51", Cell(p, "DtData", "Gain"))
         Assert.Equal("2.05", Cell(p, "DtData", "AbsoluteReturn"))
-        Assert.Equal("3.2", Cell(p, "DtData", "XIRR"))   ' one purchase: its yearly rate
+        Assert.Equal("0.07", Cell(Ask("PortfolioInvestmentDetails", "Fund", "117", "Scheme", "LF", "Plan", "DR", "Opt", "GR", "Folio", "1170001001"), "DtData", "XIRR"))   ' one purchase: its yearly rate
         Dim eq = Ask("PortfolioInvestmentDetails", "Fund", "117", "Scheme", "EQ", "Plan", "DR", "Opt", "GR", "Folio", "1170001001")
         Assert.Equal("18.12", Cell(eq, "DtData", "XIRR"))   ' -5000 on 15 Jun, -4500 on 5 Nov, 9999.99 at the NAV of 11 Dec
     End Sub

@@ -63,7 +63,9 @@ Public Class KtrackGoTests
         Assert.Equal("1", Cell(Ask("Dashboard_Krackgo", "Frequency", "Q", "UserId", "chn01.desk"), "Dtinformation", "Error_Code"))
         Dim byArn = Ask("Dashboard_Krackgo_New", "fund", "117", "trdate", "2026-10-01", "branch", "CHN01", "requid", "chn01.desk", "reqsource", "W", "Frequency", "M")
         Assert.Contains(CType(byArn("DtData"), ArrayList).Cast(Of Dictionary(Of String, Object)), Function(r) CStr(r("ARN")) = "ARN-12345" AndAlso CStr(r("TrType")) = "SIP")
-        Assert.Equal("NCT1001", Cell(Ask("GetNCTKtrackgo", "fund", "117", "requid", "chn01.desk", "reqsource", "W"), "DtData", "NctNo"))
+        Dim ncts = Function(fund As String) CType(Ask("GetNCTKtrackgo", "fund", fund, "requid", "chn01.desk", "reqsource", "W")("DtData"), ArrayList).Cast(Of Dictionary(Of String, Object)).Select(Function(r) CStr(r("NctNo"))).ToArray()
+        Assert.Equal({"NCT1001", "NCT1002"}, ncts("117"))   ' each fund's own pending NCTs, from its own database
+        Assert.Equal({"NCT1004"}, ncts("120"))
         ' The deposit slip is rendered by the report server stand-in and served from the deposit-slip folder; the
         ' test variant merges the two banks' slips into one workbook.
         Dim slip As String = Cell(Ask("DepositSlip_Ktrackgo", "Fund", "117", "Trdate", "14/12/2026", "Branch", "CHN01", "RefNo", "R1"), "Dtinformation", "Path")

@@ -73,6 +73,20 @@ Public Class PaymentPageTests
     End Sub
 
     <Fact>
+    Public Sub AnAnswerTheGatewayDidNotGiveIsShownAndRecordedAsFailed()
+        Dim p As New PageClient()
+        p.Open("MobilePurchaseConfirmation1.aspx?Mob=" & Encoded("P") & "&qparam=" & Encoded("PUR5166"))
+        p.PostBack()                            ' to the gateway, which answers unpaid
+        ' The answer changed by hand to a paid one, and posted to the kit's response page.
+        p.Html = p.Html.Replace("txn_status=0399", "txn_status=0300").Replace("txn_msg=failure", "txn_msg=success").Replace("mobilePaymentConfirmation.aspx", "ResponsePage.aspx")
+        p.PostBack()
+        Assert.Contains("/mobilePaymentConfirmation.aspx?msg=txn_status%3d0300", p.Url)
+        Assert.Contains("<div id=""divFailure"" style=""display:;"">", p.Html)
+        Assert.Equal("Payment pending", PurchaseStatus("PUR5166"))
+        Assert.Equal("Fail", CStr(StandInRows("SELECT Kind FROM payment_log ORDER BY Slno DESC LIMIT 1").Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub AnEmptyRequestTypeSendsNoRequestAndSaysSo()
         Dim p As New PageClient()
         p.Open("RequestPage.aspx")

@@ -66,6 +66,21 @@ Public Module ServiceClient
             Function(m) Text.RegularExpressions.Regex.Replace(m.Value.Replace("=" & vbCrLf, ""), "=([0-9A-F]{2})", Function(c) ChrW(Convert.ToInt32(c.Groups(1).Value, 16))))
     End Function
 
+    ''' <summary>The text a PDF shows: the strings of its deflated content streams.</summary>
+    Public Function PdfText(ByVal path As String) As String
+        Dim latin1 As Text.Encoding = Text.Encoding.GetEncoding(28591)
+        Dim shown As New Text.StringBuilder
+        For Each stream As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(latin1.GetString(IO.File.ReadAllBytes(path)), "stream\r?\n(.*?)endstream", Text.RegularExpressions.RegexOptions.Singleline)
+            Dim bytes As Byte() = latin1.GetBytes(stream.Groups(1).Value)
+            Using reader As New IO.StreamReader(New IO.Compression.DeflateStream(New IO.MemoryStream(bytes, 2, bytes.Length - 2), IO.Compression.CompressionMode.Decompress), latin1)
+                For Each s As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(reader.ReadToEnd(), "\((.*?)\)\s*Tj")
+                    shown.AppendLine(s.Groups(1).Value)
+                Next
+            End Using
+        Next
+        Return shown.ToString()
+    End Function
+
     ''' <summary>The DataSet an older operation answers (plain values, no admin keys).</summary>
     Public Function CallDataSet(ByVal operation As String, ByVal ParamArray namesAndValues() As String) As DataSet
         Dim ds As New DataSet

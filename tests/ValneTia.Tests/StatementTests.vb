@@ -36,12 +36,24 @@ Public Class StatementTests
         Dim link As String = Cell(ok, "Dtinformation", "FilePath")
         Assert.StartsWith("http://127.0.0.1:8080/KtrackGo_Statements/1171170001002", link)
         Dim pdf As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "src", "KtrackGo_Statements", link.Substring(link.LastIndexOf("/") + 1))
-        Assert.StartsWith("%PDF", IO.File.ReadAllText(pdf))
+        Dim text As String = PdfText(pdf)
+        Assert.Contains("Folio 1170001002 - Meena Iyer", text)
+        Assert.Contains("Period 01-Apr-2026 to 30-Nov-2026", text)
+        Assert.Contains("Closing balance 113.4800 units", text)
         Assert.Equal("TS", Requests("Kind = 'ACST' AND Folio = '1170001002'").Rows(0)("Scheme"))
 
         Dim mail As String = MailReceived().Skip(before).Single()
         Assert.Contains("To: meena.iyer@example.com", mail)
         Assert.Contains("application/pdf", mail)
+
+        ' Another folio and period: Ravi's equity scheme in June, its purchase and not the later SIP.
+        link = Cell(CallService("InsertAcst_Ktrackgo_New", Admin().Concat({"Fund", "117", "Acno", "1170001001", "Sch", "EQ", "Pln", "DR", "Opt", "GR", "Userid", "ravi.kumar", "Fromdate", "06/01/2026", "Todate", "06/30/2026", "Remarks", "", "Detailed", "Y", "Refno", "", "Requestedby", "I", "IdProof", "", "IdproofSubmitted", "", "Source", "KTRACKGO", "Macid", "", "Macip", "", "Branch", "WEB", "Language", "EN", "SoaType", "N", "MailBack", "N", "MailId", ""}).ToArray()), "Dtinformation", "FilePath")
+        text = PdfText(IO.Path.Combine(IO.Path.GetDirectoryName(pdf), link.Substring(link.LastIndexOf("/") + 1)))
+        Assert.Contains("Folio 1170001001 - Ravi Kumar", text)
+        Assert.Contains("Period 01-Jun-2026 to 30-Jun-2026", text)
+        Assert.Contains("2026-06-15 Purchase: 5000.00 at NAV 49.8778, 100.2450 units", text)
+        Assert.DoesNotContain("SIP", text)
+        Assert.Contains("Closing balance 100.2450 units", text)
     End Sub
 
     <Fact>
@@ -77,6 +89,11 @@ Public Class StatementTests
         Assert.Contains("Capital Gains statement", mail)
         Assert.Contains("application/pdf", mail)
         Assert.Equal("Mailed", Requests("Kind = 'CG' AND Folio = '1200002002'").Rows(0)("Status"))
+        Dim statements As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "src", "App_Data", "Capitalgains")
+        Dim text As String = PdfText(New IO.DirectoryInfo(statements).GetFiles().OrderBy(Function(f) f.LastWriteTimeUtc).Last().FullName)
+        Assert.Contains("Folio 1200002002 - Ravi Kumar", text)
+        Assert.Contains("Period 01-Apr-2025 to 31-Mar-2026", text)
+        Assert.Contains("2026-02-16 Redemption: 100.0000 units for 3010.00, cost 2800.00, gain 210.00", text)
 
         Assert.Contains("Email id is not registered with us", CallPlain("InsertCapitalGainsByFolio", False, "Fund", "120", "Folio", "1209999999", "FromDate", "04/01/2025", "ToDate", "03/31/2026", "Password", "cg1"))
 

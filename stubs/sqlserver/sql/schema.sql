@@ -310,6 +310,8 @@ CREATE TABLE IF NOT EXISTS dist_report_requests (
     RefNo INTEGER PRIMARY KEY AUTOINCREMENT, ReportNo TEXT, ReportType TEXT, Fund TEXT, FromDate TEXT, ToDate TEXT, ARN TEXT,
     PAN TEXT, Acno TEXT, Email TEXT, UserId TEXT, Frequency TEXT, Status TEXT DEFAULT 'Queued', ReqDate TEXT DEFAULT (datetime('now'))
 );
+-- The mail-back reports a distributor can ask for, by custom fund ('' for the registrar's own list).
+CREATE TABLE IF NOT EXISTS dist_mailback_reports (CustomFund TEXT, ReportNo TEXT, ReportName TEXT);
 CREATE TABLE IF NOT EXISTS empanelments (
     Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, ARN TEXT COLLATE NOCASE, Name TEXT, PAN TEXT, Email TEXT, Mobile TEXT,
     AgentPin TEXT, City TEXT, State TEXT, BankName TEXT, BankAcno TEXT, IFSC TEXT, EUIN TEXT, Status TEXT, EntDate TEXT DEFAULT (datetime('now'))

@@ -66,6 +66,9 @@ INSERT INTO nfo_schemes VALUES ('117', 'MC', 'Taltevia Midcap Opportunities Fund
 INSERT INTO countries VALUES ('IN', 'India'), ('AE', 'United Arab Emirates'), ('SG', 'Singapore'), ('US', 'United States');
 INSERT INTO cities VALUES ('Chennai', 'Tamil Nadu', 'IN'), ('Coimbatore', 'Tamil Nadu', 'IN'), ('Bengaluru', 'Karnataka', 'IN'), ('Mysuru', 'Karnataka', 'IN'), ('Mumbai', 'Maharashtra', 'IN'), ('Pune', 'Maharashtra', 'IN');
 INSERT INTO iti_links (slno, ARN, growth, payout, reinvest) VALUES (1, 'ARN-12345', '9101', '9102', '9103'), (2, 'ARN-67890', '9201', '9202', '9203');
+INSERT INTO dist_mailback_reports VALUES
+ ('', 'MFSD248', 'Client-wise SOA'), ('', 'MFSD201', 'Transaction report'), ('', 'MFSD211', 'AUM report'), ('', 'MFSD221', 'Brokerage report'),
+ ('117', 'MFSD248', 'Client-wise SOA'), ('117', 'MFSD201', 'Transaction report'), ('117', 'MFSD231', 'SIP registrations');
 -- Investor profile (J43-J50). Ravi: gender, an extra bank account, two nominees, a FATCA
 -- declaration, and two minors, Aarav with his own folio 1170001003; Meena: gender only.
 INSERT INTO folios VALUES
@@ -181,7 +184,8 @@ INSERT INTO dtr_objections VALUES
 INSERT INTO ktrackgo_ncts VALUES
  ('NCT1001', '117', '1170001001', 'Change of address', '2026-12-01', 'Pending'),
  ('NCT1002', '117', '1170001002', 'Change of bank mandate', '2026-12-03', 'Pending'),
- ('NCT1003', '117', '1170001001', 'Nominee update', '2026-10-20', 'Completed');
+ ('NCT1003', '117', '1170001001', 'Nominee update', '2026-10-20', 'Completed'),
+ ('NCT1004', '120', '1200002002', 'Change of e-mail', '2026-12-07', 'Pending');
 
 -- Pages P06–P14: a SIP of Meena's for the cancellation page, the app version, the FAQ.
 INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN) VALUES
@@ -211,3 +215,8 @@ INSERT INTO enach_mandates (en_ihno, en_fund, en_customername, en_email, en_cont
   'ravi.kumar', 'ABCPK1234F', '25000', '2027-02-01', '2031-01-31', 'M', 'ARN-12345', 'CHN01', 'I', '', '1200002002', 'Indus Coast Bank'),
  (9003, '120', 'Ravi Kumar', 'ravi.kumar@example.com', '9876500001', 'ICBK', '501100220033', 'SB', 'ICBK0000123', 'Initiated', '5000',
   'ravi.kumar', 'ABCPK1234F', '5000', '2027-03-01', '2029-02-28', 'M', 'ARN-12345', 'CHN01', 'I', '', '1200002002', 'Indus Coast Bank');
+
+-- Capital gains (J22): Ravi bought BF units in May 2025 and redeemed them in February 2026.
+INSERT INTO transactions (Fund, Acno, Scheme, Plan, Opt, PAN, TrType, TrDate, Amount, Units, NAV, Status, RefNo, ARN, Mode) VALUES
+ ('120', '1200002002', 'BF', 'DR', 'GR', 'ABCPK1234F', 'Purchase', '2025-05-12', 2800.00, 100.0000, 28.0000, 'Processed', 'TXN0901', '', 'Online'),
+ ('120', '1200002002', 'BF', 'DR', 'GR', 'ABCPK1234F', 'Redemption', '2026-02-16', 3010.00, 100.0000, 30.1000, 'Processed', 'TXN0902', '', 'Online');

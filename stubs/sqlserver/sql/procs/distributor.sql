@@ -209,9 +209,13 @@ SELECT last_insert_rowid() AS Refno;
 -- END IF
 
 -- PROCEDURE ValneTia_GetDistMailbackListV13
+-- IF EXISTS (SELECT 1 FROM dist_mailback_reports WHERE CustomFund = ifnull(@customfund, ''))
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;
-SELECT 'MFSD248' AS ReportNo, 'Client-wise SOA' AS ReportName UNION ALL SELECT 'MFSD201', 'Transaction report'
- UNION ALL SELECT 'MFSD211', 'AUM report' UNION ALL SELECT 'MFSD221', 'Brokerage report';
+SELECT ReportNo, ReportName FROM dist_mailback_reports WHERE CustomFund = ifnull(@customfund, '') ORDER BY rowid;
+-- END IF
+-- IF NOT EXISTS (SELECT 1 FROM dist_mailback_reports WHERE CustomFund = ifnull(@customfund, ''))
+SELECT 1 AS Error_Code, 'No mail-back reports for this fund' AS Error_Message;
+-- END IF
 
 -- PROCEDURE KTrack_Smartservice_BROKDetailsV14
 -- IF EXISTS (SELECT 1 FROM transactions WHERE ARN = @i_Agent AND (ifnull(@i_Fund, '') = '' OR Fund = @i_Fund))

@@ -118,6 +118,7 @@ SELECT ARN, TrType, COUNT(*) AS Transactions, SUM(Amount) AS Amount FROM transac
 SELECT 1 AS Error_Code, 'No transactions since this date' AS Error_Message;
 -- END IF
 
+-- The pending NCTs of the fund whose database the call runs in (FUND117, FUND120: the funds' connection strings).
 -- PROCEDURE KTRACK_NCTDetail
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;
-SELECT NctNo, Acno, NctType, RecdDate FROM ktrackgo_ncts WHERE Status = 'Pending' ORDER BY RecdDate;
+SELECT NctNo, Acno, NctType, RecdDate FROM ktrackgo_ncts WHERE Status = 'Pending' AND 'FUND' || Fund = DB_NAME() ORDER BY RecdDate;
