@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="mobilePaymentConfirmation.aspx.vb" Inherits="ValneTia.mobilePaymentConfirmation" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="mobilePaymentConfirmation_new.aspx.vb" Inherits="ValneTia.mobilePaymentConfirmation_new" %>
 <html>
 <head runat="server" id="Head1"><title>Payment confirmation</title></head>
 <body>

@@ -53,8 +53,20 @@ Public Class PaymentPageTests
         p.Open("ReqPurchOMGS.aspx?Mob=P&qparam=" & Encoded("PUR5166"))
         p.PostBack("btnConfirmpay", "Confirm")
         Assert.EndsWith("/mobilePurchaseConfirmation_Tech.aspx", p.Url)
-        Dim saved As DataRow = StandInRows("SELECT Fund, Scheme, Status, BankId FROM pending_txns WHERE Acno = '1660003001' ORDER BY Ihno DESC LIMIT 1").Rows(0)
-        Assert.Equal({"166", "GF", "Payment pending", "501100330044"}, saved.ItemArray.Select(Function(v) CStr(v)).ToArray())
+        Dim saved As DataRow = StandInRows("SELECT Fund, Scheme, Status, BankId, Amount FROM pending_txns WHERE Acno = '1660003001' ORDER BY Ihno DESC LIMIT 1").Rows(0)
+        Assert.Equal({"166", "GF", "Payment pending", "501100330044", "5000"}, saved.ItemArray.Select(Function(v) CStr(v)).ToArray())
+        ' The Tech page sends the kept purchase through the kit to the gateway, which answers on the confirmation page.
+        Assert.Contains("PaymentGateway.ashx?requestType=T&amp;merchantCode=YOUR_MERCHANT_CODE&amp;merchantTxnRefNo=", p.Html)
+        p.PostBack()
+        p.PostBack()
+        Assert.Contains("<div id=""divFailure"" style=""display:;"">", p.Html)
+        Using client As New Net.WebClient()
+            client.DownloadString("http://127.0.0.1:8081/PaymentGateway.ashx?next=paid")
+        End Using
+        p.Open("mobilePurchaseConfirmation_Tech.aspx") : p.PostBack() : p.PostBack()
+        Assert.Contains("<div id=""divSucess"" style=""display:;"">", p.Html)
+        Assert.Equal("Paid", PurchaseStatus("PUR5166"))
+        StandInRows("UPDATE pending_txns SET Status = 'Payment pending' WHERE RefNo = 'PUR5166'")
 
         For Each page As String In {"RequestPage.aspx", "TechPayRequest.aspx"}
             p.Open(page)
@@ -84,6 +96,30 @@ Public Class PaymentPageTests
         Assert.Contains("<div id=""divFailure"" style=""display:;"">", p.Html)
         Assert.Equal("Payment pending", PurchaseStatus("PUR5166"))
         Assert.Equal("Fail", CStr(StandInRows("SELECT Kind FROM payment_log ORDER BY Slno DESC LIMIT 1").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub ADebitCardPurchaseOfFund117IsConfirmedInItsOwnFundOnlyWhenPaid()
+        ' A distributor's purchase that the investor confirms for debit-card payment (the BillDesk route).
+        Dim saved = CallService("SavePurchaseDetails_Taltevia", Admin().Concat({"i_fund", "117", "i_scheme", "LF", "i_plan", "DR", "i_option", "GR", "i_appno", "BD7001", "i_trtype", "P", "i_amount", "3133", "i_macno", "1170001001",
+            "i_fname", "Ravi", "i_lname", "Kumar", "i_email", "ravi.kumar@example.com", "i_mobileno", "9876500001", "i_disitributorid", "ARN-12345", "i_EUINno", "E123456", "i_entby", "sunrise.admin", "i_pangno", "ABCPK1234F", "Invdistflag", "M", "CustomFund", "117"}).ToArray())
+        Dim ihno As String = Cell(saved, "DtData", "ihno")
+        CallService("ShowTrxnConfirmationData", Admin().Concat({"TrType", "P", "RefNo", "BD7001", "PaymentType", "DCB", "BankId", "ICBK~DC~501100220033", "Upi_OrderId", "", "UserId", "ravi.kumar", "Fund", "117"}).ToArray())
+        Dim pay = Function() As String
+                      Dim p As New PageClient()
+                      Dim msg As String = PageClient.Attribute(Text.RegularExpressions.Regex.Match(p.Open("mobilePurchaseConfirmation_new.aspx?Mob=" & Encoded("P") & "&qparam=" & Encoded("BD7001")), "<input name=""msg""[^>]*>").Value, "value")
+                      p.Open("http://127.0.0.1:8081/PaymentGateway.ashx?msg=" & Uri.EscapeDataString(Net.WebUtility.HtmlDecode(msg)))
+                      Return p.PostBack()
+                  End Function
+        Assert.Contains("<div id=""divFailure"" style=""display:;"">", pay())
+        Assert.Equal("Failed", CStr(StandInRows("SELECT Status FROM payment_log WHERE Kind = 'Fail' AND RefNo = '" & ihno & "'").Rows(0)(0)))
+
+        Using client As New Net.WebClient()
+            client.DownloadString("http://127.0.0.1:8081/PaymentGateway.ashx?next=paid")
+        End Using
+        Assert.Contains("<span id=""lblRefno"">BD7001</span>, <span id=""lblScheme"">Taltevia Liquid Fund - Direct Growth</span>, <span id=""lblFund"">Taltevia Asset Mutual Fund</span></div>", pay())
+        Assert.Equal("Paid", CStr(StandInRows("SELECT Status FROM pending_txns WHERE Ihno = " & ihno).Rows(0)(0)))
+        Assert.Equal("3133", CStr(StandInRows("SELECT Amount FROM payment_log WHERE Kind = 'Confirm' AND Ihno = '" & ihno & "'").Rows(0)(0)))
     End Sub
 
     <Fact>

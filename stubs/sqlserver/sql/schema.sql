@@ -253,7 +253,7 @@ SELECT v.refno, v.trtype, v.Status, v.scheme_desc, v.invname, v.InvDistFlag AS i
        v.invname AS i_Fname, v.euincode AS EuinCode, CASE WHEN v.euincode = '' THEN 'N' ELSE 'Y' END AS EuinValid,
        'N' AS euindeclaration, '' AS SubbrokerArn, v.EntDate AS EntDt, IFNULL(v.PaymentType, '') AS Paymenttype,
        IFNULL(v.BankId, '') AS BANKID, IFNULL(v.UMRN, '') AS UMRN, '' AS nom1, '' AS nom2, '' AS nom3, '' AS nomper1, '' AS nomper2,
-       '' AS nomper3, v.Freq AS sip_freq, v.StartDate AS sip_strtdate, v.EndDate AS sip_enddt, '' AS sip_amt,
+       '' AS nomper3, v.Freq AS sip_freq, v.StartDate AS sip_strtdate, v.EndDate AS sip_enddt, v.Amount AS sip_amt,
        v.email AS Email, v.dd_mobileno AS Mobile, v.refno AS TRefno, v.arncode AS i_Agent, '' AS subarn
 FROM pending_txn_view v;
 
