@@ -5,10 +5,9 @@ Imports System.ServiceModel.Description
 Imports System.ServiceModel.Dispatcher
 
 ''' <summary>
-''' The webHttp endpoint behaviour of SmartService with one addition: a Byte() parameter
-''' (UploadToTempFolder's pFileBytes) binds from its query value as Base64; a value that is not
-''' Base64 binds Nothing, as a missing key does (a fault raised while binding would end Mono's
-''' host process). Registered in web.config as the endpoint behaviour "smartServiceHttp".
+''' The webHttp endpoint behaviour of SmartService. A Byte() parameter (UploadToTempFolder's
+''' pFileBytes) binds from its query value as Base64; a value that is not Base64 binds Nothing, as a
+''' missing key does. Registered in web.config as the endpoint behaviour "smartServiceHttp".
 ''' Mono's host fills no RemoteEndpointMessageProperty (the caller's address that the request logs
 ''' read); where it is missing, it is made from the X-Real-IP header that nginx sets. Nor does it
 ''' give the operations the HttpContext that aspNetCompatibilityEnabled gives on IIS (ImageSave_test
