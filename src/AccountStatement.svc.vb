@@ -124,14 +124,14 @@ Partial Public Class GetData
             Else
                 pdfBuffer = objKfinMothila.Print_AccountStatement("" & Fund & "", p_RefNo, Fromdate1, Solderelmfsoa.StatementFrom.KBOLT, "" & Userid & "", "" & Branch & "", "N", True, False, Solderelmfsoa.LangType.English, False, "", "", "")
             End If
-            If Not IsNothing(pdfBuffer) Then
+            If Not IsNothing(pdfBuffer) AndAlso pdfBuffer.Length > 0 Then
                 If pdfBuffer.Length > 0 Then
 
                     Dim i1 As Integer
                     i1 = CInt(Rnd(1) * 10000)
 
                     Dim StatementFolder As String = Path.GetFullPath(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath.ToString() & "KtrackGo_Statements\")
-                    FilePath = Path.GetFullPath(StatementFolder & Trim(Fund) & Acno & Format(Now, "ddMMyyyyHHmmss") & i1 & ".pdf")
+                    FilePath = Path.GetFullPath(StatementFolder & Trim(Fund) & Acno & Format(Now, "ddMMyyyyHHmmss") & i1 & Guid.NewGuid().ToString("N") & ".pdf")
                     If Not String.Equals(Path.GetDirectoryName(FilePath), StatementFolder.TrimEnd("\"c, "/"c), StringComparison.OrdinalIgnoreCase) Then
                         Throw New ArgumentException("Invalid fund or account number for statement file name")
                     End If
@@ -165,7 +165,7 @@ Partial Public Class GetData
             ds3.Tables.Add(dtBSEFutSchemeTran)
             ds3.Tables(0).TableName = "Dtinformation"
 
-            If mailback.ToUpper = "Y" Then
+            If mailback.ToUpper = "Y" AndAlso Not String.IsNullOrEmpty(FilePath) Then
                 Dim mailbody As Object = Nothing
                 Dim mailAttachmets As String
                 Dim strDisclamer As String = "<font face = 'verdana' size='1'><small><small><BR><BR><BR><p align='justify'><hr size='1'>"
@@ -183,11 +183,11 @@ Partial Public Class GetData
                 Dim sendMailMsg As New MailMessage
                 Try
                     Dim IsMailSent As String = Nothing
-                    Dim SmtpObj As New SmtpClient
+                    Using SmtpObj As New SmtpClient
                     SmtpObj.Host = System.Configuration.ConfigurationManager.AppSettings("Server_komfal").ToString()
                     SmtpObj.Credentials = New NetworkCredential(System.Configuration.ConfigurationManager.AppSettings("smtpUserName_komfal").ToString(), System.Configuration.ConfigurationManager.AppSettings("smtpPassword_komfal").ToString())
                     SmtpObj.Port = Convert.ToInt32(System.Configuration.ConfigurationManager.AppSettings("smtpserverport_komcal").ToString())
-                    SmtpObj.EnableSsl = False
+                    SmtpObj.EnableSsl = True
                     sendMailMsg.From = New System.Net.Mail.MailAddress(System.Configuration.ConfigurationManager.AppSettings("frmEmailid").ToString())
                     sendMailMsg.To.Add(mailid)
                     sendMailMsg.Bcc.Add("archive.one@example.com,archive.two@example.com")
@@ -234,6 +234,7 @@ Partial Public Class GetData
                     sendMailMsg.Headers.Add("X-APIHEADER", "Ktrackgo_Accountstatement" & Acno & "_" & Fund & "_123456_" & Acno)
 
                     SmtpObj.Send(sendMailMsg)
+                    End Using
                 Finally
                     If sendMailMsg IsNot Nothing Then DirectCast(sendMailMsg, IDisposable).Dispose()
                 End Try
