@@ -44,10 +44,10 @@ Partial Public Class GetData
             da.SelectCommand.Parameters.Add("@i_state", SqlDbType.VarChar, 100).Value = state
             da.SelectCommand.Parameters.Add("@i_country", SqlDbType.VarChar, 100).Value = country
             da.SelectCommand.Parameters.Add("@i_Contactperson", SqlDbType.VarChar, 20).Value = contactperson
-            ' A sized parameter cuts longer input to its Size before sending. A 25-character email
-            ' arrives as its first 20 characters. Unsized ones such as @ARN_Code take their length
+            ' A sized parameter cuts longer input to its Size before sending.
+            ' Unsized ones such as @ARN_Code and @i_email take their length
             ' from the value.
-            da.SelectCommand.Parameters.Add("@i_email", SqlDbType.VarChar, 20).Value = email
+            da.SelectCommand.Parameters.Add("@i_email", SqlDbType.VarChar).Value = email
             da.SelectCommand.Parameters.Add("@i_mobilephone", SqlDbType.VarChar, 20).Value = mobile
             da.SelectCommand.Parameters.Add("@i_pan", SqlDbType.VarChar, 25).Value = pan
             da.SelectCommand.Parameters.Add("@i_validitydate", SqlDbType.VarChar, 20).Value = Validitydate

@@ -81,6 +81,7 @@ Public Class DistributorTests
         Assert.Equal("1", Cell(register(""), "Dtinformation", "Error_Code"))
         Assert.Equal("0", Cell(register("AAAFK2222R"), "Dtinformation", "Error_Code"))
         Assert.Contains("Empanelment  ARN-67890", MailReceived().Skip(before).Single())
+        Assert.Equal("care@kaveriwealth.example", StandInRows("SELECT Email FROM empanelments WHERE PAN = 'AAAFK2222R'").Rows(0)(0))
         Assert.Equal("2", Cell(CallService("ValidateArncode_Taltevia", AdminLower().Concat({"Fund", "117", "Arncode", "ARN-67890"}).ToArray()), "Dtinformation", "Error_Code"))
     End Sub
 
