@@ -19,6 +19,10 @@ Public Class ConfirmenachShowdata_Common
             Session("qparam") = qparam
 
             dsgetdata = GetTransactiondetails(qparam, "117")
+            If dsgetdata Is Nothing Then
+                Response.Write("<script>alert('Unable to load the details. Please try again later.');</script>")
+                Exit Sub
+            End If
             Session("dsgetdata") = dsgetdata
             Dim folio As String
             If dsgetdata.Tables(1).Columns.Contains("en_acno") = True Then
@@ -35,7 +39,7 @@ Public Class ConfirmenachShowdata_Common
             enddt = Session("enddt")
             confbankacno = Session("confbankacno")
             bankname = Session("bankname")
-            lblname.InnerText = Session("name").ToString()
+            lblname.InnerText = Convert.ToString(Session("name"))
             lblpan.InnerText = Session("pan")
             lblmail.InnerText = Session("mail")
             lblcontact.InnerText = Session("contact")
@@ -207,6 +211,9 @@ Public Class ConfirmenachShowdata_Common
             End If
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, Date.Now.ToString(), "BILLDESKenach_confirmenach", "")
+            If Not TypeOf ex Is System.Threading.ThreadAbortException Then
+                Response.Write("<script>alert('Unable to register the mandate. Please try again.');</script>")
+            End If
 
         End Try
     End Sub
