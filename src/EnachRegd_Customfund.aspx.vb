@@ -194,6 +194,8 @@ Public Class EnachRegd_Customfund
             msg.Value = Strdata & "|" & ChecksumValue
             obj1.Emandate_BilldeskLog(fund, msg.Value, "", usernames, pan, _itgcode, "")
         Catch ex As Exception
+            msg.Value = ""
+            btnConfirmpay.Visible = False
             WriteLog_WithRef_webhook("EmandateBillDesk Customfund Pageload : 1111", "1111" & ex.Message, "1111" & ex.Source, Date.Now.ToString, "Pageload ", "")
             obj1.WriteLog(ex.Message, ex.Source, Now.ToString, "Pageload EnachRegd_Customfund", "Pageload EnachRegd_Customfund")
         End Try
@@ -269,7 +271,7 @@ abc:
             System.IO.Directory.CreateDirectory(System.AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk")
         End If
         Dim file As System.IO.StreamWriter
-        file = System.IO.File.AppendText(System.AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk" & "\\Error" & DateTime.Now.ToString("ddMMMyyyyhhmmss") & ".log")
+        file = System.IO.File.AppendText(System.AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk" & "\\Error" & DateTime.Now.ToString("ddMMMyyyyhhmmss") & "_" & System.Guid.NewGuid().ToString("N") & ".log")
         Dim str As New System.Text.StringBuilder("")
         str.Append("Error Date      :" & vbTab & Now & vbCrLf)
         str.Append("Module          :" & "DATALAYER" & vbCrLf)
