@@ -115,6 +115,8 @@ Public Class EnachRegd_Trust
         Catch ex As Exception
             WriteLog_WithRef_webhook("EmandateBillDesk Trust Pageload : 1111", "1111" + ex.Message, "1111" + ex.Source, Date.Now.ToString, "Pageload ", "")
             obj1.WriteLog(ex.Message, ex.Source, Now.ToString(), "Pageload EnachRegd_Trust", "Pageload EnachRegd_Trust")
+            msg.Value = ""
+            btnConfirmpay.Visible = False
 
         End Try
 
@@ -191,7 +193,7 @@ Public Class EnachRegd_Trust
             Directory.CreateDirectory(System.AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk")
         End If
 
-        Dim str_log_writer As StreamWriter = File.AppendText(System.AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\Error" & Date.Now.ToString("ddMMMyyyyhhmmss") & ".log")
+        Dim str_log_writer As StreamWriter = File.AppendText(System.AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\Error" & Date.Now.ToString("ddMMMyyyyhhmmss") & "_" & System.Guid.NewGuid().ToString("N") & ".log")
         Dim sb As New StringBuilder("")
         sb.Append("Error Date      :" & vbTab & Now & vbNewLine)
         sb.Append("Module          :" & "DATALAYER" & vbNewLine)
