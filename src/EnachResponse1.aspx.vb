@@ -12,6 +12,7 @@ Public Class EnachResponse1
         Dim Trnmsg As String = ""
         Dim umrnno As String = ""
         Dim strInvstrDistflg As String = ""
+        Dim logged As Boolean = False
 
         Try
             divSucess.Style.Add("display", "none")
@@ -39,7 +40,7 @@ Public Class EnachResponse1
                 ds = obj1.fun_getEmandatedata("", trnno.ToString)
                 Dim dtInfo As New DataSet
                 dtInfo = getInvdistflagDetails(trnno)
-                If dtInfo.Tables.Count > 0 Then
+                If dtInfo.Tables.Count > 1 AndAlso dtInfo.Tables(1).Rows.Count > 0 Then
                     If dtInfo.Tables(1).Columns.Contains("Invdistflag") Then
                         strInvstrDistflg = dtInfo.Tables(1).Rows(0).Item("Invdistflag").ToString
                     End If
@@ -54,14 +55,22 @@ Public Class EnachResponse1
                 lblRefNo.InnerText = trnno
             End If
             obj1.Emandate_BilldeskLog("", "", Trnmsg, "", "", trnno, strMsg)
+            logged = True
             WriteLog_WithRef_webhook("11", Trnmsg, Trnmsg, Now.Date.ToString, "", "")
         Catch ex As Exception
             obj1.WriteLog(ex.Message, ex.Source, Now.ToString(), "Pageload EnachResponse", Trnmsg)
+            If strMsg <> "0300" Then
+                divSucess.Style.Add("display", "none")
+                divDetails.Style.Add("display", "none")
+                divFailure.Style.Add("display", "true")
+                lblRefNo.InnerText = trnno
+            End If
+            If Trnmsg <> "" AndAlso Not logged Then obj1.Emandate_BilldeskLog("", "", Trnmsg, "", "", trnno, strMsg)
         End Try
     End Sub
     Public Sub WriteLog_WithRef_webhook(ByVal Reqrefno As String, ByVal ErrDesc As String, ByVal ErrSrc As String, ByVal DateTime As Date, ByVal ErrIn As String, ByVal callid As String)
         If Not System.IO.Directory.Exists(AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk") Then System.IO.Directory.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk")
-        Dim fs As StreamWriter = File.AppendText(AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\ErrorFile" & System.DateTime.Now.ToString("ddMMMyyyyhhmmss") & ".log")
+        Dim fs As StreamWriter = File.AppendText(AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\ErrorFile" & System.DateTime.Now.ToString("ddMMMyyyyhhmmss") & "_" & System.Guid.NewGuid().ToString("N") & ".log")
         'Write to the file:
         Dim str As New StringBuilder("")
         str.Append("Error Date      :" & vbTab & Now & vbCrLf)
@@ -308,7 +317,7 @@ Public Class EnachResponse1
             trnxdate = dt.ToString("dd-MM-yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
             email = dsgetdata.Tables(1).Rows(0).Item("en_email").ToString
             strcontact = dsgetdata.Tables(1).Rows(0).Item("en_contact").ToString
-            If custname <> "" Then
+            If ARN_Code <> "" Then
                 sb.Append("<html><br>Dear <b>" & ARN_Code & " ,</b>")
             Else
                 sb.Append("<html><br>Dear <b>Distributor</b>")
