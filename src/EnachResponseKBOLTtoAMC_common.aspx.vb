@@ -18,6 +18,8 @@ Partial Class EnachResponse_Common
         Dim msg As String = ""
         Dim ihno As String = ""
         Dim urn As String = ""
+        Dim customerID As String = ""
+        Dim logged As Boolean = False
 
         Try
             divSucess.Style.Add("display", "none")
@@ -28,7 +30,6 @@ Partial Class EnachResponse_Common
             msg = Request.Item("msg").ToString
             WriteLog_WithRef_webhook("11", msg, msg, Now.Date.ToString, "", "")
 
-            Dim customerID As String = ""
             Dim invdistflag As String = ""
 
             If Not msg.Split("|")(14).ToString = "" Then
@@ -70,13 +71,13 @@ Partial Class EnachResponse_Common
 
                 ds = getInvdistflagDetails(customerID)
 
-                If ds.Tables.Count > 0 Then
+                If ds.Tables.Count > 1 AndAlso ds.Tables(1).Rows.Count > 0 Then
                     If ds.Tables(1).Columns.Contains("Invdistflag") Then
                         invdistflag = ds.Tables(1).Rows(0)("Invdistflag").ToString()
                     End If
                 End If
 
-                If ds.Tables.Count > 0 Then
+                If ds.Tables.Count > 1 AndAlso ds.Tables(1).Rows.Count > 0 Then
                     If ds.Tables(1).Columns.Contains("en_initiated_ihno") Then
                         lblReferNo.InnerText = ds.Tables(1).Rows(0)("en_initiated_ihno").ToString()
                     End If
@@ -93,7 +94,7 @@ Partial Class EnachResponse_Common
 
                 lblError.InnerText = msg.Split("|")(24).ToString
 
-                If ds.Tables.Count > 0 Then
+                If ds.Tables.Count > 1 AndAlso ds.Tables(1).Rows.Count > 0 Then
                     If ds.Tables(1).Columns.Contains("en_initiated_ihno") Then
                         lblRefNo.InnerText = ds.Tables(1).Rows(0)("en_initiated_ihno").ToString()
                     End If
@@ -101,19 +102,26 @@ Partial Class EnachResponse_Common
             End If
 
             obj1.Emandate_BilldeskLog("", "", msg, "", "", customerID, ihno)
+            logged = True
 
             'Call descrition log table
             WriteLog_WithRef_webhook("11", msg, msg, Now.Date.ToString, "", "")
 
         Catch ex As Exception
             obj1.WriteLog(ex.Message, ex.Source, Now.ToString, "Pageload EnachResponse", msg)
+            If msg <> "" Then
+                If divSucess.Style("display") <> "true" Then
+                    divFailure.Style.Add("display", "true")
+                End If
+                If Not logged Then obj1.Emandate_BilldeskLog("", "", msg, "", "", customerID, ihno)
+            End If
         End Try
     End Sub
     Public Sub WriteLog_WithRef_webhook(ByVal Reqrefno As String, ByVal ErrDesc As String, ByVal ErrSrc As String, ByVal DateTime As DateTime, ByVal ErrIn As String, ByVal callid As String)
         If Not System.IO.Directory.Exists((System.AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk")) Then
             System.IO.Directory.CreateDirectory((System.AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk"))
         End If
-        Dim filePath As String = System.AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\" & "ErrorFile" & System.DateTime.Now.ToString("ddMMMyyyyhhmmss") & ".log"
+        Dim filePath As String = System.AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\" & "ErrorFile" & System.DateTime.Now.ToString("ddMMMyyyyhhmmss") & "_" & System.Guid.NewGuid().ToString("N") & ".log"
         Dim sw As StreamWriter = File.AppendText(filePath)
         Dim str As New StringBuilder("")
         str.Append("Error Date      :" & vbTab & Now & vbNewLine)
@@ -136,7 +144,7 @@ Partial Class EnachResponse_Common
         If Not System.IO.Directory.Exists((System.AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk")) Then
             System.IO.Directory.CreateDirectory((System.AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk"))
         End If
-        Dim filePath As String = System.AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\" & "TalteviaEnachLog" & System.DateTime.Now.ToString("ddMMMyyyyhhmmss") & ".log"
+        Dim filePath As String = System.AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\" & "TalteviaEnachLog" & System.DateTime.Now.ToString("ddMMMyyyyhhmmss") & "_" & System.Guid.NewGuid().ToString("N") & ".log"
         Dim sw As StreamWriter = File.AppendText(filePath)
         Dim str As New StringBuilder("")
         str.Append("Error Date      :" & vbTab & Now & vbNewLine)
@@ -637,7 +645,8 @@ Partial Class EnachResponse_Common
     Protected Sub btnback_Click(sender As Object, e As EventArgs) Handles btnback.Click
         Try
             Dim strEncrptConn As String = ConfigurationManager.AppSettings("enachbackbtnKW99URL").ToString()
-            Response.Redirect(strEncrptConn)
+            Response.Redirect(strEncrptConn, False)
+            Context.ApplicationInstance.CompleteRequest()
         Catch ex As Exception
             obj1.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "Back button", "Back button")
         End Try
