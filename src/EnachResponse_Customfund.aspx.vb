@@ -65,6 +65,10 @@ Public Class EnachResponse_Customfund
 
             WriteLog_WithRef_webhook("11", ResponceComonBit, ResponceComonBit, Now.Date.ToString(), "", "")
         Catch ex As Exception
+            If TrProceCode <> "0300" Then
+                divFailure.Style.Add("display", "true")
+                lblRefNo.InnerText = TrnxRefno
+            End If
             obj1.WriteLog(ex.Message, ex.Source, Now.ToString(), "Pageload EnachResponse", ResponceComonBit)
         End Try
     End Sub
@@ -73,7 +77,7 @@ Public Class EnachResponse_Customfund
             System.IO.Directory.CreateDirectory(System.AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk")
         End If
         Dim MyLogText As System.IO.StreamWriter
-        MyLogText = IO.File.AppendText(AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\ErrorFile" & System.DateTime.Now.ToString("ddMMMyyyyhhmmss") & ".log")
+        MyLogText = IO.File.AppendText(AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\ErrorFile" & System.DateTime.Now.ToString("ddMMMyyyyhhmmss") & "_" & System.Guid.NewGuid().ToString("N") & ".log")
 
         Dim ErrorBuilder As New StringBuilder("")
         ErrorBuilder.Append("Error Date      :" & vbTab & Now & vbCrLf)
@@ -255,7 +259,8 @@ Public Class EnachResponse_Customfund
         Try
 
             Dim enachbackbtnURL As String = ConfigurationManager.AppSettings("enachbackbtnURL").ToString()
-            Response.Redirect(enachbackbtnURL)
+            Response.Redirect(enachbackbtnURL, False)
+            Context.ApplicationInstance.CompleteRequest()
 
         Catch ex As Exception
             obj1.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString(), "Back button", "Back button")
