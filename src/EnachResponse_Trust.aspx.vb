@@ -64,13 +64,17 @@ Public Class EnachResponse_Trust
             WriteLog_WithRef_webhook("11", rspval, rspval, Now.Date.ToString, "", "")
         Catch ex As Exception
             obj1.WriteLog(ex.Message, ex.Source, Now.ToString, "Pageload EnachResponse_Trust", rspval)
+            If str <> "0300" Then
+                divFailure.Style.Add("display", "true")
+                lblRefNo.InnerText = batchref
+            End If
         End Try
     End Sub
     Public Sub WriteLog_WithRef_webhook(ByVal Reqrefno As String, ByVal ErrDesc As String, ByVal ErrSrc As String, ByVal DateTime As DateTime, ByVal ErrIn As String, ByVal callid As String)
         If Not Directory.Exists(AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk") Then
             Directory.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory & "\LogFileBilldesk")
         End If
-        Dim ErrWrite As StreamWriter = File.AppendText(AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\" & "ErrorFile" & Date.Now.ToString("ddMMMyyyyhhmmss") & ".log")
+        Dim ErrWrite As StreamWriter = File.AppendText(AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\" & "ErrorFile" & Date.Now.ToString("ddMMMyyyyhhmmss") & "_" & System.Guid.NewGuid().ToString("N") & ".log")
         Dim sbError As New System.Text.StringBuilder("")
         sbError.Append("Error Date      :" & vbTab & Now & vbCrLf)
         sbError.Append("Module          " & ":DATALAYER" & vbCrLf)
@@ -240,7 +244,8 @@ Public Class EnachResponse_Trust
     Protected Sub btnback_Click(sender As Object, e As EventArgs) Handles btnback.Click
         Try
             Dim backtempurl = ConfigurationManager.AppSettings("TrustenachbackbtnURL").ToString()
-            Response.Redirect(backtempurl)
+            Response.Redirect(backtempurl, False)
+            Context.ApplicationInstance.CompleteRequest()
         Catch ex As Exception
             obj1.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString(), "Back button", "Back button")
         End Try
