@@ -56,13 +56,17 @@ Public Class EnachResponse_new
             WriteLog_WithRef_webhook("11", msg_Req, msg_Req, Now.Date.ToString, "", "")
         Catch ex As Exception
             obj1.WriteLog(ex.Message, ex.Source, Now.ToString, "Pageload EnachResponse", msg_Req)
+            If UniqueRefNo <> "0300" Then
+                divFailure.Style.Add("display", "true")
+                lblRefNo.InnerText = Ref_ID
+            End If
         End Try
     End Sub
     Public Sub WriteLog_WithRef_webhook(ByVal Reqrefno As String, ByVal ErrDesc As String, ByVal ErrSrc As String, ByVal DateTime As DateTime, ByVal ErrIn As String, ByVal callid As String)
         If Not System.IO.Directory.Exists(AppDomain.CurrentDomain.BaseDirectory + "\LogFileBilldesk") Then
             System.IO.Directory.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory + "\LogFileBilldesk")
         End If
-        Dim log As System.IO.StreamWriter = System.IO.File.AppendText(AppDomain.CurrentDomain.BaseDirectory + "\\LogFileBilldesk\\ErrorFile" + DateTime.Now.ToString("ddMMMyyyyhhmmss") + ".log")
+        Dim log As System.IO.StreamWriter = System.IO.File.AppendText(AppDomain.CurrentDomain.BaseDirectory + "\\LogFileBilldesk\\ErrorFile" + DateTime.Now.ToString("ddMMMyyyyhhmmss") + "_" + System.Guid.NewGuid().ToString("N") + ".log")
         Dim logString As StringBuilder = New StringBuilder("")
         logString.Append("Error Date      :" & vbTab & Now & vbNewLine)
         logString.Append("Module          :DATALAYER" & vbNewLine)
@@ -187,6 +191,7 @@ Public Class EnachResponse_new
             obj.htmlBody = sb.ToString
             obj.Send()
             SendEmail_status = mail_message.DeliveryNotificationOptions
+            strMailStatus = SendEmail_status
             If SendEmail_status = "0" Then
                 If (dsgetdata.Tables.Count > 1) Then
                     dsgetdata.Tables(0).TableName = "Dtinformation"
