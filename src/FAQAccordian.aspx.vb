@@ -17,7 +17,7 @@ Public Class FAQAccordian
             Dim ds As New DataSet()
             Dim cm As New Data.SqlClient.SqlCommand
             Dim eConnStringEncrypted = System.Configuration.ConfigurationManager.AppSettings.Get("KARVYMFS").ToString
-            Dim con As New SqlClient.SqlConnection(TamperProofStringDecode(eConnStringEncrypted, "KBCONSTR"))
+            Using con As New SqlClient.SqlConnection(TamperProofStringDecode(eConnStringEncrypted, "KBCONSTR"))
             cm.CommandType = CommandType.StoredProcedure
             cm.CommandText = "ktrack_get_faq_ques_ans"
             cm.CommandType = CommandType.StoredProcedure
@@ -30,8 +30,9 @@ Public Class FAQAccordian
             da.SelectCommand = cm
             da.Fill(dt)
             Return dt
+            End Using
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
     Public Sub BindAccordionUsingRepeater()
