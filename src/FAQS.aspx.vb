@@ -42,7 +42,7 @@ Public Class FAQS
             Dim ds As New DataSet()
             Dim cm As New Data.SqlClient.SqlCommand
             Dim eConnStringEncrypted = System.Configuration.ConfigurationManager.AppSettings.Get("KARVYMFS").ToString
-            Dim con As New SqlClient.SqlConnection(TamperProofStringDecode(eConnStringEncrypted, "KBCONSTR"))
+            Using con As New SqlClient.SqlConnection(TamperProofStringDecode(eConnStringEncrypted, "KBCONSTR"))
             cm.CommandType = CommandType.StoredProcedure
             cm.CommandText = "ktrack_get_faq_questions"
             cm.CommandType = CommandType.StoredProcedure
@@ -55,8 +55,9 @@ Public Class FAQS
             da.SelectCommand = cm
             da.Fill(dt)
             Return dt
+            End Using
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
     Private Function GetAnswerData(ByVal QuestionNo As Integer) As String
@@ -64,7 +65,7 @@ Public Class FAQS
             Dim ds As New DataSet()
             Dim cm As New Data.SqlClient.SqlCommand
             Dim eConnStringEncrypted = System.Configuration.ConfigurationManager.AppSettings.Get("KARVYMFS").ToString
-            Dim con As New SqlClient.SqlConnection(TamperProofStringDecode(eConnStringEncrypted, "KBCONSTR"))
+            Using con As New SqlClient.SqlConnection(TamperProofStringDecode(eConnStringEncrypted, "KBCONSTR"))
             cm.CommandType = CommandType.StoredProcedure
             cm.CommandText = "ktrack_get_faq_answers"
             cm.Parameters.Add("@qno", SqlDbType.Int).Value = QuestionNo
@@ -78,6 +79,7 @@ Public Class FAQS
             Dim answer As String
             answer = ds.Tables(0).Rows(0).Item("answer").ToString
             Return answer
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
