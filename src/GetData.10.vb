@@ -186,7 +186,7 @@ Partial Public Class GetData
             da_Insert.Fill(ds_Insert)
             Return ds_Insert
         Catch ex As Exception
-            WriteLog(ex.Message, ex.Source, Date.Now.ToString, "GetPrimaryPanData", appno)
+            WriteLog(ex.Message, ex.Source, Date.Now.ToString, "KTrack_AddPurConfirm_KOTM_v17", appno)
             Return GetErrorcode(100, "Error occured while processing the Request")
         Finally
 
@@ -232,11 +232,11 @@ Partial Public Class GetData
                 End If
 
                 If EncDec = "Y" Then
-                    Dim smtpServer As New SmtpClient()
+                    Using smtpServer As New SmtpClient()
                     smtpServer.Host = System.Configuration.ConfigurationManager.AppSettings("Server").ToString()
                     smtpServer.Credentials = New Net.NetworkCredential(System.Configuration.ConfigurationManager.AppSettings("smtpUserName").ToString(), System.Configuration.ConfigurationManager.AppSettings("smtpPassword").ToString())
                     smtpServer.Port = Convert.ToInt32(System.Configuration.ConfigurationManager.AppSettings("smtpserverport").ToString())
-                    smtpServer.EnableSsl = False
+                    smtpServer.EnableSsl = True
                     If modulename.ToUpper = "DORVIMEX" And customfund <> "" Then
                         Mail.From = New MailAddress(System.Configuration.ConfigurationManager.AppSettings("CustomfundEmailId").ToString())
                         Mail.Subject = strTitle + " OTP"
@@ -267,7 +267,6 @@ Partial Public Class GetData
                     If modulename.ToUpper = "VELNEBEX" And customfund <> "" Then
                         sBuilder.Append("<tr><td><span>" + "One Time Password for your transaction is " + otp + ". Please do not share this with anyone." + "</b></span></td></><tr><td><br></td></tr>")
                     ElseIf modulename = "" And customfund = "117" Then
-                        sBuilder.Append("<table width='85%'><tr><td><span>Dear <b>Investor,</b></span></td></tr><tr><td><br></td></tr>")
                         sBuilder.Append("<tr><td><span>Greetings from Taltevia Asset Mutual Fund!!</span></td></tr><tr><td><br></td></tr>")
                         sBuilder.Append("<tr><td><span>This is in response to your request for One Time Password (OTP) for your folio number " + folio + " to login</span></td></tr><tr><td><br></td></tr>")
                         sBuilder.Append("<tr><td><span>OTP: " + otp + " (valid for next 15 mints.)</span></td></tr><tr><td><br></td></tr>")
@@ -316,6 +315,7 @@ Partial Public Class GetData
 
                         Return ds_info
                     End If
+                    End Using
                 End If
                 Return ds_info
             Finally
