@@ -33,7 +33,7 @@ Partial Public Class GetData
                     enableauth = ds.Tables(0).Rows(0)("EncryptionFlag")
                 End If
                 If enableauth = "Y" Then
-                    Dim smtpClient As New SmtpClient()
+                    Using smtpClient As New SmtpClient()
                     smtpClient.Host = ConfigurationManager.AppSettings("Server").ToString()
                     smtpClient.Credentials = New System.Net.NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString(), ConfigurationManager.AppSettings("smtpPassword").ToString())
                     smtpClient.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString())
@@ -80,6 +80,7 @@ Partial Public Class GetData
                     _message.Body = builder.ToString
                     _message.Headers.Add("X-APIHEADER", "JallaTix_" + otp + "_All_123456_" + otp)
                     smtpClient.Send(_message)
+                    End Using
                     sresponse = _message.DeliveryNotificationOptions
                     If sresponse = "0" Then
                         dt = New DataTable
@@ -149,7 +150,7 @@ Partial Public Class GetData
                                                   ByVal Scheduleddt As String,
                                                  ByVal CustomFund As String) As DataSet
         Try
-            Dim amnt As Integer = If(amount = "", 0, amount)
+            Dim amnt As Decimal = If(amount = "", 0D, CDec(amount))
             Dim sqlConnection As SqlConnection
             Dim sqlComm As New SqlCommand
             Dim sqlDa As SqlDataAdapter
