@@ -66,7 +66,7 @@ Partial Public Class GetData
             ' The request number goes into the log with the parameter values, so a failure can be
             ' matched to its request.
             Dim pramstr As String = "@Fund=" + Fund + "@Name= " + Name + "@Folio=" + Folio + "@Name= " + Name + "@Email=" + Email + "@Mobile= " + Mobile + "@MailContent= " + Content + "@pan=" + pan + "@query_type=" + qrytype
-            WriteLog_WithRef(Reqno, ex.Message, ex.Source, DateTime.Now.ToString, "ktrack_SIPCancellationReportingdet ", pramstr)
+            WriteLog_WithRef(Reqno, ex.Message, ex.Source, DateTime.Now.ToString, "Ktrack_Savecomplaint ", pramstr)
             Return GetErrorcode_refno(100, "Error occured while processing the Request ", Reqno)
         Finally
         End Try
@@ -86,11 +86,11 @@ Partial Public Class GetData
                 Dim resStr As String = Nothing
                 Email = HttpUtility.UrlDecode(Email)
                 Ds = fnCheckEmail(Email)
-                Dim MailServer As SmtpClient = New SmtpClient
+                Using MailServer As SmtpClient = New SmtpClient
                 MailServer.Host = ConfigurationManager.AppSettings("Server").ToString()
                 MailServer.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString(), ConfigurationManager.AppSettings("smtpPassword").ToString())
                 MailServer.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString)
-                MailServer.EnableSsl = False
+                MailServer.EnableSsl = True
                 ' The investor's address is the sender, so a reply from support goes back to them.
                 ' An address MailAddress cannot parse throws FormatException here and ends in the
                 ' catch, so no mail is sent.
@@ -125,6 +125,7 @@ Partial Public Class GetData
                 Else
                     Return Ds
                 End If
+                End Using
             End Using
         Catch ex As Exception
             WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "", Email + "," + name)
@@ -390,7 +391,7 @@ Partial Public Class GetData
         Catch ex As Exception
             ' Both passwords are masked as **** before the parameters reach the log.
             Dim strParam As String = "@i_Emailid=" + EmailID + ",@i_folio=" + Folio + ",@i_pan=" + Pan + ",@i_soapwd=" + "****" + ",@i_soaflag=" + Soaflag + ",@i_broker=" + Broker + ",@i_brokermail=" + Brokermail + ",@i_Userid=" + Userid + ",@i_LogInFlag=" + Loginflag + ",@Password=" + "****" + ",@source=" + Source + ",@device=" + Device + ",@reqip=" + reqip + ",@reqBy=" + reqBy + ",@remarks=" + remarks
-            WriteLog_WithRef(Reqno, ex.Message, ex.Source, DateTime.Now.ToString(), "ktrack_dividend ", strParam)
+            WriteLog_WithRef(Reqno, ex.Message, ex.Source, DateTime.Now.ToString(), "mfstrack_InsertSOArequest_smartService ", strParam)
             Return GetErrorcode(100, Reqno + "Error occured while processing the Request")
         Finally
         End Try
