@@ -379,7 +379,7 @@ Partial Public Class GetData
             ' The status table is added after the procedure's result sets. Tables(0) is therefore
             ' the procedure's first result set whenever it returned one.
             Ds.Tables.Add(Dtinformation)
-            Ds.Tables(0).TableName = "Dtinformation"
+            Dtinformation.TableName = "Dtinformation"
 
             Return Ds
         Catch ex As Exception
