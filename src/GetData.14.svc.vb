@@ -358,9 +358,9 @@ Partial Public Class GetData
         Catch ex As Exception
             Return GetErrorcode(100, Reqno + "Error occured while processing the Request")
         End Try
-        ' The dataset declared inside Try is out of scope here, so this returns the class-level
-        ' dsgetdata. That happens when providerMFDWEB is not 1.
-        Return dsgetdata
+        ' The dataset declared inside Try is out of scope here, so this returns a new empty
+        ' dataset. That happens when providerMFDWEB is not 1.
+        Return New DataSet
     End Function
     ''' <summary>
     ''' Checks a bank account number against an account in the fund's database.
@@ -393,7 +393,7 @@ Partial Public Class GetData
             WriteLog_WithRef(Reqno, ex.Message, ex.Source, DateTime.Now.ToString, "wb99_RMFPOM_validateBankAccountNumber", strsql)
             Return GetErrorcode(100, Reqno + "Error occured while processing the Request")
         End Try
-        Return dsgetdata
+        Return New DataSet
     End Function
     ''' <summary>
     ''' Looks up contact details by investor name.
