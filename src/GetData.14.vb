@@ -40,7 +40,7 @@ Partial Public Class GetData
             dagetdata.SelectCommand.CommandTimeout = 1000
             ' Fill opens the closed connection itself and closes it again afterwards.
             dagetdata.Fill(dsgetdata)
-            If dsgetdata.Tables.Count > 0 Then
+            If dsgetdata.Tables.Count > 1 Then
                 ' Callers find the status table as "Dtinformation" and the rows as "DtData", by
                 ' name rather than by position.
                 dsgetdata.Tables(0).TableName = "Dtinformation"
@@ -80,7 +80,7 @@ Partial Public Class GetData
                 If dsemail.Tables.Count > 0 And dsemail.Tables(0).Rows.Count > 0 Then
                     ' The e-mail is sent before the log insert. If it throws, the Catch returns
                     ' error 100 and no SMS log row is written.
-                    If dsemail.Tables(0).Rows(0)("Email") <> "" Then
+                    If dsemail.Tables(0).Rows(0)("Email").ToString() <> "" Then
                         fnEmailOTP_byfolio(dsemail.Tables(0).Rows(0)("Email").ToString(), OtpPin, "", "", modulename, customfund, "", "")
                     End If
                 End If
@@ -139,7 +139,7 @@ Partial Public Class GetData
             End If
             Return dsgetdata
         Catch ex As Exception
-            Dim dataval As String = "@i_Folio=" + Folio + "@i_Fund=" + Fund + "@i_TrNo=" + TranNo + "@i_TrType=" + TranType + "@i_MobileNo=" + MobileNo + "@i_OtpNo=" + OtpPin
+            Dim dataval As String = "@i_Folio=" + Folio + "@i_Fund=" + Fund + "@i_TrNo=" + TranNo + "@i_TrType=" + TranType + "@i_MobileNo=" + MobileNo + "@i_OtpNo=" + "****"
             WriteLog_WithRef(ReqNo, ex.Message, ex.Source, DateTime.Now.ToString(), "KTrack_GenerateOTP_New", dataval)
             KTrack_GenerateOTP_New = GetErrorcode(100, ReqNo + "Error occured while processing the Request")
         Finally
@@ -202,7 +202,7 @@ Partial Public Class GetData
 
 
         Catch ex As Exception
-            Dim dataval As String = "@i_Fund=" + Fund + "@i_TrNo=" + TranNo + "@i_TrType=" + TranType + "@i_MobileNo=" + MobileNo + "@i_OtpNo=" + OtpPin
+            Dim dataval As String = "@i_Fund=" + Fund + "@i_TrNo=" + TranNo + "@i_TrType=" + TranType + "@i_MobileNo=" + MobileNo + "@i_OtpNo=" + "****"
             ' Errors from this method are logged under the name KTrack_GenerateOTP_New. Search the
             ' log by that name, not this method's.
             WriteLog_WithRef(ReqNo, ex.Message, ex.Source, DateTime.Now.ToString(), "KTrack_GenerateOTP_New", dataval)
@@ -242,6 +242,7 @@ Partial Public Class GetData
             ' This path uses the class-level con, dagetdata and dsgetdata rather than locals.
             ' Calls on the same instance therefore share them.
             con = New SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            dsgetdata = New DataSet
             dagetdata = New SqlDataAdapter("KTrack_Mob_InsertSMSLog_V17", con)
             dagetdata.SelectCommand.CommandType = CommandType.StoredProcedure
             ' Folio, transaction number and transaction type are always sent empty here, even when
@@ -260,7 +261,7 @@ Partial Public Class GetData
                 dagetdata.SelectCommand.Parameters.Add("@i_Msg", SqlDbType.VarChar, 150).Value = "Dear Investor, Your One Time Password (OTP) is " & OtpPin & " ."
             ElseIf (modulename.ToUpper() = "SRMF" And Customfund <> "") Then
                 dagetdata.SelectCommand.Parameters.Add("@i_Msg", SqlDbType.VarChar, 150).Value = "Dear Investor, Your One Time Password (OTP) is " & OtpPin & " ."
-            ElseIf (modulename.ToUpper() = "185" And Customfund <> "") Then
+            ElseIf (modulename.ToUpper() = "TRUST" And Customfund <> "") Then
                 dagetdata.SelectCommand.Parameters.Add("@i_Msg", SqlDbType.VarChar, 150).Value = "Dear Investor, Your One Time Password (OTP) is " & OtpPin & " - Rgds, Trust Mutual Fund."
             ElseIf (modulename.ToUpper() = "") Then
                 dagetdata.SelectCommand.Parameters.Add("@i_Msg", SqlDbType.VarChar, 150).Value = "Dear Investor, Your One Time Password (OTP) is " & OtpPin & " - NorvaNix."
@@ -339,7 +340,7 @@ Partial Public Class GetData
 
             Return dsgetdata
         Catch ex As Exception
-            Dim dataval As String = "@i_Fund=" + Fund + "@i_TrNo=" + TranNo + "@i_TrType=" + TranType + "@i_MobileNo=" + MobileNo + "@i_OtpNo=" + OtpPin
+            Dim dataval As String = "@i_Fund=" + Fund + "@i_TrNo=" + TranNo + "@i_TrType=" + TranType + "@i_MobileNo=" + MobileNo + "@i_OtpNo=" + "****"
             ' Logged under KTrack_GenerateOTP_New as well.
             WriteLog_WithRef(ReqNo, ex.Message, ex.Source, DateTime.Now.ToString(), "KTrack_GenerateOTP_New", dataval)
             GenerateOTP_EmailOrMobWithCommMod = GetErrorcode(100, ReqNo + "Error occured while processing the Request")
@@ -436,8 +437,8 @@ Partial Public Class GetData
         Catch ex As Exception
             Dim dataval As String = "@pan=" + pan
 
-            WriteLog_WithRef(token, ex.Message, ex.Source, DateTime.Now.ToString(), "KTRACK_getNotifications_Destributor", dataval)
-            checkinvtoken = GetErrorcode(100, token + "Error occured while processing the Request")
+            WriteLog_WithRef(token, ex.Message, ex.Source, DateTime.Now.ToString(), "KTRACK_Primarypancheck", dataval)
+            checkinvtoken = Nothing
         Finally
         End Try
     End Function
