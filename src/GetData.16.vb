@@ -206,7 +206,7 @@ Partial Public Class GetData
             Return ds
         Catch ex As Exception
             Dim strerr As String
-            strerr = "@i_Fund=" & Fund & ",@i_TrType=" & TrType & ",@i_Folio=" & Folio & ",@Ihno=" & Ihno & ",@Amount=" & Amount & ",@MsgTrType=" & MsgTrType & ",@i_MobileNo=" & Mobile & ",@i_OtpNo=" & OtpPin _
+            strerr = "@i_Fund=" & Fund & ",@i_TrType=" & TrType & ",@i_Folio=" & Folio & ",@Ihno=" & Ihno & ",@Amount=" & Amount & ",@MsgTrType=" & MsgTrType & ",@i_MobileNo=" & Mobile & ",@i_OtpNo=" & "****" _
                        & ",@Scheme=" & Scheme
             WriteLog_WithRef(ReqNo, ex.Message, ex.Source, Date.Now.ToString, "Ktrack_MultiRed_Otp", strerr)
             ' The request number is joined straight onto the message with no separator.
