@@ -120,8 +120,8 @@ Partial Public Class GetData
             Return lobjDataSet
         Catch ex As Exception
             Dim strseterror As String
-            strseterror = "Params=" + params.ToString()
-            WriteLog_WithRef(ReqNo, ex.Message, ex.Source, DateTime.Now.ToString, "ktrack_ELSS", strseterror)
+            strseterror = "Params=" + params
+            WriteLog_WithRef(ReqNo, ex.Message, ex.Source, DateTime.Now.ToString, "ktrack_nct_save_change_bankdetails", strseterror)
             Return GetErrorcode(100, ReqNo + "Error occured while processing the Request")
         Finally
         End Try
