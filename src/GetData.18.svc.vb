@@ -46,6 +46,12 @@ Partial Public Class GetData
                         Dim Body As String = "InvName=" & InvName & ",invemail=" & InvEmail & ",invpan=" & InvPan & ",invmobile=" & InvMobile & "distname=" & DistName & ",distuserid=" & DistUserId & ",url=" & Url & ",arncode=" & ArnCode
                         WriteLog_WithRef(Reqno, ex.Message, ex.Source, DateTime.Now.ToString, "eKYCMailSend", Body)
                     End Try
+                Else
+                    If ds.Tables(0).Rows(0)("Error_Code") <> "0" Then
+                        ds2 = ds
+                    Else
+                        ds2 = ds1
+                    End If
                 End If
             End If
 
