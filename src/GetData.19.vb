@@ -283,7 +283,7 @@ Partial Public Class GetData
 
     Public Function GetProfileDataViaPan(ByVal ReqNo As String, ByVal fund As String, ByVal pan As String, ByVal acno As String, ByVal userid As String, ByVal customfund As String) As DataSet
         Try
-            Dim F As Integer = If(acno = "", 0, acno)
+            Dim F As String = If(acno = "", "0", acno)
             Dim enc = New EncodingDecoding()
             Dim ds As New DataSet
             Dim cmd As New SqlCommand
