@@ -205,7 +205,8 @@ Partial Public Class GetData
             objCDOSYSMail.Send()
             objCDOSYSMail = Nothing
         Catch exp As Exception
-            WriteLog(exp.Message, exp.Source, Date.Now.ToString, "SendConfMail", objCDOSYSMail.subject)
+            WriteLog(exp.Message, exp.Source, Date.Now.ToString, "SendConfMail", If(objCDOSYSMail IsNot Nothing, objCDOSYSMail.subject, ""))
+            Throw
         End Try
     End Function
 
