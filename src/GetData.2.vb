@@ -60,7 +60,7 @@ Partial Public Class GetData
                 If UserType.ToUpper = "M" Then
 
                     If Dstraninfo.Tables(1).Columns.Contains("refno1") Then
-                        reference = Dstraninfo.Tables(1).Rows(0).Item("refno1")
+                        reference = Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("refno1"))
 
                     End If
 
@@ -68,21 +68,21 @@ Partial Public Class GetData
                     ' order of these two checks matters.
                     If TranType.ToUpper = "ISIP" Then
                         If Dstraninfo.Tables(1).Columns.Contains("refno") Then
-                            reference = Dstraninfo.Tables(1).Rows(0).Item("refno")
+                            reference = Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("refno"))
 
                         End If
                     End If
 
 
                     If Dstraninfo.Tables(1).Columns.Contains("dd_appno") Then
-                        Folio = Dstraninfo.Tables(1).Rows(0).Item("dd_appno")
+                        Folio = Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("dd_appno"))
 
                     End If
 
                     ' For S and REDEMPTION, REFNO replaces dd_appno as the folio logged below.
                     If TranType.ToUpper = "S" Or TranType.ToUpper = "REDEMPTION" Then
                         If Dstraninfo.Tables(1).Columns.Contains("REFNO") Then
-                            Folio = Dstraninfo.Tables(1).Rows(0).Item("REFNO")
+                            Folio = Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("REFNO"))
 
                         End If
 
@@ -90,7 +90,7 @@ Partial Public Class GetData
 
 
                     If Dstraninfo.Tables(1).Columns.Contains("email") Then
-                        custemail = Dstraninfo.Tables(1).Rows(0).Item("email")
+                        custemail = Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("email"))
                     End If
 
                     ' When dd_email exists it replaces email even if its value is empty. An empty
@@ -135,13 +135,13 @@ Partial Public Class GetData
                     If Dstraninfo.Tables(1).Columns.Contains("agentname") = True And Dstraninfo.Tables(1).Columns.Contains("agentemail") = True Then
                         PrepareMail_TalteviaDIT_Dist(Dstraninfo, dsoutput, "", "pk12354", "", PAn, UserType)
                     End If
-                    ' This check does not depend on the one above. A PAUS row carrying agentname,
-                    ' agentemail and agentmailid goes through both calls.
+                    ' This check applies only when the one above did not send. A PAUS row carrying
+                    ' agentname and agentmailid without agentemail goes through this call.
                     If Dstraninfo.Tables(1).Columns.Contains("trtype") Then
                         ' trtype is compared as stored here, without upper-casing, unlike the
                         ' value passed to the OTP step.
                         If Dstraninfo.Tables(1).Rows(0)("trtype").ToString = "PAUS" Then
-                            If Dstraninfo.Tables(1).Columns.Contains("agentname") = True And Dstraninfo.Tables(1).Columns.Contains("agentmailid") = True Then
+                            If Dstraninfo.Tables(1).Columns.Contains("agentname") = True And Dstraninfo.Tables(1).Columns.Contains("agentmailid") = True And Dstraninfo.Tables(1).Columns.Contains("agentemail") = False Then
                                 PrepareMail_TalteviaDIT_Dist(Dstraninfo, dsoutput, "", "pk12354", "", PAn, UserType)
                             End If
                         End If
@@ -171,7 +171,7 @@ Partial Public Class GetData
                         End If
                         If Dstraninfo.Tables(1).Columns.Contains("trtype") Then
                             If Dstraninfo.Tables(1).Rows(0)("trtype").ToString = "PAUS" Then
-                                If Dstraninfo.Tables(1).Columns.Contains("agentname") = True And Dstraninfo.Tables(1).Columns.Contains("agentmailid") = True Then
+                                If Dstraninfo.Tables(1).Columns.Contains("agentname") = True And Dstraninfo.Tables(1).Columns.Contains("agentmailid") = True And Dstraninfo.Tables(1).Columns.Contains("agentemail") = False Then
                                     PrepareMail_Purchase_SendToDistributor(Dstraninfo, dsoutput, "", "pk12354", "", PAn, UserType)
                                 End If
                             End If
@@ -266,7 +266,7 @@ Partial Public Class GetData
                 End If
                 If Dstraninfo.Tables(1).Columns.Contains("trtype") Then
                     If Dstraninfo.Tables(1).Rows(0)("trtype").ToString = "PAUS" Then
-                        If Dstraninfo.Tables(1).Columns.Contains("agentname") = True And Dstraninfo.Tables(1).Columns.Contains("agentmailid") = True Then
+                        If Dstraninfo.Tables(1).Columns.Contains("agentname") = True And Dstraninfo.Tables(1).Columns.Contains("agentmailid") = True And Dstraninfo.Tables(1).Columns.Contains("agentemail") = False Then
                             PrepareMail_Purchase_SendToDistributor(Dstraninfo, dsoutput, "", "pk12354", "", PAn, UserType)
                         End If
                     End If
