@@ -63,6 +63,7 @@ Partial Public Class GetData
         Dim appno As String = ""
         Dim trxnihno As String = ""
         Dim msgbody As String = ""
+        Dim mailStatus As String = "MailSent Failed to Investor"
         Try
 
             Dim frmEmailid_Taltevia As String
@@ -357,6 +358,7 @@ Partial Public Class GetData
             returnCode = CType(objmail.DeliveryNotificationOptions, String)
             If returnCode = "0" Then
                 Ktrack_SaveLinkLog(trxnihno, appno, Fund, userid, url, taxpayer, "", "Sent to Investor", emailid, "")
+                mailStatus = "Sent to Investor"
 
                 If dsgetdata.Tables.Count > 1 Then
                     ' The DataSet is the caller's object, so these table names stay in effect
@@ -375,5 +377,6 @@ Partial Public Class GetData
             WriteLog(ex.Message(), ex.Source(), DateTime.Now.ToString(), "sendSipCancellation_InvMail", "")
         End Try
 
+        Return mailStatus
     End Function
 End Class
