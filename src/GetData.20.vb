@@ -97,11 +97,11 @@ Partial Public Class GetData
                 Dim msg As New MailMessage
                 Try
                     If ekRead = "Y" Then
-                        Dim client As New SmtpClient
+                        Using client As New SmtpClient
                         client.Host = ConfigurationManager.AppSettings("Server").ToString
                         client.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString, ConfigurationManager.AppSettings("smtpPassword").ToString)
                         client.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString)
-                        client.EnableSsl = False
+                        client.EnableSsl = True
                         msg.From = New MailAddress(ConfigurationManager.AppSettings("frmEmailid").ToString)
                         msg.Subject = "KFintech LanroDexKart OTP"
                         msg.To.Add(email)
@@ -121,6 +121,7 @@ Partial Public Class GetData
                         msg.Body = bstr.ToString
                         msg.Headers.Add("X-APIHEADER", "KFinkart" & "_" & otp & "_" & "All" & "_" & "123456" & "_" & otp)
                         client.Send(msg)
+                        End Using
                     End If
                 Finally
                     If Not msg Is Nothing Then msg.Dispose()
@@ -246,8 +247,9 @@ Partial Public Class GetData
             Try
                 Dim password As String = Nothing
                 email = HttpUtility.UrlDecode(email)
-                Dim client As New SmtpClient
+                Using client As New SmtpClient
                 client.Host = ConfigurationManager.AppSettings("Server89").ToString
+                client.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString)
                 If credential = "" Then
                     client.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString, ConfigurationManager.AppSettings("smtpPassword").ToString)
                     Content = Content + "|Port =" & client.Port.ToString + "|Username =" & CType(client.Credentials, NetworkCredential).UserName.ToString.ToString + "|Password =" & "****"
@@ -256,7 +258,7 @@ Partial Public Class GetData
                     Content = Content + "|Port =" & client.Port.ToString + "|Username =" & CType(client.Credentials, NetworkCredential).UserName.ToString.ToString + "|Password =" & "****"
                 End If
                 client.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString)
-                client.EnableSsl = False
+                client.EnableSsl = True
                 msg.From = New MailAddress(ConfigurationManager.AppSettings("ElvonexEmailId_New1").ToString)
                 msg.To.Add(email)
                 Dim bstr As New StringBuilder
@@ -271,6 +273,7 @@ Partial Public Class GetData
 
                 Ktrack_SaveLinkLog("111", "333", "TEST", email, "", "test", "", "Initiated test mail", email, "")
                 client.Send(msg)
+                End Using
                 password = CStr(CInt(msg.DeliveryNotificationOptions))
                 If password = "0" Then
                     Ktrack_SaveLinkLog("111", "333", "TEST", email, "", "test", "", "sent test mail", email, "")

@@ -98,7 +98,7 @@ Public Class KtrackGoTests
         Assert.Equal("SUCCESS1", CallServiceAsIs("testmail", "email", "meena.iyer@example.com", "content", "probe-82", "credential", "89"))
         Assert.Equal("0", Cell(Ask("TestMailForCurrency", "ToEmail", "ravi.kumar@example.com", "Amount", "1500"), "Dtinformation", "Error_Code"))
         Dim mails As String() = MailReceived().Skip(before).ToArray()
-        Assert.Contains("probe-82|Port =25|Username =mailer89", mails(0))
+        Assert.Contains("probe-82|Port =2525|Username =mailer89", mails(0))
         Assert.Contains("&#8377.1500", mails(1))
 
         Assert.Equal(True, CallServiceAsIs("UploadToTempFolder", "pFileBytes", Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("upload J82")), "pFileName", "t82.txt"))
