@@ -339,6 +339,7 @@ Partial Public Class GetData
 
             ' This releases the reference to the CDO COM object once sending is done.
             cdoMessage = Nothing
+            Return mesg
 
         Catch ex As Exception
             ' Any exception lands here, such as a missing config key, no row in Tables(1), an
@@ -347,6 +348,7 @@ Partial Public Class GetData
             Ktrack_SaveLinkLog(hno, appno, Fund, userid, url, trtyp, "", "MailSent Failed to Investor", email,
                                "")
             WriteLog(ex.Message, ex.Source, DateTime.Now.ToString(), "sendSipCancellation_InvMail", "")
+            Return ex.Message
 
         End Try
 
