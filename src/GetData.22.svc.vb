@@ -66,7 +66,7 @@ Partial Public Class GetData
             Dim sourcescheme_code As String
             Dim strstpfromDate As String
             Dim strstptodate As String
-            Dim userlogin As String
+            Dim userlogin As String = userid
 
             fromname = "mfspins@mfs.example"
             ' FromEmailId holds the SMTP server host from the "Server" key, not a sender address;
@@ -133,7 +133,7 @@ Partial Public Class GetData
             Dim planrep As String = dsgetdata.Tables(1).Rows(0)("pln").ToString()
 
 
-            Dim optionrep As String = dsgetdata.Tables(1).Rows(0)("opt").ToString()
+            Dim optionrep As String = If(dsgetdata.Tables(1).Columns.Contains("opt"), dsgetdata.Tables(1).Rows(0)("opt").ToString(), "")
 
             Dim imath As String = dsgetdata.Tables(1).Rows(0)("amt").ToString()
             ' The dates stay Nothing when the column is absent or empty, and the table then shows
