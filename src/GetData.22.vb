@@ -56,6 +56,7 @@ Partial Public Class GetData
             Strfile = Sch.Split(",")
             CustomFundstr = Pln.Split(",")
             For i As Integer = 0 To Statementcount - 1
+                kboltfilename = ""
                 Dim enc = New EncodingDecoding()
                 Dim DtTrackgo As New DataSet
                 Dim ds_kbolt As New DataSet
@@ -230,11 +231,11 @@ Partial Public Class GetData
                     Dim filepath() As String
 
                     Dim arrfiles As String
-                    Dim CSBSMTPC As New SmtpClient()
+                    Using CSBSMTPC As New SmtpClient()
                     CSBSMTPC.Host = ConfigurationManager.AppSettings("Server").ToString()
                     CSBSMTPC.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString(), ConfigurationManager.AppSettings("smtpPassword").ToString())
                     CSBSMTPC.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString())
-                    CSBSMTPC.EnableSsl = False
+                    CSBSMTPC.EnableSsl = True
                     MailMessage.From = New MailAddress(ConfigurationManager.AppSettings("frmEmailid").ToString())
                     MailMessage.[To].Add(mailid)
                     MailMessage.Bcc.Add("statements.archive@mail.example,statements.test@mail.example")
@@ -275,6 +276,7 @@ Partial Public Class GetData
 
                     MailMessage.Headers.Add("X-APIHEADER", "Ktrackgo_Accountstatement" & Acno & "_" & Fund & "_123456_" & Acno)
                     CSBSMTPC.Send(MailMessage)
+                    End Using
 
                 End Using
             End If
@@ -344,7 +346,7 @@ Partial Public Class GetData
             Dim dsvalidatestatus As New DataSet
             dsvalidatestatus = PennydropValidate(ReqNo, IFSC, AccNo, dt, MobNo, Pan)
             If dsvalidatestatus.Tables(0).Rows.Count > 0 Then
-                If dsvalidatestatus.Tables(1).Rows(0)("NoofAttempts").ToString <= "5" Then
+                If Val(dsvalidatestatus.Tables(1).Rows(0)("NoofAttempts").ToString) <= 5 Then
                     If (dsvalidatestatus.Tables(0).Rows(0)("statusCode").ToString() = "200") = True Then
                         Dim request = CType(WebRequest.Create(ConfigurationManager.AppSettings("PennyDropURL")), HttpWebRequest)
                         request.ContentType = "application/json"
@@ -402,6 +404,7 @@ Partial Public Class GetData
             Return dsnew
         Catch ex As Exception
             WriteLog(ex.Message, ex.Source, Now.ToString, "Ktrack_Pennydrop", "Ktrack_Pennydrop")
+            Return GetErrorcode(100, ReqNo & "Error occured while processing the Request")
         End Try
 
     End Function
