@@ -344,11 +344,13 @@ Partial Public Class GetData
 
             ' Drops the reference to the COM object so it can be released.
             iMsg = Nothing
+            Return If(abc = "0", "Sent to Investor", "MailSent Failed to Investor")
         Catch ex As Exception
             ' mandateid and RefNo are still "" if the failure happened before they were read, so
             ' this entry can carry no reference.
             Ktrack_SaveLinkLog(mandateid, RefNo, Fund, userid, url, strrmname, "", "MailSent Failed to Investor", strmailid, "")
             WriteLog(ex.Message, ex.Source, System.DateTime.Now.ToString(), "send_InvMail_enach", "")
+            Return "MailSent Failed to Investor"
         End Try
 
     End Function
