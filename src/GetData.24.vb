@@ -261,7 +261,7 @@ Partial Public Class GetData
                 If Folio <> "" Then
                     dsAddress = fn_getEmailbyFolio(Fund, Folio, pan)
                     If dsAddress.Tables.Count > 0 And dsAddress.Tables(0).Rows.Count > 0 Then
-                        If dsAddress.Tables(0).Rows(0)("Email") <> "" Then
+                        If dsAddress.Tables(0).Rows(0)("Email").ToString() <> "" Then
                             fnEmailOTP_byfolio(dsAddress.Tables(0).Rows(0)("Email").ToString(), OtpPin, TranType, transType_OTP, "", "", Distflag, "")
                         End If
                     End If
@@ -318,7 +318,7 @@ Partial Public Class GetData
     End Function
     ''' <summary>
     ''' Stores the bank mandate reference (UMRN) against a transaction number. It returns Nothing
-    ''' when anything fails, and that failure is not logged.
+    ''' when anything fails, after logging the failure.
     ''' </summary>
     Function fun_UpdateuEnachUMRNno(ByVal ihno As String, ByVal umrnno As String, ByVal customfund As String) As DataSet
         Try
@@ -347,6 +347,7 @@ Partial Public Class GetData
             End If
             Return (dataset)
         Catch ex As Exception
+            WriteLog(ex.Message, ex.Source, DateTime.Now.ToString(), "fun_UpdateuEnachUMRNno", ihno)
             params = Nothing
 
         Finally
@@ -380,6 +381,7 @@ Partial Public Class GetData
             End If
             Return (dataset)
         Catch ex As Exception
+            WriteLog(ex.Message, ex.Source, DateTime.Now.ToString(), "fun_getEmandatedata", ihno)
             params = Nothing
 
         Finally
