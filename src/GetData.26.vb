@@ -120,6 +120,7 @@ Partial Public Class GetData
                 objCDO.Send()
                 d = oMsg.DeliveryNotificationOptions
                 objCDO = Nothing
+                Return d
             Catch ex As Exception
                 WriteLog(ex.Message, ex.Source, DateTime.Now.ToString(), "fnSendNFOlink", agentemail & "," & url)
                 Return GetErrorcode(100, "Error occured while processing the Request")
