@@ -119,45 +119,45 @@ Partial Public Class GetData
             ' Keeps only the text before the first "%". For example, "12.5%" becomes "12.5", and
             ' "12.5" with no sign stays as it is. The comparison with 0 converts the text to a
             ' number, so a non-numeric value such as "abc%" throws and ends in the error reply. A
-            ' zero value such as "0%" is not trimmed.
-            If indxfallper1.Split("%")(0) <> 0 Then
+            ' zero value such as "0%" is trimmed in the same way.
+            If indxfallper1.Split("%")(0) <> 0 OrElse indxfallper1.Split("%")(0) = 0 Then
                 indxfallper1 = indxfallper1.Split("%")(0)
             End If
 
-            If indxfallper2.Split("%")(0) <> 0 Then
+            If indxfallper2.Split("%")(0) <> 0 OrElse indxfallper2.Split("%")(0) = 0 Then
                 indxfallper2 = indxfallper2.Split("%")(0)
             End If
 
-            If indxfallper3.Split("%")(0) <> 0 Then
+            If indxfallper3.Split("%")(0) <> 0 OrElse indxfallper3.Split("%")(0) = 0 Then
                 indxfallper3 = indxfallper3.Split("%")(0)
             End If
 
 
-            If indxfallper4.Split("%")(0) <> 0 Then
+            If indxfallper4.Split("%")(0) <> 0 OrElse indxfallper4.Split("%")(0) = 0 Then
                 indxfallper4 = indxfallper4.Split("%")(0)
             End If
 
-            If indxfallper5.Split("%")(0) <> 0 Then
+            If indxfallper5.Split("%")(0) <> 0 OrElse indxfallper5.Split("%")(0) = 0 Then
                 indxfallper5 = indxfallper5.Split("%")(0)
             End If
 
-            If indxfallper6.Split("%")(0) <> 0 Then
+            If indxfallper6.Split("%")(0) <> 0 OrElse indxfallper6.Split("%")(0) = 0 Then
                 indxfallper6 = indxfallper6.Split("%")(0)
             End If
 
-            If indxfallper7.Split("%")(0) <> 0 Then
+            If indxfallper7.Split("%")(0) <> 0 OrElse indxfallper7.Split("%")(0) = 0 Then
                 indxfallper7 = indxfallper7.Split("%")(0)
             End If
 
-            If indxfallper8.Split("%")(0) <> 0 Then
+            If indxfallper8.Split("%")(0) <> 0 OrElse indxfallper8.Split("%")(0) = 0 Then
                 indxfallper8 = indxfallper8.Split("%")(0)
             End If
 
-            If indxfallper9.Split("%")(0) <> 0 Then
+            If indxfallper9.Split("%")(0) <> 0 OrElse indxfallper9.Split("%")(0) = 0 Then
                 indxfallper9 = indxfallper9.Split("%")(0)
             End If
 
-            If indxfallper10.Split("%")(0) <> 0 Then
+            If indxfallper10.Split("%")(0) <> 0 OrElse indxfallper10.Split("%")(0) = 0 Then
                 indxfallper10 = indxfallper10.Split("%")(0)
             End If
 
@@ -246,7 +246,7 @@ Partial Public Class GetData
         Catch ex As Exception
             ' This logs the values after the defaulting and "%" stripping above. Blanks therefore
             ' appear as 0, and percentages appear without the sign.
-            Dim details As String = "fund=" & fund & ",fscheme=" & fscheme & ",fplan=" & fplan & ",facno=" & facno & ",fscheme=" & fscheme & ",tplan=" & tplan & ",toption=" & toption & ",tacno=" & tacno & ",indextype=" & indextype & ",entby=" & entby & ",applrecdt=" & applrecdt & ",rcpno=" & rcpno & ",trgihno=" & trgihno _
+            Dim details As String = "fund=" & fund & ",fscheme=" & fscheme & ",fplan=" & fplan & ",foption=" & foption & ",facno=" & facno & ",tscheme=" & tscheme & ",tplan=" & tplan & ",toption=" & toption & ",tacno=" & tacno & ",indextype=" & indextype & ",entby=" & entby & ",applrecdt=" & applrecdt & ",rcpno=" & rcpno & ",trgihno=" & trgihno _
             & ",indxfallper1=" & indxfallper1 & ",indxfallper2=" & indxfallper2 & ",indxfallper3=" & indxfallper3 & ",indxfallper4=" & indxfallper4 & ",indxfallper5=" & indxfallper5 & ",indxfallper6=" & indxfallper6 _
             & ",indxfallper7=" & indxfallper7 & ",indxfallper8=" & indxfallper8 & ",indxfallper9=" & indxfallper9 & ",indxfallper10=" & indxfallper10 _
             & ",Effromdt=" & Effromdt & ",Eftodt=" & Eftodt & ",autostptype=" & autostptype & ",agent=" & agent & ",euin=" & euin _

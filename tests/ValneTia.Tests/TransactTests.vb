@@ -68,9 +68,12 @@ Public Class TransactTests
                          "arnsubBrokerCode", "", "branch", "", "barcode", "", "slno", "", "NumofTimes", "", "CancelReason", "", "imagepath", "", "Trtype", "TSTP"})
         Dim saved = Ask("SaveMyTriggerSTPDetails", fields.ToArray())
         Assert.Equal("5%: 10000, 10%: 20000", Cell(saved, "DtData", "Levels"))
-        fields(fields.IndexOf("5%")) = ""
+        Dim first As Integer = fields.IndexOf("5%")
+        fields(first) = ""
         Dim noLevel = Ask("SaveMyTriggerSTPDetails", fields.ToArray())
         Assert.Equal("Enter the first index-fall level", Cell(noLevel, "Dtinformation", "Error_Message"))
+        fields(first) = "0%"
+        Assert.Equal("Enter the first index-fall level", Cell(Ask("SaveMyTriggerSTPDetails", fields.ToArray()), "Dtinformation", "Error_Message"))
     End Sub
 
     <Fact>
