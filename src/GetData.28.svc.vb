@@ -52,7 +52,7 @@ Partial Public Class GetData
             ' the value.
             da.SelectCommand.Parameters.Add("@i_RegNo", SqlDbType.VarChar, 100).Value = agentcode
             da.SelectCommand.Parameters.Add("@i_PassedOn", SqlDbType.VarChar).Value = passedon
-            da.SelectCommand.Parameters.Add("@i_ValidIpTo", SqlDbType.VarChar).Value = euin
+            da.SelectCommand.Parameters.Add("@i_ValidIpTo", SqlDbType.VarChar).Value = validupto
             da.SelectCommand.Parameters.Add("@i_Name", SqlDbType.VarChar, 500).Value = name
             da.SelectCommand.Parameters.Add("@i_EMailID", SqlDbType.VarChar, 250).Value = email
             da.SelectCommand.Parameters.Add("@i_AddressForCommunication", SqlDbType.VarChar, 500).Value = commadd
@@ -260,7 +260,7 @@ Partial Public Class GetData
                 ResultDataSet.Tables(0).TableName = "DtData"
                 ResultDataSet.Tables(1).TableName = "Dtinformation"
             Else
-                ResultDataSet.Tables(1).TableName = "Dtinformation"
+                ResultDataSet.Tables(0).TableName = "Dtinformation"
             End If
 
             Return (ResultDataSet)
