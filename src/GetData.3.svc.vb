@@ -29,11 +29,11 @@ Partial Public Class GetData
 
             If ds.Tables(0).Rows(0)("EncryptionFlag") = "Y" Then
 
-                Dim objSmtp As New SmtpClient
+                Using objSmtp As New SmtpClient
                 objSmtp.Host = System.Configuration.ConfigurationManager.AppSettings.Item("Server").ToString()
                 objSmtp.Credentials = New System.Net.NetworkCredential(System.Configuration.ConfigurationManager.AppSettings.Item("smtpUserName").ToString(), System.Configuration.ConfigurationManager.AppSettings.Item("smtpPassword").ToString())
                 objSmtp.Port = Convert.ToInt32(System.Configuration.ConfigurationManager.AppSettings.Item("smtpserverport").ToString())
-                objSmtp.EnableSsl = False
+                objSmtp.EnableSsl = True
                 If customfund <> "" And modulename.ToUpper = "DORVIMEX" Then
                     msg.From = New System.Net.Mail.MailAddress(ConfigurationManager.AppSettings.Item("CustomfundEmailId").ToString())
                 ElseIf customfund <> "" And modulename.ToUpper = "VELNEBEX" Then
@@ -88,6 +88,7 @@ Partial Public Class GetData
                 msg.Headers.Add("X-APIHEADER", "KFinkart_FnEmailOtp" + otp + "_All_123456_" + otp)
 
                 objSmtp.Send(msg)
+                End Using
                 strErrCode = msg.DeliveryNotificationOptions
                 If strErrCode = "0" Then
                     If ds.Tables.Count > 1 Then
@@ -159,11 +160,11 @@ Partial Public Class GetData
                 If ds.Tables(0).Rows(0)("Error_code") = "0" And ds.Tables(1).Rows(0)("Flg") = "Y" Then
 
 
-                    Dim objSmtp As New SmtpClient
+                    Using objSmtp As New SmtpClient
                     objSmtp.Host = System.Configuration.ConfigurationManager.AppSettings.Item("Server").ToString()
                     objSmtp.Credentials = New System.Net.NetworkCredential(System.Configuration.ConfigurationManager.AppSettings.Item("smtpUserName").ToString(), System.Configuration.ConfigurationManager.AppSettings.Item("smtpPassword").ToString())
                     objSmtp.Port = Convert.ToInt32(System.Configuration.ConfigurationManager.AppSettings.Item("smtpserverport").ToString())
-                    objSmtp.EnableSsl = False
+                    objSmtp.EnableSsl = True
                     If modulename.ToUpper = "DORVIMEX" And customfund <> "" Then
                         msg.From = New System.Net.Mail.MailAddress(ConfigurationManager.AppSettings.Item("CustomfundEmailId").ToString())
                     ElseIf modulename.ToUpper = "VELNEBEX" And customfund <> "" Then
@@ -204,6 +205,7 @@ Partial Public Class GetData
                     msg.Headers.Add("X-APIHEADER", "KFinkart_fnEmailOTP_New" + otp + "_All_123456_" + otp)
 
                     objSmtp.Send(msg)
+                    End Using
                     strErrCode = msg.DeliveryNotificationOptions
                     If strErrCode = "0" Then
                         If ds.Tables.Count > 1 Then
