@@ -422,7 +422,7 @@ Partial Public Class GetData
                 checkinvkyctoken = ""
             End If
 
-            fdate = String.Format((Now.Date), "MM/dd/yyyy").Split("-")(1) & "-" & String.Format((Now.Date), "MM/dd/yyyy").Split("-")(0) & "-" & String.Format((Now.Date), "MM/dd/yyyy").Split("-")(2)
+            fdate = Now.Date.ToString("MM-dd-yyyy", System.Globalization.CultureInfo.InvariantCulture)
 
             Dim sdate = ""
             If strTransDate <> "" Then
