@@ -277,12 +277,12 @@ Partial Public Class GetData
 
                 Dim Custfundname As String = GetCustomFundDesc("117")
                 If Invtmailconfirm = "Y" Then
-                    Dim ConfirmSmtp As New SmtpClient()
+                    Using ConfirmSmtp As New SmtpClient()
 
                     ConfirmSmtp.Host = System.Configuration.ConfigurationManager.AppSettings("Server").ToString()
                     ConfirmSmtp.Credentials = New System.Net.NetworkCredential(System.Configuration.ConfigurationManager.AppSettings("smtpUserName").ToString(), System.Configuration.ConfigurationManager.AppSettings("smtpPassword").ToString())
                     ConfirmSmtp.Port = Convert.ToInt32(System.Configuration.ConfigurationManager.AppSettings("smtpserverport").ToString())
-                    ConfirmSmtp.EnableSsl = False
+                    ConfirmSmtp.EnableSsl = True
                     Dim SendFrom As String = System.Configuration.ConfigurationManager.AppSettings("fromEmailid_MiraeditSMS").ToString()
 
                     message.From = New MailAddress(SendFrom)
@@ -324,6 +324,7 @@ Partial Public Class GetData
                         End If
                         Return Ds
                     End If
+                    End Using
                 End If
                 Return Ds
             End Using
