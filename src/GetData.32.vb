@@ -62,14 +62,14 @@ Partial Public Class GetData
                     qparam = (ConfigurationManager.AppSettings("ProceedUrl_taltevia") & "?Mob=") + encdec.Encode(trtype) + "&qparam=" + encdec.Encode(Convert.ToString(ds.Tables(1).Rows(0)("REFNO"))) + "&InvDistFlag=" + encdec.Encode("M")
 
                     ' For "S" the code is replaced again. It is drawn fresh from 1000 to 99998
-                    ' when the flag decodes to "M" and the code decodes to empty. Otherwise it is
-                    ' replaced by its decoded form.
-                    If encdec.Decode(Invdistflag).ToString.ToUpper = "M" And (encdec.Decode(Otp).ToString = "") Then
+                    ' when the flag decodes to "M" and the code is empty. Otherwise the locally
+                    ' generated code is kept as is.
+                    If encdec.Decode(Invdistflag).ToString.ToUpper = "M" And (Convert.ToString(Otp) = "") Then
 
                         Otp = GetSecureRandom(1000, 99999)
 
                     Else
-                        Otp = encdec.Decode(Otp)
+                        Otp = Convert.ToString(Otp)
 
                     End If
 
