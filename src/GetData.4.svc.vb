@@ -137,6 +137,7 @@ Partial Public Class GetData
             End If
             Return oPath
         Catch ex As System.Exception
+            WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "Genpdf_New", userid + "\" + modulename + "\" + customfund)
             Return Nothing
         End Try
     End Function
@@ -286,11 +287,11 @@ Partial Public Class GetData
                 Dim omailpwd As String
                 omailpwd = dsinvdetails.Tables(1).Rows(0).Item("pwd").ToString()
 
-                Dim smtp As New SmtpClient()
+                Using smtp As New SmtpClient()
                 smtp.Host = ConfigurationManager.AppSettings("Server").ToString()
                 smtp.Credentials = New System.Net.NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString(), ConfigurationManager.AppSettings("smtpPassword").ToString())
                 smtp.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString)
-                smtp.EnableSsl = False
+                smtp.EnableSsl = True
                 msg.From = New System.Net.Mail.MailAddress(ConfigurationManager.AppSettings("frmEmailid").ToString)
                 msg.To.Add(dsinvdetails.Tables(1).Rows(0).Item("FolioMailid").ToString)
                 msg.Subject = "KFintech LanroDexKart Associate Folio"
@@ -317,6 +318,7 @@ Partial Public Class GetData
                 End If
                 msg.Headers.Add("X-APIHEADER", "KFinkart_AssocicateFolioEmail_All_123456_AssocicateFolioEmail")
                 smtp.Send(msg)
+                End Using
                 sentFlag = msg.DeliveryNotificationOptions
                 If sentFlag = "0" Then
                     If dsinvdetails.Tables.Count > 1 Then
