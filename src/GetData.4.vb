@@ -171,7 +171,7 @@ Partial Public Class GetData
             ' This call makes its own connection and never throws; on failure it returns the error
             ' dataset, which the table check below then reads.
             ds = KTRK_GetNewpurdata(id)
-            If (ds.Tables.Count > 0 And ds.Tables(0).Rows.Count > 0) Then
+            If (ds.Tables.Contains("DtData") AndAlso ds.Tables("DtData").Rows.Count > 0) Then
                 ' Reads the fund code from the "DtData" table of the purchase record; the KYC
                 ' branch below looks up its connection string under that code.
                 CustomFund = ds.Tables("DtData").Rows(0)("knr_fundcode")
@@ -337,9 +337,10 @@ Partial Public Class GetData
 
                 ds.Tables(1).TableName = "DtData"
                 ' Only Login_MailID in the first DtData row is encoded; any further rows keep
-                ' their plain values. An empty DtData throws on Rows(0) and falls through to the
-                ' error result.
-                ds.Tables(1).Rows(0)("Login_MailID") = s.Encode(ds.Tables(1).Rows(0)("Login_MailID").ToString())
+                ' their plain values. An empty DtData is returned as is.
+                If ds.Tables(1).Rows.Count > 0 Then
+                    ds.Tables(1).Rows(0)("Login_MailID") = s.Encode(ds.Tables(1).Rows(0)("Login_MailID").ToString())
+                End If
             Else
                 ds.Tables(0).TableName = "Dtinformation"
             End If
