@@ -153,14 +153,15 @@ Partial Public Class GetData
             ' The message is declared outside the inner Try so that Finally disposes it whether
             ' Send succeeds or throws. An exception still reaches the outer Catch.
             Dim message As New MailMessage
+            Dim smtp As SmtpClient = Nothing
             Try
-                Dim smtp As New SmtpClient
+                smtp = New SmtpClient
                 smtp.Host = ConfigurationManager.AppSettings("Server").ToString()
                 smtp.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString(), ConfigurationManager.AppSettings("smtpPassword").ToString())
                 ' A non-numeric port setting throws FormatException, so no mail is sent and error
                 ' code 100 is returned.
                 smtp.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString())
-                smtp.EnableSsl = False
+                smtp.EnableSsl = True
                 message.From = New MailAddress(ConfigurationManager.AppSettings("frmEmailid").ToString())
                 ' An empty or malformed address throws here, before anything is sent.
                 message.To.Add(email)
@@ -182,6 +183,9 @@ Partial Public Class GetData
             Finally
                 If (message IsNot Nothing) Then
                     message.Dispose()
+                End If
+                If (smtp IsNot Nothing) Then
+                    smtp.Dispose()
                 End If
             End Try
             Dim code As New EncodingDecoding
