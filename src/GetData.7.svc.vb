@@ -25,7 +25,7 @@ Partial Public Class GetData
                 Dim ds_folio As DataSet = fn_getEmailbyFolio(Fund, Folio, pan)
                 If ds_folio.Tables.Count > 0 Then
                     If ds_folio.Tables(0).Rows.Count > 0 Then
-                        If ds_folio.Tables(0).Rows(0)("Email") <> "" Then
+                        If ds_folio.Tables(0).Rows(0)("Email").ToString <> "" Then
                             Call fnEmailOTP_byfolio(ds_folio.Tables(0).Rows(0)("Email").ToString, OtpPin, "", "", modulename, customfund, "", "")
                         End If
                     End If
@@ -273,6 +273,7 @@ Partial Public Class GetData
             End If
             Return ds
         Catch ex As Exception
+            WriteLog(ex.Message, ex.Source, Date.Now.ToString(), "GetActivefnds", "")
             Return GetErrorcode(100, "Error occured while processing the Request")
         Finally
         End Try
