@@ -212,7 +212,7 @@ Partial Public Class GetData
             Dim Input As String
             Dim cmd As SqlCommand
             Dim Finalinput As String
-            Dim RTGS_NEFT_Amount_Amount As Integer
+            Dim RTGS_NEFT_Amount_Amount As Decimal
             Input = "@i_Fund : " & i_Fund & " :@i_Scheme" & i_Scheme
             Input = Input & " @i_Plan= " & i_Plan & " :@i_Option := " & i_Option & " :@i_Acno :=" & i_Acno & " : @i_Amount :=" & i_Amount
             Input = Input & " : @i_Agent :=" & i_Agent & " : @i_SubBroker : =" & i_SubBroker & " : @i_Chqno : =" & i_Chqno & " :@i_Chqdt :=" & i_Chqdt
@@ -231,8 +231,8 @@ Partial Public Class GetData
             ' KBCONSTR key gives the string used to connect.
             cnStr = TamperProofStringDecode(Connection, "KBCONSTR")
             cn = New SqlConnection(cnStr)
-            ' An empty amount becomes 0. Other text goes through implicit Integer conversion with
-            ' banker's rounding: "1500.50" gives 1500 and "1500.75" gives 1501. Text that is not
+            ' An empty amount becomes 0. Other text goes through implicit Decimal conversion, which
+            ' keeps any fractional part: "1500.50" gives 1500.50. Text that is not
             ' numeric throws, and the function returns Nothing.
             RTGS_NEFT_Amount_Amount = If(RTGS_NEFT_Amount = "", 0, RTGS_NEFT_Amount)
             da = New SqlDataAdapter("KTrack_AddPurSave_V17", cn)
@@ -293,7 +293,7 @@ Partial Public Class GetData
             da.SelectCommand.Parameters.Add("@sip_amt", SqlDbType.VarChar, 15).Value = sipamt
             da.SelectCommand.Parameters.Add("@i_customfund", SqlDbType.VarChar, 10).Value = customfund
             da.SelectCommand.Parameters.Add("@RTGS_NEFT_UTR_No", SqlDbType.VarChar, 20).Value = RTGS_NEFT_UTR_No
-            ' The rounded integer amount is sent, not the text the caller supplied.
+            ' The converted decimal amount is sent, not the text the caller supplied.
             da.SelectCommand.Parameters.Add("@RTGS_NEFT_Amount", SqlDbType.VarChar, 30).Value = RTGS_NEFT_Amount_Amount
             da.SelectCommand.Parameters.Add("@RTGS_NEFT_Date", SqlDbType.VarChar, 30).Value = RTGS_NEFT_Date
             da.SelectCommand.Parameters.Add("@RTGS_NEFT_Bank_name_scheme", SqlDbType.VarChar, 200).Value = RTGS_NEFT_Bank_name_scheme
@@ -321,7 +321,8 @@ Partial Public Class GetData
             Return ds
 
         Catch ex As Exception
-            ' The exception is dropped here; since no Return follows, the caller receives Nothing.
+            ' The exception is logged here; since no Return follows, the caller receives Nothing.
+            WriteLog(ex.Message, ex.Source, Date.Now.ToString, "KTrack_AddPurSave_V17", i_Fund & "," & i_Acno)
             params = Nothing
         Finally
 
