@@ -249,6 +249,7 @@ Partial Public Class GetData
                 End If
 
                 With iMsg1
+                    .To = mailid
                     .From = iEmailID
                     .Subject = "NorvaNix MFS : Investor Query/Complaint details."
                     .htmlBody = i_legends.ToString
@@ -368,9 +369,8 @@ Partial Public Class GetData
         Dim xAadhaarValidation As New CheckAdharKYC.AadhaarValidation()
         xAadhaarValidation.agencyCode = agentcode
         ' The incoming tranid is ignored and replaced by a 14-digit stamp in year, day, month,
-        ' 12-hour hour, minute, second order. Calls within the same second, or twelve hours apart
-        ' at the same clock time on the same day, produce the same id.
-        tranid = Format(Now(), "yyyyddMMhhmmss").ToString()
+        ' 24-hour hour, minute, second order. Calls within the same second produce the same id.
+        tranid = Format(Now(), "yyyyddMMHHmmss").ToString()
         xAadhaarValidation.transactionId = tranid
         xAadhaarValidation.uid = uid
 
