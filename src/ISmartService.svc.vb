@@ -45,6 +45,7 @@ Partial Public Class SmartService
         Dim Dt As DataSet
         Dim reportno, ToEmailid, frmdt, todt, icode, zippwd1, uid, pwd, Reptyp, reqb, logflg As String
         Try
+            dsreq = Nothing
             ' Keep this array and strreqfields in the same order, field for field. Both go
             ' together to Preparereqrespstring and Checkvalidadmin_imei.
             reqparams = {Adminusername, Adminpassword, ReportNumber, Fund, FromDate, ToDate, ReqBy, Agent, ZipPwd, Userid, EmailID, LogInFlag, Reporttype}
@@ -115,8 +116,12 @@ Partial Public Class SmartService
             ' reads dsreq to log the response.
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -152,8 +157,8 @@ Partial Public Class SmartService
         End If
 
         ' Dt1 starts as an empty DataSet and is filled only when validation passes. The loop needs
-        ' a table at index 1.
-        For i = 0 To Dt1.Tables(1).Rows.Count - 1
+        ' a table at index 1 and runs only when one is present.
+        For i = 0 To If(Dt1.Tables.Count > 1, Dt1.Tables(1).Rows.Count, 0) - 1
             Dim z As New CamsService.ServicesPlatform_ASSoapClient
             EmailId = Dt1.Tables(1).Rows(i)("email").ToString
             ' Application id, password, AMC code, broker code, start date and flag all come from
@@ -326,12 +331,18 @@ Partial Public Class SmartService
                 If (Dt.Tables(0).Rows(0)("Error_Code").ToString = "500") And (Dt.Tables(0).Rows(0)("Error_Message").ToString = "Sucess") Then
                     ' The return value is not used. The call runs only for its fetch-and-store
                     ' effect. Inside it the dates, codes and flag come from configuration, so only
-                    ' Pan and the device fields passed here matter. It also reassigns methodname,
-                    ' responsestring, dsreq and encDataset.
+                    ' Pan and the device fields passed here matter. It also reassigns encDataset;
+                    ' methodname, responsestring and dsreq are restored after it.
+                    Dim savedReq = dsreq
+                    Dim savedMethod = methodname
+                    Dim savedResp = responsestring
                     CamsAccountStatement(Adminusername, Adminpassword, IMEI, OS, APKVer, "", "", "", Pan, "", "", FromDate, ToDate, "")
+                    dsreq = savedReq
+                    methodname = savedMethod
+                    responsestring = savedResp
 
-                    ' After the call above, dsreq holds the last log row written by the nested
-                    ' calls. Its KMR_Slno is the one used here and in the RES logging below.
+                    ' After the call above, dsreq holds this request's REQ log row. Its
+                    ' KMR_Slno is the one used here and in the RES logging below.
                     encDataset = obj.fnGetCAMSAccountStatementData(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), obj1.Decode(Pan), obj1.Decode(UserId), obj1.Decode(FromDate), obj1.Decode(ToDate))
                     If encDataset.Tables.Count > 1 Then
                         flag = encDataset.Tables(0).Rows(0)("EncryptionFlag").ToString()
