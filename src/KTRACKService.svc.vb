@@ -186,7 +186,7 @@ Partial Public Class GetData
             Dim Ds As DataSet
             Dim Da As SqlDataAdapter
             Dim obj_encoder As New EncodingDecoding
-            Dim iunits As Integer = If(Units = "", 0, Units)
+            Dim iunits As String = If(Units = "", "0", Units)
             Ds = New DataSet
             ' The fund code is also the app-settings key that picks the database, so each fund
             ' needs its own encoded connection entry. An unknown code returns Nothing, ToString

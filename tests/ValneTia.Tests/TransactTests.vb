@@ -155,6 +155,8 @@ Public Class TransactTests
         Assert.Equal("26.11", Cell(calc, "Dtdata", "LoadAmount"))
         Dim fundLevel = Ask("ExitLoadCalculator_FundLevel", "Fund", "117", "Scheme", "EQ", "Plan", "DR", "Acno", "1170001001", "Units", "150", "Amount", "", "Trdt", "2027-07-01", "Trtype", "R")
         Assert.Equal("26.11", Cell(fundLevel, "Dtdata", "LoadAmount"))
+        Dim fraction = Ask("ExitLoadCalculator_FundLevel", "Fund", "117", "Scheme", "EQ", "Plan", "DR", "Acno", "1170001001", "Units", "150.5", "Amount", "", "Trdt", "2027-07-01", "Trtype", "R")
+        Assert.Equal("50.255", Cell(fraction, "Dtdata", "LoadUnits"))
         Assert.Equal("1", Cell(Ask("ExitLoadCalculator_FundLevel", "Fund", "117", "Scheme", "EQ", "Plan", "DR", "Acno", "1170001002", "Units", "1", "Amount", "", "Trdt", "2027-07-01", "Trtype", "R"), "Dtinformation", "Error_Code"))
         Assert.Equal("100", Cell(Ask("exitloadcalc", "fund", "117", "scheme", "EQ", "plan", "DR", "acno", "1170001001", "units", "150", "Amount", "", "trdt", "01/07/2027", "ttrtype", "R"), "Dtinformation", "Error_Code"))
         Dim caption = Ask("GetLoadCaptionMaster", "Fund", "117", "Scheme", "EQ", "Plan", "DR")
