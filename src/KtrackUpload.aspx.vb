@@ -18,7 +18,14 @@ Public Class Ktrackupload
                 Dim svrfilePath As String = Current.Request.ApplicationPath
                 Dim svrPath As String = Current.Request.MapPath(svrfilePath)
 
-                FileUpload1.SaveAs(svrPath & "\KtrackUploadDoc\" & FileUpload1.FileName)
+                Dim upFileName As String = Path.GetFileName(FileUpload1.FileName).TrimEnd("."c, " "c)
+                Dim upExt As String = Path.GetExtension(upFileName).ToLowerInvariant()
+                Dim blockedExts As String() = New String() {".aspx", ".asp", ".ascx", ".ashx", ".asmx", ".asax", ".axd", ".svc", ".master", ".cshtml", ".vbhtml", ".config", ".asa", ".cer", ".cdx", ".shtml", ".shtm", ".stm", ".soap", ".rem", ".xamlx", ".exe", ".dll", ".bat", ".cmd", ".com", ".ps1", ".vbs", ".php", ".jsp", ".pl", ".cgi", ".py"}
+                If upFileName.Length = 0 OrElse upFileName.Contains(":") OrElse Array.IndexOf(blockedExts, upExt) >= 0 Then
+                    sb.Append("Unable to save file <br/> File type not allowed")
+                Else
+                    FileUpload1.SaveAs(svrPath & "\KtrackUploadDoc\" & upFileName)
+                End If
             Catch ex As Exception
                 sb.AppendFormat("Unable to save file <br/> {0}", ex.Message)
             End Try
