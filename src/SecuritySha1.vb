@@ -80,10 +80,10 @@ Public Class SecuritySha1
 
 
         Dim initVectorBytes As Byte()
-        initVectorBytes = Encoding.ASCII.GetBytes(strInitVector)
+        initVectorBytes = Encoding.ASCII.GetBytes(initVector)
 
         Dim saltValueBytes As Byte()
-        saltValueBytes = Encoding.ASCII.GetBytes(strSaltValue)
+        saltValueBytes = Encoding.ASCII.GetBytes(saltValue)
 
         Dim cipherTextBytes As Byte()
         cipherTextBytes = Convert.FromBase64String(cipherText)
