@@ -29,8 +29,9 @@ Partial Public Class GetData
 
     ''' <summary>
     ''' Builds and sends the investor's authorisation mail for a plan cancellation. Only the first
-    ''' row of the second table in dsgetdata is read. attachment, userid, pangno, Os and Fund are
-    ''' not used here. No value is ever assigned to the return, so callers get Nothing whether or
+    ''' row of the second table in dsgetdata is read. attachment, userid, pangno and Os are
+    ''' not used here; Fund only goes into the tracking header. No value is ever assigned to the
+    ''' return, so callers get Nothing whether or
     ''' not the mail went out.
     ''' </summary>
     Public Function sendSipCancellation_InvMail(ByVal dsgetdata As DataSet, ByVal attachment As String, ByVal userid As String, _
@@ -104,6 +105,7 @@ Partial Public Class GetData
             urnnumber = dsgetdata.Tables(1).Rows(0)("urnnumber").ToString()
             investoremail = dsgetdata.Tables(1).Rows(0)("email").ToString()
             Mobilenumber = dsgetdata.Tables(1).Rows(0)("mobile").ToString()
+            fundcode = Fund
             If custName <> "" Then
                 ' Every value read from the row is HTML-encoded before it goes into the body.
                 ' Names or scheme text containing < or & then cannot change the markup.
