@@ -43,6 +43,7 @@ Public Class ShowEnachData
             End If
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "BILLDESKenach_pageload", "")
+            btnConfirm.Visible = False
         End Try
     End Sub
 
@@ -50,7 +51,7 @@ Public Class ShowEnachData
         Dim Keys As String
         Dim bankname As String
         Try
-            If dsgetdata.Tables.Count >= 0 Then
+            If dsgetdata.Tables.Count > 1 Then
                 If dsgetdata.Tables(1).Columns.Contains("en_customername") Then
                     txtname.Text = Convert.ToString(dsgetdata.Tables(1).Rows(0)("en_customername"))
                 End If
@@ -77,8 +78,8 @@ Public Class ShowEnachData
                 dsgetdata = Session("dsgetdata")
                 Dim dsgetbanknames As New DataSet
                 dsgetbanknames = GetBankDetails("", Pan)
-                ddlBankNames.DataSource = dsgetbanknames.Tables(1)
-                If dsgetbanknames.Tables.Count > 0 Then
+                If dsgetbanknames.Tables.Count > 1 AndAlso dsgetbanknames.Tables(1).Rows.Count > 0 Then
+                    ddlBankNames.DataSource = dsgetbanknames.Tables(1)
                     If dsgetbanknames.Tables(1).Columns.Contains("KeyVal") Then
                         Keys = dsgetbanknames.Tables(1).Rows(0)("KeyVal")
                     End If
@@ -91,8 +92,10 @@ Public Class ShowEnachData
                 ddlBankNames.DataValueField = "KeyVal"
                 ddlBankNames.DataBind()
 
-                txtifsc.Text = (Keys.Split("|"))(3).ToString
-                txtbankacno.Text = (Keys.Split("|"))(2).ToString
+                If Keys IsNot Nothing Then
+                    txtifsc.Text = (Keys.Split("|"))(3).ToString
+                    txtbankacno.Text = (Keys.Split("|"))(2).ToString
+                End If
             End If
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "BILLDESKenach_bindstr", "")
@@ -114,6 +117,7 @@ Public Class ShowEnachData
             Return dsgetdata
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "BILLDESKenach_GetTransactiondetails", "")
+            Throw
         Finally
             dsgetdata = Nothing
         End Try
@@ -219,10 +223,10 @@ Public Class ShowEnachData
             Dim Mail As String = txtmail.Text
             Dim Bankname As String = ddlBankNames.SelectedValue.Split("|")(0).ToString
             Dim IFSc As String = txtifsc.Text
-            Maxamount = txtmaxamount.Text
+            If Not txtmaxamount.Text = "" Then Maxamount = txtmaxamount.Text
             Dim Stdt As String = txtstdt.Text
             Dim Enddt As String = txtenddate.Text
-            euincode = ""
+            If euincode Is Nothing Then euincode = ""
             bankacno = txtbankacno.Text
             dsupdt = updatedetails(IHNO, fund, Name, Pan, Contact, Mail, Bankname, IFSc, Maxamount, Stdt, Enddt, euincode, bankacno)
             If dsupdt.Tables.Count > 1 Then
@@ -233,13 +237,15 @@ Public Class ShowEnachData
                         End If
                         Dim qparam As String = ""
                         qparam = ConfigurationManager.AppSettings("enachregdurl").ToString() + obj1.Encode(IHNO)
-                        Response.Redirect(qparam)
+                        Response.Redirect(qparam, False)
+                        Context.ApplicationInstance.CompleteRequest()
                     End If
                 End If
             End If
 
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "BILLDESKenach_confirmenach", "")
+            Response.Write("<script>alert('Unable to register the mandate. Please try again.');</script>")
         End Try
     End Sub
 
