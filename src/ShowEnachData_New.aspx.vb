@@ -40,11 +40,12 @@ Public Class ShowEnachData_New
             End If
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, Date.Now.ToString, "BILLDESKenach_pageload", "")
+            btnConfirm.Visible = False
         End Try
     End Sub
     Sub Bindqstr(ByVal dsgetdata As DataSet)
         Try
-            If dsgetdata.Tables.Count >= 0 Then
+            If dsgetdata.Tables.Count > 1 Then
 
                 If dsgetdata.Tables(1).Columns.Contains("en_customername") Then
                     txtname.Text = Convert.ToString(dsgetdata.Tables(1).Rows(0)("en_customername"))
@@ -80,8 +81,8 @@ Public Class ShowEnachData_New
                 dsgetdata = Session("dsgetdata")
                 Dim dsgetbankdetails As New DataSet
                 dsgetbankdetails = GetBankDetails("", pan)
-                ddlBankNames.DataSource = dsgetbankdetails.Tables(1)
-                If dsgetbankdetails.Tables.Count > 0 Then
+                If dsgetbankdetails.Tables.Count > 1 Then
+                    ddlBankNames.DataSource = dsgetbankdetails.Tables(1)
                     If dsgetbankdetails.Tables(1).Columns.Contains("KeyVal") Then
                         fundcode = dsgetbankdetails.Tables(1).Rows(0)("KeyVal")
                     End If
@@ -117,6 +118,7 @@ Public Class ShowEnachData_New
             Return dsgetdata
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, Date.Now.ToString, "BILLDESKenach_GetTransactiondetails", "")
+            Throw
         Finally
             dsgetdata = Nothing
         End Try
@@ -139,6 +141,7 @@ Public Class ShowEnachData_New
             Return dsgetdata
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, Date.Now.ToString, "BILLDESKenach_Getbankdetails", "")
+            Throw
         Finally
             dsgetdata = Nothing
         End Try
@@ -236,10 +239,10 @@ Public Class ShowEnachData_New
             Dim fundmail As String = txtmail.Text
             Dim fundbankname As String = ddlBankNames.SelectedValue.Split("|")(0).ToString
             Dim fundifsc As String = txtifsc.Text
-            Maxamount = txtmaxamount.Text
+            If Not txtmaxamount.Text = "" Then Maxamount = txtmaxamount.Text
             Dim fundstartdate As String = txtstdt.Text
             Dim fundenddate As String = txtenddate.Text
-            euincode = ""
+            If euincode Is Nothing Then euincode = ""
             Dim accno As String = txtbankacno.Text
             updateds = updatedetails(Session_IHNO, Session_fund, fundname, fundpan, fundcontact,
                                fundmail, fundbankname, fundifsc, Maxamount, fundstartdate, fundenddate, euincode, accno)
@@ -251,7 +254,8 @@ Public Class ShowEnachData_New
                         End If
                         Dim redirecturl As String = ""
                         redirecturl = ConfigurationManager.AppSettings("enachregdurl").ToString + obj1.Encode(Session_IHNO)
-                        Response.Redirect(redirecturl)
+                        Response.Redirect(redirecturl, False)
+                        Context.ApplicationInstance.CompleteRequest()
                     End If
                 End If
             Else
@@ -265,6 +269,7 @@ Public Class ShowEnachData_New
 
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, Date.Now.ToString, "BILLDESKenach_confirmenach", "")
+            Response.Write("<script>alert('Unable to register the mandate. Please try again.');</script>")
         End Try
 
 
