@@ -49,6 +49,8 @@ Public Class ShowEnachdata_Common : Inherits System.Web.UI.Page
             End If
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "BILLDESKenach_pageload", "")
+            divEnachFields.Visible = False
+            btnConfirm.Visible = False
         End Try
     End Sub
     Public Sub Bindqstr(ByVal dsgetdata As DataSet)
@@ -267,7 +269,8 @@ Public Class ShowEnachdata_Common : Inherits System.Web.UI.Page
             Session.Add("bankid", Bankid)
             Dim NewUrl As String = ""
             NewUrl = ConfigurationManager.AppSettings("CommonenachCofirmdataurl").ToString() + obj1.Encode(qparam)
-            Response.Redirect(NewUrl)
+            Response.Redirect(NewUrl, False)
+            Context.ApplicationInstance.CompleteRequest()
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "BILLDESKenach_confirmenach", "")
 

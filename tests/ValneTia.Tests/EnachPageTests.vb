@@ -58,6 +58,7 @@ Public Class EnachPageTests
         p.Open(Link("ShowEnachdata_Common.aspx", "qparam", "9001"))
         Assert.Contains("This link has expired", p.Html)
         Assert.DoesNotContain("txtname", p.Html)
+        Assert.DoesNotContain("btnConfirm", New PageClient().Open(Link("ShowEnachdata_Common.aspx", "qparam", "100")))
     End Sub
 
     <Fact>
