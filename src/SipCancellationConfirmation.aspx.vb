@@ -65,14 +65,16 @@ Public Class SipCancellationConfirmation
                         lblSipentdt.Text = Ds.Tables(0).Rows(0)("Sipenddate")
                         lblUrn.Text = Ds.Tables(0).Rows(0)("Urn")
                         lblInvcontact.Text = Ds.Tables(0).Rows(0)("Email")
+                    ElseIf Ds.Tables(0).Columns.Contains("Error_Message") Then
+                        lblErrorMsg.Text = Ds.Tables(0).Rows(0)("Error_Message").ToString()
+                    Else
+                        lblErrorMsg.Text = "Something went wrong. Error occured."
                     End If
                 Else
                     If Ds.Tables(0).Columns.Contains("Error_Message") Then
-                        If Ds.Tables(0).Rows(0)("Error_code").ToString() = "1" Then
-                            lblErrorMsg.Text = Ds.Tables(0).Rows(0)("Error_Message").ToString()
-                        Else
-                            lblErrorMsg.Text = "Something went wrong. Error occured."
-                        End If
+                        lblErrorMsg.Text = Ds.Tables(0).Rows(0)("Error_Message").ToString()
+                    Else
+                        lblErrorMsg.Text = "Something went wrong. Error occured."
                     End If
                 End If
             End If
@@ -85,8 +87,12 @@ Public Class SipCancellationConfirmation
     Protected Sub btnSubmit_Click(sender As Object, e As EventArgs) Handles btnSubmit.Click
         Try
             Dim Otp = txtOtp.Text
-            Call ValidateOtp(Otp, trtype, tranRefno)
+            Dim result As Object = ValidateOtp(Otp, trtype, tranRefno)
+            If result IsNot Nothing Then
+                ScriptManager.RegisterStartupScript(Page, Me.GetType(), "Submit Error", "alert('Error occured while processing the Request')", True)
+            End If
         Catch ex As Exception
+            ScriptManager.RegisterStartupScript(Page, Me.GetType(), "Submit Error", "alert('Error occured while processing the Request')", True)
         End Try
     End Sub
 
@@ -118,7 +124,7 @@ Public Class SipCancellationConfirmation
                         Exit Function
                     Else
 
-                        Call SubmitSipCancellation(invDistFlag, trtype, tranRefno, fund)
+                        Return SubmitSipCancellation(invDistFlag, trtype, tranRefno, fund)
 
                     End If
 
@@ -219,10 +225,12 @@ Public Class SipCancellationConfirmation
                     ScriptManager.RegisterStartupScript(Page, Me.GetType(), "Success", "alert('SIP cancellation done successfully.')", True)
                     If ds.Tables(0).Rows(0)("Error_Message").ToString = "Success" Then
                         If trtype.ToUpper() = "SIP" Then
-                            Response.Redirect("Success.html?refno=" & refno & "&trtype=" & trtype)
+                            Response.Redirect("Success.html?refno=" & refno & "&trtype=" & trtype, False)
+                            Context.ApplicationInstance.CompleteRequest()
                         Else
 
-                            Response.Redirect("Success.html?refno=" & refno & "&trtype=" & trtype)
+                            Response.Redirect("Success.html?refno=" & refno & "&trtype=" & trtype, False)
+                            Context.ApplicationInstance.CompleteRequest()
 
                         End If
 
@@ -234,6 +242,7 @@ Public Class SipCancellationConfirmation
             Else
                 ds.Tables(0).TableName = "Dtinformation"
             End If
+            Return ds
 
         Catch ex As Exception
             obj.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString(), "ValidateOtp ", otpValue)

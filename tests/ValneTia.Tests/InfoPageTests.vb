@@ -33,6 +33,7 @@ Public Class InfoPageTests
         p.PostBack("txtOtp", CStr(sms("OtpNo")), "btnSubmit", "Confirm cancellation")
         Assert.EndsWith("Success.html?refno=" & sip & "&trtype=SIPC", p.Url)
         Assert.Equal("Cancelled", StandInRows("SELECT Status FROM sips WHERE SipId = " & sip).Rows(0)(0))
+        Assert.Contains("No cancellation awaits confirmation", New PageClient().Open(link))
     End Sub
 
     <Fact>
