@@ -31,6 +31,7 @@ Partial Public Class SmartService
             ' and Checkvalidadmin_imei together, so keep them in step when adding an argument.
             params = "Adminusername, Adminpassword, IMEI, OS, APKVer, i_City"
             methodname = "GetBranchAddress"
+            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, arr, params)
 
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
@@ -103,10 +104,14 @@ Partial Public Class SmartService
             ' The exception message is placed in the returned error, so whatever it contains
             ' reaches the caller.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            ' This reads dsreq from the request-log insert, so it relies on that insert having
-            ' run and returned a row with KMR_Slno.
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            ' The response is logged only when the request-log insert for this call ran and
+            ' returned a row with KMR_Slno.
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return (response)
         End Try
 
@@ -386,9 +391,9 @@ Partial Public Class SmartService
                             End If
 
                             ' A PAN with no KRA registration reaches here with strKRAStatus
-                            ' still empty, so GetkraStatus gets an empty status. Fund is
-                            ' passed as received, not decoded, while the PAN is decoded.
-                            encDataset = obj.GetkraStatus(strKRAStatus, Fund, obj1.Decode(i_pan))
+                            ' still empty, so GetkraStatus gets an empty status. Fund and
+                            ' the PAN are both decoded.
+                            encDataset = obj.GetkraStatus(strKRAStatus, obj1.Decode(Fund), obj1.Decode(i_pan))
 
                         End If
                     End If
