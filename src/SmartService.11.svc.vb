@@ -83,8 +83,12 @@ Partial Public Class SmartService
             ' 115 is the catch-all code here and in the other methods, and it carries the
             ' exception text to the caller.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -173,9 +177,9 @@ Partial Public Class SmartService
             Dim tmppass As String = TamperProofStringDecode(pass, "KBCONSTR")
             If Adminusername <> "" And Adminpassword <> "" Then
 
-                ' Both the username and the password are compared after ToUpper, so a difference
-                ' only in letter case still matches.
-                If decodedUsername.ToUpper() = Userdata.ToUpper() And decodedPassword.ToUpper() = tmppass.ToUpper() Then
+                ' The username is compared after ToUpper, so a difference only in letter case
+                ' still matches; the password must match exactly.
+                If decodedUsername.ToUpper() = Userdata.ToUpper() And decodedPassword = tmppass Then
                     ' All arguments are decoded before the save except i_adharrefno, which is
                     ' passed as received.
                     ds = obj.savedata_Newpurchase_New11_New(obj1.Decode(Adminusername), obj1.Decode(Adminpassword), obj1.Decode(i_id), obj1.Decode(i_tab), obj1.Decode(i_pan), obj1.Decode(i_fund), obj1.Decode(i_name), obj1.Decode(i_dob), obj1.Decode(i_gender), obj1.Decode(i_mobile), obj1.Decode(i_moh), obj1.Decode(i_incometype), obj1.Decode(i_income), obj1.Decode(i_occupation), _
@@ -227,7 +231,11 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            obj.getUpdatelogrequest(dataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response)
+            Try
+                obj.getUpdatelogrequest(dataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -259,7 +267,7 @@ Partial Public Class SmartService
             AdminUID = obj1.Decode(Adminusername)
             ' Here the empty test runs on the decoded credentials.
             If AdminUID <> "" And Adminpwd <> "" Then
-                If AdminUID.ToUpper = Userdata.ToUpper() And Adminpwd.ToUpper = TmpPass.ToUpper Then
+                If AdminUID.ToUpper = Userdata.ToUpper() And Adminpwd = TmpPass Then
                     ds = obj.UpdatekMobilevarification(obj1.Decode(Fund), obj1.Decode(Refid))
                     If ds.Tables.Count > 1 Then
                         encryptionflag = ds.Tables(0).Rows(0).Item("EncryptionFlag").ToString
@@ -334,9 +342,9 @@ Partial Public Class SmartService
                 rowcount = serialize.Serialize(ToDictionary(obj.GetErrorcode(103, "The Login UserName/Password is Empty")))
                 Return rowcount
             End If
-            ' Same case-insensitive match as the other methods: both values must equal the
-            ' configuration after ToUpper.
-            If Not (Adminusername1.ToUpper() = Userdata.ToUpper() And Adminpassword1.ToUpper() = tmppass.ToUpper) Then
+            ' Same match as the other methods: the username equals the configuration after
+            ' ToUpper, the password exactly.
+            If Not (Adminusername1.ToUpper() = Userdata.ToUpper() And Adminpassword1 = tmppass) Then
                 serialize = New JavaScriptSerializer
                 rowcount = serialize.Serialize(ToDictionary(obj.GetErrorcode(101, "Invalid Admin Login UserName/Password")))
                 Return rowcount
@@ -362,9 +370,9 @@ Partial Public Class SmartService
                 End If
             Else
 
-                ' A single-table result is answered with the same 101 message as a failed login.
+                ' A single-table result is answered with the status it carries.
                 serialize = New JavaScriptSerializer
-                rowcount = serialize.Serialize(ToDictionary(obj.GetErrorcode(101, "Invalid Admin Login UserName/Password")))
+                rowcount = serialize.Serialize(ToDictionary(dataset1))
                 Return rowcount
             End If
         Catch ex As Exception
