@@ -39,7 +39,7 @@ Partial Public Class SmartService
             Dim password1 As String = TamperProofStringDecode(pass, "KBCONSTR")
 
             If Adminusername <> "" And Adminpassword <> "" Then
-                If Adminusername1.ToUpper() = Userdata.ToUpper() And Adminpassword1.ToUpper() = password1.ToUpper() Then
+                If Adminusername1.ToUpper() = Userdata.ToUpper() And Adminpassword1 = password1 Then
                     ds = getdata.savedata_Newpurchase_New22(encode.Decode(Adminusername), encode.Decode(Adminpassword), encode.Decode(i_id), encode.Decode(i_tab), encode.Decode(i_pan), encode.Decode(i_fund), encode.Decode(i_name), encode.Decode(i_dob), encode.Decode(i_gender), encode.Decode(i_mobile), encode.Decode(i_moh), encode.Decode(i_incometype), encode.Decode(i_income), encode.Decode(i_occupation), encode.Decode(i_pep), encode.Decode(i_anyinfo), encode.Decode(i_taxstatus), encode.Decode(i_birthcountry), encode.Decode(i_citizenship), encode.Decode(i_nri), encode.Decode(i_AddressType), encode.Decode(i_PlaceOfBirth), encode.Decode(i_NetWorth), encode.Decode(i_NetWorthDate), encode.Decode(i_TaxOtherCountry), encode.Decode(i_TPIDNo), encode.Decode(i_TaxResidentCountry), encode.Decode(i_TIDType), encode.Decode(i_ifsccode), encode.Decode(i_micrcode), encode.Decode(i_bankname), encode.Decode(i_bankacno), encode.Decode(i_bankbranchname), encode.Decode(i_accounttype), encode.Decode(i_assettype), encode.Decode(i_Schemetype), encode.Decode(i_Scheme), encode.Decode(i_plan), encode.Decode(i_minamount), encode.Decode(i_brokercode), encode.Decode(i_sbbroker), encode.Decode(i_euinno), encode.Decode(i_amount), encode.Decode(i_paymode), encode.Decode(i_entdate), encode.Decode(i_entby), encode.Decode(i_otp), encode.Decode(o_ErrNo), encode.Decode(o_ErrMsg), encode.Decode(i_trtype), encode.Decode(i_option), encode.Decode(i_euindec), encode.Decode(i_email), encode.Decode(i_NomineeWish), encode.Decode(i_NoofNom), encode.Decode(i_Nom1Name), encode.Decode(i_Nom1Percentage), encode.Decode(i_Nom1Relation), encode.Decode(i_Nom1DOB), encode.Decode(i_Nom1GuardName), encode.Decode(i_Nom1Address1), encode.Decode(i_Nom1Address2), encode.Decode(i_Nom1State), encode.Decode(i_Nom1City), encode.Decode(i_Nom1Pin), encode.Decode(i_Nom2Name), encode.Decode(i_Nom2Percentage), encode.Decode(i_Nom2Relation), encode.Decode(i_Nom2DOB), encode.Decode(i_Nom2GuardName), encode.Decode(i_Nom2Address1), encode.Decode(i_Nom2Address2), encode.Decode(i_Nom2State), encode.Decode(i_Nom2City), encode.Decode(i_Nom2Pin), encode.Decode(i_Nom3Name), encode.Decode(i_Nom3Percentage), encode.Decode(i_Nom3Relation), encode.Decode(i_Nom3DOB), encode.Decode(i_Nom3GuardName), encode.Decode(i_Nom3Address1), encode.Decode(i_Nom3Address2), encode.Decode(i_Nom3State), encode.Decode(i_Nom3City), encode.Decode(i_Nom3Pin))
                     If ds.Tables.Count > 1 Then
                         EncryptFlag = ds.Tables(0).Rows(0).Item("EncryptionFlag").ToString()
@@ -79,7 +79,11 @@ Partial Public Class SmartService
         Catch ex As Exception
             Dim serializer As New JavaScriptSerializer
             strJson = serializer.Serialize(ToDictionary(getdata.GetErrorcode(115, ex.Message)))
-            getdata.getUpdatelogrequest(ds1.Tables(0).Rows(0).Item("KMR_Slno").ToString(), strJson)
+            Try
+                getdata.getUpdatelogrequest(ds1.Tables(0).Rows(0).Item("KMR_Slno").ToString(), strJson)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return strJson
         End Try
     End Function
@@ -101,7 +105,7 @@ Partial Public Class SmartService
             Dim Userdata1 As String = encode.Decode(Adminusername)
 
             If Userdata1 <> "" And pass1 <> "" Then
-                If Userdata1.ToUpper() = Userdata.ToUpper() And pass1.ToUpper() = password1.ToUpper() Then
+                If Userdata1.ToUpper() = Userdata.ToUpper() And pass1 = password1 Then
                     ds = getdata.GetBankdetByMICR(encode.Decode(MICR))
                     If ds.Tables.Count > 1 Then
                         EncryptFlag = ds.Tables(0).Rows(0).Item("EncryptionFlag").ToString()
