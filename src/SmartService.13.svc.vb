@@ -56,7 +56,7 @@ Partial Public Class SmartService
 
 
             If Adminusername <> "" And Adminpassword <> "" Then
-                If Adminusername1.ToUpper = Userdata.ToUpper And Adminpassword1.ToUpper = password.ToUpper Then
+                If Adminusername1.ToUpper = Userdata.ToUpper And Adminpassword1 = password Then
                     ds = obj.savedata_Newpurchase_New11(obj1.Decode(Adminusername), obj1.Decode(Adminpassword), obj1.Decode(i_id), obj1.Decode(i_tab), obj1.Decode(i_pan), obj1.Decode(i_fund), obj1.Decode(i_name), obj1.Decode(i_dob), obj1.Decode(i_gender), obj1.Decode(i_mobile), obj1.Decode(i_moh), obj1.Decode(i_incometype), obj1.Decode(i_income), obj1.Decode(i_occupation), obj1.Decode(i_pep), obj1.Decode(i_anyinfo), obj1.Decode(i_taxstatus), obj1.Decode(i_birthcountry), obj1.Decode(i_citizenship), obj1.Decode(i_nri), obj1.Decode(i_ifsccode), obj1.Decode(i_micrcode), obj1.Decode(i_bankname), obj1.Decode(i_bankacno), obj1.Decode(i_bankbranchname), obj1.Decode(i_accounttype), obj1.Decode(i_assettype), obj1.Decode(i_Schemetype), obj1.Decode(i_Scheme), obj1.Decode(i_plan), obj1.Decode(i_minamount), obj1.Decode(i_brokercode), obj1.Decode(i_sbbroker), obj1.Decode(i_euinno), obj1.Decode(i_amount), obj1.Decode(i_paymode), obj1.Decode(i_entdate), obj1.Decode(i_entby), obj1.Decode(i_otp), obj1.Decode(o_ErrNo), obj1.Decode(o_ErrMsg), obj1.Decode(i_trtype), obj1.Decode(i_option), obj1.Decode(i_euindec), obj1.Decode(i_email), obj1.Decode(i_Adharid), i_adharrefno)
                     If ds.Tables.Count > 1 Then
                         encryptionflag = ds.Tables(0).Rows(0)("EncryptionFlag").ToString()
@@ -96,7 +96,11 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            obj.getUpdatelogrequest(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, response)
+            Try
+                obj.getUpdatelogrequest(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, response)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -168,6 +172,8 @@ Partial Public Class SmartService
             Dim param As String() = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, ACno, Scheme, Plan, [Option], Userid, FrmDt, ToDt, Remarks, Detail, Refno, RequestedBy, IdProof, IDproofSubmitted, Source, MacId, MacIp, Branch, Language, SOAtype}
             fundparamlist = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, ACno, Scheme, Plan, [Option], Userid, FrmDt, ToDt, Remarks, Detail, Refno, RequestedBy, IdProof, idproofSubmitted, Source, MacId, MacIp, Branch, Language, SOAtype"
 
+            methodname = "GetAccountStatement_ByACno"
+
             responsestring = Preparereqrespstring(methodname, param, fundparamlist)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
 
@@ -187,7 +193,7 @@ Partial Public Class SmartService
                         If Not IsNothing(OK) Then
                             If OK.Length > 0 Then
                                 Dim rndval As Integer = Rnd(1) * 10000
-                                Dim FilName As String = String.Concat(HostingEnvironment.ApplicationPhysicalPath.ToString() + "DStatement\", Trim(obj1.Decode(Fund))) & obj1.Decode(ACno) & Format(Now(), "ddMMyyyyHHmmss") & rndval & ".pdf"
+                                Dim FilName As String = String.Concat(HostingEnvironment.ApplicationPhysicalPath.ToString() + "DStatement\", Trim(obj1.Decode(Fund))) & obj1.Decode(ACno) & Format(Now(), "ddMMyyyyHHmmss") & rndval & Guid.NewGuid().ToString("N") & ".pdf"
                                 Dim StatementDir As String = System.IO.Path.GetFullPath(HostingEnvironment.ApplicationPhysicalPath.ToString() + "DStatement\")
                                 If Not String.Equals(System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(FilName)) + System.IO.Path.DirectorySeparatorChar, StatementDir, StringComparison.OrdinalIgnoreCase) Then
                                     encDataset = PreparereturnDataSet("1", "File Not Found", "N", "File Not Found")
@@ -196,14 +202,17 @@ Partial Public Class SmartService
                                         System.IO.File.Delete(FilName)
                                     End If
 
-                                    Dim fs As New FileStream(FilName, FileMode.Create)
-                                    fs.Write(OK, 0, OK.Length)
-                                    fs.Close()
+                                    Using fs As New FileStream(FilName, FileMode.Create)
+                                        fs.Write(OK, 0, OK.Length)
+                                        fs.Close()
+                                    End Using
                                     Dim arr As String() = Split(FilName, "\")
                                     arr = Split(FilName, "\")
                                     Dim FileLink As String = "https://statements.example/25/DStatement/" + arr(UBound(arr))
                                     encDataset = PreparereturnDataSet("0", "Success", "N", FileLink)
                                 End If
+                            Else
+                                encDataset = PreparereturnDataSet("1", "File Not Found", "N", "File Not Found")
                             End If
                         Else
                             encDataset = PreparereturnDataSet("1", "File Not Found", "N", "File Not Found")
