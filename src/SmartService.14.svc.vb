@@ -99,8 +99,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, reqDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, reqDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -191,7 +195,7 @@ Partial Public Class SmartService
                             If encDataset.Tables(1).Rows(0).Item("trtype").ToString <> "" Then
                                 Xnb = encDataset.Tables(1).Rows(0).Item("trtype")
                             End If
-                            If encDataset.Tables(1).Rows(0).Item("pan") <> "" Then
+                            If encDataset.Tables(1).Rows(0).Item("pan").ToString <> "" Then
                                 pan = encDataset.Tables(1).Rows(0).Item("pan")
                             End If
                             Dim PruchaseConfirmationurl As String
