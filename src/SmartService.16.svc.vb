@@ -8,6 +8,7 @@ Partial Public Class SmartService
 
     Public Function DeAssociateFolio(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Foliono As String) As String Implements ISmartService.DeAssociateFolio
         Try
+            dsreq = Nothing
             Dim allparameters() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Foliono}
             Dim allKeys As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Foliono"
             methodname = "DeAssociateFolio"
@@ -50,8 +51,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
 
         End Try
@@ -62,6 +67,7 @@ Partial Public Class SmartService
 
     Public Function GetPersonalDetailsbyPAN(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal PAN As String, ByVal Customfund As String) As String Implements ISmartService.GetPersonalDetailsbyPAN
         Try
+            dsreq = Nothing
             Dim allparameters() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, Customfund}
             Dim allKeys As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, Customfund"
             methodname = "GetPersonalDetailsbyPAN"
@@ -104,8 +110,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
 
         End Try
