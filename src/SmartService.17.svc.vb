@@ -14,6 +14,7 @@ Partial Public Class SmartService
             Dim paramlist As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, Customfund, ModuleName}
             Dim paramname As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, Customfund, ModuleName"
             methodname = "GetFoliosByPan"
+            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, paramlist, paramname)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ")
             If responsestring <> "" Then
@@ -53,8 +54,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", Response_Flag:="N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", Response_Flag:="N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -66,6 +71,7 @@ Partial Public Class SmartService
             Dim paramlist As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, pan, fund, aadharno, invname, dob, Gender, place, country, occupation, tokenno, UserId, Customfund, Ri_flg}
             Dim paramname As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, pan, fund, aadharno, invname, dob, Gender, place, country, occupation, tokenno, UserId, Customfund,Ri_flg"
             methodname = "SavePersonalDetails"
+            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, paramlist, paramname)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ")
             If responsestring <> "" Then
@@ -105,8 +111,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", Response_Flag:="N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", Response_Flag:="N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -118,6 +128,7 @@ Partial Public Class SmartService
             Dim paramlist As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, IFSC, MICR, BankName, BankACNo, BranchName, Accounttype, bankadd, Slno, Customfund, Cheque, PennydropStatus, ChequePath}
             Dim paramname As String = " Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, IFSC, MICR, BankName, BankACNo, BranchName, Accounttype, bankadd, Slno, Customfund, Cheque, PennydropStatus, ChequePath"
             methodname = "SaveBankDetails"
+            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, paramlist, paramname)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ")
             If responsestring <> "" Then
@@ -158,8 +169,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", Response_Flag:="N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", Response_Flag:="N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -171,6 +186,7 @@ Partial Public Class SmartService
             Dim paramlist As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, GrossAnnIncome, SourceOfWealth, Networth, NetworthDate, PEP, TaxResidentofanyCountry, CountryofTaxResident, TaxPayerIdentificationNumber, IdentificationType, Customfund, Nationality, CountryofBirth, CountryofTaxStatus, TaxId, City, PIN, State, Country, Address}
             Dim paramname As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, GrossAnnIncome, SourceOfWealth, Networth, NetworthDate, PEP, TaxResidentofanyCountry, CountryofTaxResident, TaxPayerIdentificationNumber, IdentificationType, Customfund, Nationality, CountryofBirth, CountryofTaxStatus, TaxId, City, PIN, State, Country, Address"
             methodname = "SaveFATCADetails"
+            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, paramlist, paramname)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ")
             If responsestring <> "" Then
@@ -211,8 +227,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", Response_Flag:="N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", Response_Flag:="N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
