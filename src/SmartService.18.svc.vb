@@ -20,6 +20,7 @@ Partial Public Class SmartService
             Dim values As String() = New String(17) {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, NomName, NomRelation, NomDOB, NomAdd, NomCity, NomState, NomCountry, NomPIN, Customfund, GuardianPan, GuardianName}
             Dim fields As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, NomName, NomRelation, NomDOB, NomAdd, NomCity, NomState, NomCountry, NomPIN, Customfund, GuardianPan, GuardianName"
             methodname = "SavNomineeDetails"
+            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, values, fields)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             If responsestring <> "" Then
@@ -58,8 +59,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -136,7 +141,7 @@ Partial Public Class SmartService
                     If value = "" Then
                         value = "FAILED"
                     Else
-                        value = "http://ekyc.example/Partner_withckyc_fp_otp.aspx?requestid=" + value.ToString
+                        value = "https://ekyc.example/Partner_withckyc_fp_otp.aspx?requestid=" + value.ToString
                     End If
                     Return value.Trim
                 Else
