@@ -28,6 +28,7 @@ Partial Public Class SmartService
 #Region "********** SaveNCTEmailData ***************"
 #End Region
     Public Function SaveNCTEmailData(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Pan As String, ByVal Email As String, ByVal Mobile As String, ByVal Paramtype As String, ByVal Old_Mobile As String, ByVal UpdateFlag As String) As String Implements ISmartService.SaveNCTEmailData
+        Dim dsreq As DataSet = Nothing
         Try
             Dim reqstring() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Pan, Email, Mobile, Paramtype, Old_Mobile, UpdateFlag}
             Dim reqstringName As String = "Adminusername, Adminpassword, IMEI, OS, APKVer,Pan,Email,Mobile, Paramtype, Old_Mobile, UpdateFlag"
@@ -73,8 +74,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Me.Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Me.Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -131,7 +136,7 @@ Partial Public Class SmartService
                         WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, CDate(DateTime.Now.ToString()), methodname, responsestring)
                         Return response
                     End If
-                    encDataset = obj.GetkraStatus(status, fund, obj1.Decode(i_pan))
+                    encDataset = obj.GetkraStatus(status, obj1.Decode(fund), obj1.Decode(i_pan))
                     If encDataset.Tables.Count > 1 Then
                         If (encDataset.Tables(0).Rows(0)("Error_Code").ToString() = "0") Then
                             serialize = New JavaScriptSerializer
@@ -233,8 +238,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Me.Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Me.Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
