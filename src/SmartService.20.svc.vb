@@ -26,6 +26,7 @@ Partial Public Class SmartService
 
         Try
 
+            dsreq = Nothing
             methodname = "CheckFoliobyPAN"
             responsestring = Preparereqrespstring(methodname, Allvalues, Allparam)
 
@@ -102,9 +103,13 @@ Partial Public Class SmartService
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
             ' Insert Output from Table
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
 
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
 
             Return response
         End Try
@@ -117,6 +122,7 @@ Partial Public Class SmartService
 
         Try
 
+            dsreq = Nothing
             methodname = "Addnominee"
             responsestring = Preparereqrespstring(methodname, Allvalues, Allparam)
 
@@ -197,9 +203,13 @@ Partial Public Class SmartService
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
             ' Insert Output from Table
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
 
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
 
             Return response
         End Try
@@ -212,6 +222,7 @@ Partial Public Class SmartService
 
         Try
 
+            dsreq = Nothing
             methodname = "CheckPANKotm"
             responsestring = Preparereqrespstring(methodname, Allvalues, Allparam)
 
@@ -292,9 +303,13 @@ Partial Public Class SmartService
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
             ' Insert Output from Table
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
 
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
 
             Return response
         End Try
@@ -307,6 +322,7 @@ Partial Public Class SmartService
 
         Try
 
+            dsreq = Nothing
             methodname = "GetPrimaryPan"
             responsestring = Preparereqrespstring(methodname, Allvalues, Allparam)
 
@@ -385,9 +401,13 @@ Partial Public Class SmartService
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
             ' Insert Output from Table
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
 
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
 
             Return response
         End Try
@@ -400,6 +420,7 @@ Partial Public Class SmartService
 
         Try
 
+            dsreq = Nothing
             methodname = "TokenUpdate"
             responsestring = Preparereqrespstring(methodname, Allvalues, Allparam)
 
@@ -475,9 +496,13 @@ Partial Public Class SmartService
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
             ' Insert Output from Table
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
 
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
 
             Return response
         End Try
