@@ -22,6 +22,7 @@ Partial Public Class SmartService
             Dim clientparam() As String = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Appno, BankRefno, UpiOrderid}
             Dim clientparam_names As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Appno, BankRefno,UpiOrderid"
             methodname = "AddPurConfirmKOTM"
+            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, clientparam, clientparam_names)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             If responsestring <> "" Then
@@ -59,8 +60,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -69,6 +74,7 @@ Partial Public Class SmartService
             Dim clientparam() As String = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno, Scheme, Plan, i_option, TargetSchPln, Distributor, Subbroker, Euin, Euinvalid, ToScheme, Toplan, Tooption, DividendOption, Freq, Trdate, Stdt, Enddt, NoofTransfer, Amount, Branch, Trtype, Entby, Ihno, Refno, Batchno, Remarks, Barcode, Errno, Sipcategory, Subarncode, Stpday, Stpoption, InvDistFlag, Scheduleddt, CustomFund}
             Dim clientparam_names As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno, Scheme, Plan, i_option, TargetSchPln, Distributor, Subbroker, Euin, Euinvalid, ToScheme, Toplan, Tooption, DividendOption, Freq, Trdate, Stdt, Enddt, NoofTransfer, Amount, Branch, Trtype, Entby, Ihno, Refno, Batchno, Remarks, Barcode, Errno, Sipcategory, Subarncode, Stpday, Stpoption, InvDistFlag, Scheduleddt, CustomFund"
             methodname = "SaveSTP"
+            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, clientparam, clientparam_names)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             If responsestring <> "" Then
@@ -128,8 +134,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
 
         End Try
