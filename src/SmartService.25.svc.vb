@@ -30,6 +30,7 @@ Partial Public Class SmartService
             Dim strparams As String() = New String(12) {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Name, Folio, Email, Mobile, Content, pan, qrytype}
             Dim reqparams As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Name, Folio, Email, Mobile, Content,pan,qrytype"
             methodname = "Ktrack_complaint"
+            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, strparams, reqparams)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, [String].Empty, [String].Empty, "REQ", "Y")
             If responsestring <> "" Then
@@ -67,8 +68,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, [String].Empty, responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, [String].Empty, responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
