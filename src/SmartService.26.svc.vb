@@ -111,7 +111,7 @@ Partial Public Class SmartService
         Try
             Dim parameters As String() = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Uid, Loginmode, PAN, CustomFund, InvDistFlag}
             Dim paramvalues As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Uid, Loginmode, PAN, CustomFund, InvDistFlag"
-            methodname = "GetDividend"
+            methodname = "GetDistributorDetailsbyPAN"
 
             responsestring = Preparereqrespstring(methodname, parameters, paramvalues)
 
@@ -193,8 +193,7 @@ Partial Public Class SmartService
             Dim TokenResult As DataSet
             TokenResult = Checkvalidadmin_imei(parameters, paramvalues)
             ' If validation fails here, or the data layer returns fewer than two tables, the
-            ' function reaches End Function and returns Nothing. No response log row is written in
-            ' that case.
+            ' result is serialized, logged with "N" and returned to the caller.
             If TokenResult.Tables(0).Rows(0).Item("Error_Code").ToString = "500" And TokenResult.Tables(0).Rows(0).Item("Error_Message").ToString = "Sucess" Then
 
                 ' Every field, including Password and Soapwd, is decoded individually before the
@@ -225,11 +224,19 @@ Partial Public Class SmartService
                     End If
 
                 Else
-
+                    serialize = New JavaScriptSerializer
+                    response = serialize.Serialize(ToDictionary(encDataset))
+                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                    WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+                    Return response
                 End If
 
             Else
-
+                serialize = New JavaScriptSerializer
+                response = serialize.Serialize(ToDictionary(TokenResult))
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+                Return response
             End If
 
         Else
@@ -281,8 +288,18 @@ Partial Public Class SmartService
                         Return response
                     End If
                 Else
+                    serialize = New JavaScriptSerializer
+                    response = serialize.Serialize(ToDictionary(encDataset))
+                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                    WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+                    Return response
                 End If
             Else
+                serialize = New JavaScriptSerializer
+                response = serialize.Serialize(ToDictionary(TokenResult))
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+                Return response
             End If
         Else
         End If

@@ -16,8 +16,9 @@ Public Class StatementTests
         Assert.Equal("1170001002", row("Folio"))
         Assert.Contains("Request " & row("ReqNo").ToString() & " registered", Cell(ok, "Dtinformation", "Error_Message"))
         Assert.Equal("I", row("ReqBy"))
-        Dim soa = CallService("InsertSOARequest", Admin().Concat({"Fund", "117", "EmailID", "meena.iyer@example.com", "Folio", "1170001002", "Pan", "ABCPI5678K", "Soapwd", "pdf2", "Soaflag", "O", "Broker", "", "Brokermail", "",
-                                                                  "Userid", "meena.iyer", "Loginflag", "Y", "Password", "", "Source", "APP", "reqip", "10.0.0.1", "reqBy", "I", "remarks", "for the tax return", "Device", "ANDROID"}).ToArray())
+        Dim soaFields As String() = {"Fund", "117", "EmailID", "meena.iyer@example.com", "Folio", "1170001002", "Pan", "ABCPI5678K", "Soapwd", "pdf2", "Soaflag", "O", "Broker", "", "Brokermail", "",
+                                     "Userid", "meena.iyer", "Loginflag", "Y", "Password", "", "Source", "APP", "reqip", "10.0.0.1", "reqBy", "I", "remarks", "for the tax return", "Device", "ANDROID"}
+        Dim soa = CallService("InsertSOARequest", Admin().Concat(soaFields).ToArray())
         Assert.Equal("0", Cell(soa, "Dtinformation", "Error_Code"))
         row = Requests("Kind = 'SOA' AND Pwd = 'pdf2'").Rows(0)
         Assert.Equal("I", row("ReqBy"))
@@ -26,6 +27,7 @@ Public Class StatementTests
         Assert.Equal("1", Cell(ask("nobody@example.com", "O"), "Dtinformation", "Error_Code"))
         Assert.Equal("109", Cell(ask("meena.iyer@example.com", ""), "Dtinformation", "Error_Code"))
         Assert.Equal("110", Cell(ask("meena.iyer@example.com", "X"), "Dtinformation", "Error_Code"))
+        Assert.Equal("101", Cell(CallService("InsertSOARequest", Admin("nobody").Concat(soaFields).ToArray()), "Dtinformation", "Error_Code"))
     End Sub
 
     <Fact>
