@@ -208,7 +208,7 @@ Partial Public Class SmartService
             MFDWEB = System.Configuration.ConfigurationSettings.AppSettings("MFDWEB").ToString()
 
             Dim constr As String = TamperProofStringDecode(MFDWEB, "KBCONSTR")
-            Dim con1 As New SqlConnection(constr)
+            Using con1 As New SqlConnection(constr)
 
             Dim cmd1 As New SqlCommand()
             cmd1.Connection = con1
@@ -218,11 +218,11 @@ Partial Public Class SmartService
             cmd1.CommandTimeout = 1000
             Dim da1 As New SqlDataAdapter()
             con1.Open()
-            cmd1.ExecuteNonQuery()
             da1.SelectCommand = cmd1
 
             da1.Fill(ds)
             Return ds
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
@@ -242,7 +242,7 @@ Partial Public Class SmartService
             MFDWEB = System.Configuration.ConfigurationSettings.AppSettings("MFDWEB").ToString()
 
             Dim constr As String = TamperProofStringDecode(MFDWEB, "KBCONSTR")
-            Dim con As New SqlConnection(constr)
+            Using con As New SqlConnection(constr)
 
             Dim cmd As New SqlCommand()
             cmd.Connection = con
@@ -268,6 +268,7 @@ Partial Public Class SmartService
             da.Fill(ds)
             sendmail(Email)
             Return ds
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
@@ -281,7 +282,7 @@ Partial Public Class SmartService
         Try
             Dim consg As String = ConfigurationManager.AppSettings(Fund).ToString()
             Dim constr As String = TamperProofStringDecode(consg, "KBCONSTR")
-            Dim con As New SqlConnection(constr)
+            Using con As New SqlConnection(constr)
 
             Dim cmd As New SqlCommand()
             cmd.Connection = con
@@ -297,6 +298,7 @@ Partial Public Class SmartService
             da.Fill(ds)
 
             Return ds
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
@@ -311,7 +313,7 @@ Partial Public Class SmartService
         Try
             Dim consg As String = System.Configuration.ConfigurationSettings.AppSettings("mfdweb1").ToString()
             Dim constr As String = TamperProofStringDecode(consg, "KBCONSTR")
-            Dim con As New SqlConnection(constr)
+            Using con As New SqlConnection(constr)
 
             Dim cmd As New SqlCommand()
             cmd.Connection = con
@@ -329,10 +331,10 @@ Partial Public Class SmartService
             cmd.CommandTimeout = 1000
             Dim da As New SqlDataAdapter()
             con.Open()
-            cmd.ExecuteNonQuery()
             da.SelectCommand = cmd
             da.Fill(ds)
             Return ds
+            End Using
         Catch ex As Exception
             Throw ex
         End Try

@@ -28,6 +28,9 @@ Public Class StatementTests
         Assert.Equal("109", Cell(ask("meena.iyer@example.com", ""), "Dtinformation", "Error_Code"))
         Assert.Equal("110", Cell(ask("meena.iyer@example.com", "X"), "Dtinformation", "Error_Code"))
         Assert.Equal("101", Cell(CallService("InsertSOARequest", Admin("nobody").Concat(soaFields).ToArray()), "Dtinformation", "Error_Code"))
+
+        CallDataSet("InsertMailBackSOARequesteAccountFolioInsertData", "fund", "117", "arncode", "", "acno", "1170001002", "email", "meena.iyer@example.com", "pswd", "fi7", "fdt", "2026-04-01", "tdt", "2026-11-30", "detailed", "N", "flag", "Y")
+        Assert.Equal(1, Requests("Pwd = 'fi7'").Rows.Count)
     End Sub
 
     <Fact>
