@@ -155,7 +155,7 @@ Partial Public Class SmartService
             cmd.Parameters("@i_detailed").Value = Replace(stramccode, ",", "','")
 
             objcon2.Open()
-
+            Try
             Dim da As New SqlDataAdapter(cmd)
             Dim ds1 As New DataSet
             da.Fill(ds1)
@@ -164,8 +164,10 @@ Partial Public Class SmartService
                     error_message = ds1.Tables(0).Rows(0)("Error_message").ToString
                 End If
             End If
-            objcon2.Dispose()
-            objcon2.Close()
+            Finally
+                objcon2.Dispose()
+                objcon2.Close()
+            End Try
 
             Dim tbl As DataTable = ds.Tables.Add("Table")
 
@@ -209,6 +211,7 @@ Partial Public Class SmartService
             txtwritter = Nothing
             context = Nothing
             objresult = Nothing
+            objConnection.Close()
         End Try
         Return ds
     End Function
@@ -224,6 +227,7 @@ Partial Public Class SmartService
 
         Dim inputvalues, strConnection As String
         Dim reqparam() As String
+        dsreq = Nothing
         Try
             reqparam = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, InvName}
             inputvalues = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, InvName"
@@ -271,8 +275,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -282,6 +290,7 @@ Partial Public Class SmartService
 
         Dim inputvalues, strConnection As String
         Dim reqparam() As String
+        dsreq = Nothing
         Try
             reqparam = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Userid}
             inputvalues = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Userid"
@@ -328,8 +337,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
