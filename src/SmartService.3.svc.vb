@@ -19,12 +19,6 @@ Partial Public Class SmartService
         Dim dsreq As New DataSet
         Dim userid_dec, pass_Dec, oldtxn_dec, reqby_dec As String
         Try
-            ' Every user-supplied value is decoded before it is used. The raw encoded values are
-            ' the ones logged and checked by Checkvalidadmin_imei.
-            userid_dec = obj1.Decode(Userid)
-            pass_Dec = obj1.Decode(newPassword)
-            oldtxn_dec = obj1.Decode(oldpassword)
-            reqby_dec = obj1.Decode(ReqBy)
             Userdata = ConfigurationManager.AppSettings("username").ToString()
             pass = ConfigurationManager.AppSettings("password").ToString()
             ' The names in Finalvalues follow the same order as this array, and both are always
@@ -36,6 +30,12 @@ Partial Public Class SmartService
             ' The request is logged before validation, so rejected and failing calls are recorded
             ' too. Its KMR_Slno is the link every response row refers back to.
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
+            ' Every user-supplied value is decoded before it is used. The raw encoded values are
+            ' the ones logged and checked by Checkvalidadmin_imei.
+            userid_dec = obj1.Decode(Userid)
+            pass_Dec = obj1.Decode(newPassword)
+            oldtxn_dec = obj1.Decode(oldpassword)
+            reqby_dec = obj1.Decode(ReqBy)
             ' If the prepared string is empty, no branch returns, and the function ends returning
             ' Nothing.
             If responsestring <> "" Then
@@ -113,12 +113,12 @@ Partial Public Class SmartService
         Dim dsreq As New DataSet
         Dim Mobileno_dec, relationtype_dec As String
         Try
-            Mobileno_dec = obj1.Decode(mobile)
             Dim HintValReqValues = {Adminusername, Adminpassword, IMEI, OS, APKVer, Userid, pan, mobile, relation}
             Dim Finalvalues As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Userid, pan, mobile, relation"
             methodname = "GetOnlinePIN"
             responsestring = Preparereqrespstring(methodname, HintValReqValues, Finalvalues)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
+            Mobileno_dec = obj1.Decode(mobile)
             If responsestring <> "" Then
                 Dim ds1 As DataSet = Checkvalidadmin_imei(HintValReqValues, Finalvalues)
                 If ds1.Tables(0).Rows(0).Item("Error_Code").ToString() = "500" And ds1.Tables(0).Rows(0).Item("Error_Message").ToString() = "Sucess" Then
