@@ -86,6 +86,7 @@ Partial Public Class SmartService
     Public Function InsertAcst_Ktrackgo(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Acno As String, Sch As String, Pln As String, Opt As String, Userid As String, Fromdate As String, Todate As String, Remarks As String, Detailed As String, Refno As String, Requestedby As String, IdProof As String, IdproofSubmitted As String, Source As String, Macid As String, Macip As String, Branch As String, Language As String, SoaType As String, MailBack As String, MailId As String) As String Implements ISmartService.InsertAcst_Ktrackgo
 
         Try
+            dsreq = Nothing
 
             Dim myparam(25) As String
             myparam(0) = Adminusername
@@ -161,7 +162,7 @@ Partial Public Class SmartService
 
                             Dim FDNumber As Integer
                             FDNumber = Math.Round(Rnd(1) * 10000)
-                            Dim pdffileName As String = (System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath.ToString()) & "KtrackGo_Statements\" & Trim(Fund) & Acno & Format(Now, "ddMMyyyyHHmmss") & FDNumber & ".pdf"
+                            Dim pdffileName As String = (System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath.ToString()) & "KtrackGo_Statements\" & Trim(Fund) & Acno & Format(Now, "ddMMyyyyHHmmss") & FDNumber & Guid.NewGuid().ToString("N") & ".pdf"
                             Dim statementFolder As String = System.IO.Path.GetFullPath((System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath.ToString()) & "KtrackGo_Statements\")
                             Dim resolvedFileName As String = System.IO.Path.GetFullPath(pdffileName)
                             If Not String.Equals(System.IO.Path.GetDirectoryName(resolvedFileName) & System.IO.Path.DirectorySeparatorChar, statementFolder, StringComparison.OrdinalIgnoreCase) Then
@@ -249,6 +250,8 @@ Partial Public Class SmartService
                             End If
 
 
+                        Else
+                            encDataset = PreparereturnDataSet("1", "File Not Found", "N", "File Not Found")
                         End If
                     Else
                         encDataset = PreparereturnDataSet("1", "File Not Found", "N", "File Not Found")
@@ -286,6 +289,7 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            If dsreq Is Nothing OrElse Not dsreq.Tables(0).Columns.Contains("KMR_Slno") Then Return response
             respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
             WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
             Return response
