@@ -10,6 +10,7 @@ Partial Public Class SmartService
     Implements ISmartService
     Public Function UserMigrationSave(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Userid As String, Acceptflag As String) As String Implements ISmartService.UserMigrationSave
         Try
+            dsreq = Nothing
             Dim reqarr() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Userid, Acceptflag}
             ' The names are listed in the same order as reqarr, and both are passed together.
             ' Reordering one without the other changes the text that is logged and validated.
@@ -79,8 +80,12 @@ Partial Public Class SmartService
             ' Exceptions become error code 115, and the exception message is returned in the JSON
             ' sent to the caller.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -98,8 +103,8 @@ Partial Public Class SmartService
                 ' fields are stored just decoded.
                 Dim newpass As String = GetConvertedLogin(obj1.Decode(Password))
                 encDataset = obj.fn_DistributorAddUser(dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, obj1.Decode(Username), obj1.Decode(Fullname), obj1.Decode(Add1), obj1.Decode(Add2), obj1.Decode(City), obj1.Decode(Emailid), newpass, obj1.Decode(tpin), obj1.Decode(DistCode))
-                ' When one table or none comes back, no branch returns. The function then yields
-                ' Nothing, and no response is logged.
+                ' When one table or none comes back, the dataset is serialized as it is and
+                ' logged with "N".
                 If encDataset.Tables.Count > 1 Then
                     If encDataset.Tables(0).Rows(0).Item("Error_Code").ToString = "0" Then
                         serialize = New JavaScriptSerializer
@@ -113,6 +118,12 @@ Partial Public Class SmartService
                         WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
                         Return response
                     End If
+                Else
+                    serialize = New JavaScriptSerializer
+                    response = serialize.Serialize(ToDictionary(encDataset))
+                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                    WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+                    Return response
                 End If
             Else
                 serialize = New JavaScriptSerializer
@@ -153,6 +164,12 @@ Partial Public Class SmartService
                         WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
                         Return response
                     End If
+                Else
+                    serialize = New JavaScriptSerializer
+                    response = serialize.Serialize(ToDictionary(encDataset))
+                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                    WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+                    Return response
                 End If
             Else
                 serialize = New JavaScriptSerializer
@@ -167,6 +184,7 @@ Partial Public Class SmartService
         Dim reqarr() As String
         Dim reqparam As String
         Try
+            dsreq = Nothing
             ' In reqarr, scheme and pln sit before EligibleFlag, which differs from the parameter
             ' order. reqparam follows the array, not the signature.
             reqarr = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, FolioNo, scheme, pln, EligibleFlag, Output}
@@ -227,8 +245,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
