@@ -17,6 +17,7 @@ Partial Public Class SmartService
 
     Public Function GetRedGuideLoad(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Text As String) As String Implements ISmartService.GetRedGuideLoad
         Dim ds As DataSet
+        dsreq = Nothing
         Try
             Dim arr() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Text}
             Dim params As String = "Adminusername, Adminpassword, IMEI, OS, APKVer,Text"
@@ -60,8 +61,11 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+            End Try
             Return response
         End Try
     End Function
@@ -135,8 +139,6 @@ Partial Public Class SmartService
             igbnacmmd.CommandTimeout = 1000
 
             igbnaradapt = New SqlDataAdapter
-            igbnaassocon.Open()
-            igbnacmmd.ExecuteNonQuery()
             igbnaradapt.SelectCommand = igbnacmmd
             igbnaradapt.Fill(dsret)
             Return dsret
@@ -198,7 +200,6 @@ Partial Public Class SmartService
             igbnacmmd.CommandTimeout = 1000
 
             igbnaradapt = New SqlDataAdapter
-            igbnaassocon.Open()
 
             igbnaradapt.SelectCommand = igbnacmmd
             igbnaradapt.Fill(dsret)
@@ -215,6 +216,7 @@ Partial Public Class SmartService
 
     Public Function GenerateOTP_New(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Folio As String, ByVal OtpPin As String, ByVal MobileNo As String, ByVal TranType As String, ByVal Amount As String, ByVal pan As String, ByVal modulename As String, ByVal customfund As String) As String Implements ISmartService.GenerateOTP_New
         Dim ds As DataSet
+        dsreq = Nothing
         Try
             Dim arr() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Folio, OtpPin, MobileNo, TranType, Amount, modulename, customfund}
             Dim params As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Folio, OtpPin, MobileNo, TranType,Amount, modulename, customfund"
@@ -259,14 +261,18 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fund), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fund), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+            End Try
             Return response
         End Try
     End Function
 
     Public Function GenerateOTP_EmailOrMob(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal OtpPin As String, ByVal MobileNo As String, ByVal [Email] As String, ByVal TranType As String, ByVal Pan As String, ByVal Fund As String, ByVal CommMod As String, ByVal modulename As String, ByVal customfund As String, ByVal Validatepan As String) As String Implements ISmartService.GenerateOTP_EmailOrMob
         Dim ds As DataSet
+        dsreq = Nothing
         Try
             Dim arr() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, OtpPin, MobileNo, [Email], TranType, Pan, Fund, CommMod, modulename, customfund, Validatepan}
             Dim params As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, OtpPin, MobileNo, Email, TranType, Pan, Fund, CommMod, modulename, customfund, Validatepan"
@@ -311,8 +317,11 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fund), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fund), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+            End Try
             Return response
         End Try
     End Function
