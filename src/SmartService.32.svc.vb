@@ -22,12 +22,12 @@ Partial Public Class SmartService
         Dim DsInsert As New DataSet()
         Dim dtable As New DataSet()
         Dim msgvalue As New DataSet()
-        Dim fromdate As Date = Convert.ToDateTime(obj1.Decode(fdt))
-        Dim todate As Date = Convert.ToDateTime(obj1.Decode(tdt))
         Try
+            Dim fromdate As Date = Convert.ToDateTime(obj1.Decode(fdt))
+            Dim todate As Date = Convert.ToDateTime(obj1.Decode(tdt))
             Dim fileName As String = System.Configuration.ConfigurationSettings.AppSettings("KBOLT").ToString()
             strcon = TamperProofStringDecode(fileName, "KBCONSTR")
-            Dim con As New SqlConnection(strcon)
+            Using con As New SqlConnection(strcon)
             Dim sdp As New SqlDataAdapter()
             Dim cmd As New SqlCommand()
             cmd.Connection = con
@@ -61,6 +61,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(msgvalue))
             Return response
+            End Using
         Catch ex As Exception
             Dim dtbl As DataTable = msgvalue.Tables.Add("Table")
             Dim column As New DataColumn("ErrorCode")
@@ -86,7 +87,7 @@ Partial Public Class SmartService
             Dim fileName As String = System.Configuration.ConfigurationManager.AppSettings(Fund).ToString()
 
             strcon = TamperProofStringDecode(fileName, "KBCONSTR")
-            Dim con As New SqlConnection(strcon)
+            Using con As New SqlConnection(strcon)
             Dim sdp As New SqlDataAdapter()
             Dim cmd As New SqlCommand()
             Dim ds As New DataSet()
@@ -103,6 +104,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(ds))
             Return response
+            End Using
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
@@ -119,7 +121,7 @@ Partial Public Class SmartService
             prm(4) = APKVer
             prm(5) = Pan
             Dim parameters As String = "Adminusername, Adminpassword, IMEI, OS, APKVer,Pan"
-            methodname = "getNotifications"
+            methodname = "GetNotifications_Distributor"
 
             responsestring = Preparereqrespstring(methodname, prm, parameters)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
@@ -161,8 +163,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
 
         End Try
@@ -301,7 +307,7 @@ Partial Public Class SmartService
             prm(5) = SlNo
             prm(6) = Flag
             Dim parameters As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, SlNo, Flag"
-            methodname = "getNotifications"
+            methodname = "NotificationUpdateRead_Distributor"
 
             responsestring = Preparereqrespstring(methodname, prm, parameters)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
