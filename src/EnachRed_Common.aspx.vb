@@ -142,7 +142,8 @@ Partial Public Class EnachRed_Common
             obj1.Emandate_BilldeskLog(fund, msg.Value, "", mem_userid, pan, en_ihno, "")
 
         Catch ex As Exception
-            ' The error is written to both logs. msg stays empty, so no request is posted.
+            ' The error is written to both logs. msg stays empty and the pay button is hidden, so no request is posted.
+            btnConfirmpay.Visible = False
             WriteLog_WithRef_webhook("EmandateBillDesk Pageload : 1111", "1111" & ex.Message, "1111" & ex.Source, Date.Now.ToString, "Pageload ", "")
             obj1.WriteLog(ex.Message, ex.Source, Now.ToString, "Pageload EnachRegd", "Pageload EnachRegd")
         End Try
@@ -226,7 +227,7 @@ Partial Public Class EnachRed_Common
         End If
         ' The file name has per-second resolution with 12-hour "hh", so errors within the same
         ' second append to one file.
-        Dim fsWrite As StreamWriter = File.AppendText(AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\Error" & Date.Now.ToString("ddMMMyyyyhhmmss") & ".log")
+        Dim fsWrite As StreamWriter = File.AppendText(AppDomain.CurrentDomain.BaseDirectory & "\\LogFileBilldesk\\Error" & Date.Now.ToString("ddMMMyyyyhhmmss") & "_" & System.Guid.NewGuid().ToString("N") & ".log")
         Dim s As New StringBuilder("")
         s.Append("Error Date      :" & vbTab & Now & vbCrLf)
         s.Append("Module          :DATALAYER" & vbCrLf)
