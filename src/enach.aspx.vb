@@ -36,7 +36,7 @@ Partial Public Class enach
         If (Not System.IO.Directory.Exists(AppDomain.CurrentDomain.BaseDirectory & "\LogFile")) Then
             System.IO.Directory.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory & "\LogFile")
         End If
-        Dim oWrite As StreamWriter = System.IO.File.AppendText(AppDomain.CurrentDomain.BaseDirectory & "\\LogFile\\" & "Enach" & Date.Now.ToString("ddMMMyyyyhhmmss") & ".log")
+        Dim oWrite As StreamWriter = System.IO.File.AppendText(AppDomain.CurrentDomain.BaseDirectory & "\\LogFile\\" & "Enach" & Date.Now.ToString("ddMMMyyyyhhmmss") & "_" & System.Guid.NewGuid().ToString("N") & ".log")
         Dim stBuild As New StringBuilder("")
         stBuild.Append("Error Date      :" & vbTab & Now() & vbNewLine)
         stBuild.Append("Module          :DATALAYER" & vbNewLine)
