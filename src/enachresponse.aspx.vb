@@ -12,7 +12,7 @@ Public Class enachresponse
         If (Not System.IO.Directory.Exists(AppDomain.CurrentDomain.BaseDirectory + "\LogFileBilldesk")) Then
             System.IO.Directory.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory + "\LogFileBilldesk")
         End If
-        sw = File.AppendText(AppDomain.CurrentDomain.BaseDirectory + "\\LogFileBilldesk\\" + "ErrorFile" + System.DateTime.Now.ToString("ddMMMyyyyhhmmss") + ".log")
+        sw = File.AppendText(AppDomain.CurrentDomain.BaseDirectory + "\\LogFileBilldesk\\" + "ErrorFile" + System.DateTime.Now.ToString("ddMMMyyyyhhmmss") + "_" + System.Guid.NewGuid().ToString("N") + ".log")
         Dim str As New Text.StringBuilder("")
         str.Append("Error Date      :" + Chr(9) + Now & vbNewLine)
         str.Append("Module          :DATALAYER" & vbNewLine)
