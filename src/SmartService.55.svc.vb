@@ -100,10 +100,10 @@ Partial Public Class SmartService
                             ' the second table.
                             payment_id = encDataset.Tables(1).Rows(0).Item("trtype")
                         End If
-                        If encDataset.Tables(1).Rows(0).Item("Panno") <> "" Then
+                        If encDataset.Tables(1).Rows(0).Item("Panno").ToString <> "" Then
                             Pan = encDataset.Tables(1).Rows(0).Item("Panno")
                         End If
-                        If encDataset.Tables(1).Rows(0).Item("fund") <> "" Then
+                        If encDataset.Tables(1).Rows(0).Item("fund").ToString <> "" Then
                             ' From here on Fund holds the value from the database row, not the
                             ' encoded request value, so the URL and the mail both use it.
                             Fund = encDataset.Tables(1).Rows(0).Item("fund")
