@@ -35,7 +35,7 @@ Partial Public Class SmartService
             gender = ""
         End If
         ' methodname labels the log request string and the WriteLog entry for this call.
-        methodname = "DistributorSignup"
+        methodname = "Minordata"
         responsestring = Preparereqrespstring(methodname, reqparams, reqparamnames)
         ' The request is logged before validation so that every call gets a KMR_Slno. Each
         ' response log row points back to it through dsreq, so this call must stay ahead of any
@@ -79,10 +79,18 @@ Partial Public Class SmartService
                         Return response
                     End If
                 Else
-
+                    serialize = New JavaScriptSerializer()
+                    response = serialize.Serialize(ToDictionary(encDataset))
+                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                    WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+                    Return response
                 End If
             Else
-
+                serialize = New JavaScriptSerializer()
+                response = serialize.Serialize(ToDictionary(dsvalid))
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+                Return response
             End If
 
         Else
@@ -95,7 +103,7 @@ Partial Public Class SmartService
     Public Function MinordetailsbyPAN(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, pan As String, Customfund As String) As String Implements ISmartService.MinordetailsbyPAN
         Dim reqparams() As String = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, pan, Customfund}
         Dim reqparamnames As String = "Adminusername, Adminpassword, IMEI, OS, APKVer,pan, Customfund"
-        methodname = "MinorDelete"
+        methodname = "MinordetailsbyPAN"
         responsestring = Preparereqrespstring(methodname, reqparams, reqparamnames)
         dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
 
@@ -112,10 +120,18 @@ Partial Public Class SmartService
                     respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "Y")
                     Return response
                 Else
-
+                    serialize = New JavaScriptSerializer()
+                    response = serialize.Serialize(ToDictionary(encDataset))
+                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                    WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+                    Return response
                 End If
             Else
-
+                serialize = New JavaScriptSerializer()
+                response = serialize.Serialize(ToDictionary(dsvalid))
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+                Return response
             End If
 
         Else
@@ -144,8 +160,18 @@ Partial Public Class SmartService
                     respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "Y")
                     Return response
                 Else
+                    serialize = New JavaScriptSerializer()
+                    response = serialize.Serialize(ToDictionary(encDataset))
+                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                    WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+                    Return response
                 End If
             Else
+                serialize = New JavaScriptSerializer()
+                response = serialize.Serialize(ToDictionary(dsvalid))
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+                Return response
             End If
         Else
         End If
@@ -180,6 +206,11 @@ Partial Public Class SmartService
                     Return response
                 End If
             Else
+                serialize = New JavaScriptSerializer()
+                response = serialize.Serialize(ToDictionary(dsvalid))
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+                Return response
             End If
         Else
         End If
@@ -214,7 +245,11 @@ Partial Public Class SmartService
 
                 End If
             Else
-
+                serialize = New JavaScriptSerializer()
+                response = serialize.Serialize(ToDictionary(dsvalid))
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+                Return response
             End If
 
         Else
@@ -252,8 +287,6 @@ Partial Public Class SmartService
             ' The timeout is 1000 seconds, about 16.7 minutes, instead of the 30-second default.
             cmd.CommandTimeout = 1000
             Dim da As New SqlDataAdapter()
-            con.Open()
-            cmd.ExecuteNonQuery()
             da.SelectCommand = cmd
             ' Fill adds one table per result set, in the order the procedure returns them.
             da.Fill(ds)
@@ -283,8 +316,6 @@ Partial Public Class SmartService
             cmd.Parameters.AddWithValue("@PAN", pan)
             cmd.CommandTimeout = 1000
             Dim da As New SqlDataAdapter()
-            con.Open()
-            cmd.ExecuteNonQuery()
             da.SelectCommand = cmd
             da.Fill(ds)
             Return ds
@@ -318,7 +349,6 @@ Partial Public Class SmartService
             cmd.Parameters.AddWithValue("@pwd", pswd)
             cmd.CommandTimeout = 1000
             Dim da As New SqlDataAdapter()
-            con.Open()
             ' Fill is the only call that executes the procedure here.
             da.SelectCommand = cmd
             da.Fill(ds)
@@ -343,8 +373,6 @@ Partial Public Class SmartService
             cmd.Parameters.AddWithValue("@Ref_type", "WITR")
             cmd.CommandTimeout = 1000
             Dim da As New SqlDataAdapter()
-            con.Open()
-            cmd.ExecuteNonQuery()
             da.SelectCommand = cmd
             da.Fill(ds)
             Return ds
@@ -368,8 +396,6 @@ Partial Public Class SmartService
             cmd.Parameters.AddWithValue("@mailid", emailid)
             cmd.CommandTimeout = 1000
             Dim da As New SqlDataAdapter()
-            con.Open()
-            cmd.ExecuteNonQuery()
             da.SelectCommand = cmd
             da.Fill(ds)
             Return ds
@@ -390,8 +416,6 @@ Partial Public Class SmartService
             cmd.Parameters.AddWithValue("@emailid1", emailid)
             cmd.CommandTimeout = 1000
             Dim da As New SqlDataAdapter()
-            con.Open()
-            cmd.ExecuteNonQuery()
             da.SelectCommand = cmd
             da.Fill(ds)
             Return ds

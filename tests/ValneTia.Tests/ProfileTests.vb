@@ -78,6 +78,7 @@ Public Class ProfileTests
         Assert.Equal("0", Cell(saved, "Dtinformation", "Error_Code"))
         Dim minors = CallService("MinordetailsbyPAN", Admin().Concat({"pan", "ABCPK1234F", "Customfund", ""}).ToArray())
         Assert.Equal("Kavya Kumar", Cell(minors, "DtData", "MinorName", 2))
+        Assert.Equal("101", Cell(CallService("MinordetailsbyPAN", Admin("nobody").Concat({"pan", "ABCPK1234F", "Customfund", ""}).ToArray()), "Dtinformation", "Error_Code"))
         Dim deleted = CallService("MinorDelete", Admin().Concat({"pan", "ABCPK1234F", "slno", Cell(minors, "DtData", "Slno", 2)}).ToArray())
         Assert.Equal("0", Cell(deleted, "Dtinformation", "Error_Code"))
         Assert.Equal(2, CType(deleted("DtData"), ICollection).Count)
