@@ -110,7 +110,13 @@ Partial Public Class SmartService
                                         Status1 = CStr(isTokenGenerated("Status"))
                                     End If
                                     If (Status1 = "S") Then
+                                        Dim savedReq = dsreq
+                                        Dim savedMethod = methodname
+                                        Dim savedResp = responsestring
                                         Dim json As String = centdrip(Adminusername, Adminpassword, IMEI, OS, APKVer, IFSC, AccountNo, MobileNo, PAN, InvestorName, RefNumber, RequestType, Fund, Consent, APPID, PasswordKey)
+                                        dsreq = savedReq
+                                        methodname = savedMethod
+                                        responsestring = savedResp
                                         respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "Y")
                                         WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), json, Date.Now.ToString(), methodname, responsestring)
                                         Return json
