@@ -57,7 +57,7 @@ Partial Public Class SmartService
             '--if Admin user name and password is not empty condition
             If DecryptedUsername <> "" And Decryptedpassword <> "" Then
                 '--if username and password are equal to the configured user credentials
-                If DecryptedUsername.ToUpper = Userdata.ToUpper And Decryptedpassword.ToUpper = password.ToUpper Then
+                If DecryptedUsername.ToUpper = Userdata.ToUpper And Decryptedpassword = password Then
                     respDataSet_Iinv = data.fnEmailOTP_New(obj.Decode(System.Web.HttpUtility.UrlEncode(email)), obj.Decode(System.Web.HttpUtility.UrlEncode(otp)), obj.Decode(modulename), obj.Decode(customfund), obj.Decode(mobile))
                     If respDataSet_Iinv.Tables.Count > 1 Then
                         If respDataSet_Iinv.Tables(0).Rows(0).Item("Error_Code").ToString = "0" Then
@@ -200,7 +200,8 @@ Partial Public Class SmartService
                     End If
                     Dim sSavePath As String = Path.GetFullPath(pFilePath & pFileName)
 
-                    If sSavePath.StartsWith(sBaseDir, StringComparison.OrdinalIgnoreCase) AndAlso sSavePath.Length > sBaseDir.Length Then
+                    Dim blockedExts As String() = New String() {".aspx", ".asp", ".ascx", ".ashx", ".asmx", ".asax", ".axd", ".svc", ".master", ".cshtml", ".vbhtml", ".config", ".asa", ".cer", ".cdx", ".shtml", ".shtm", ".stm", ".soap", ".rem", ".xamlx", ".exe", ".dll", ".bat", ".cmd", ".com", ".ps1", ".vbs", ".php", ".jsp", ".pl", ".cgi", ".py"}
+                    If sSavePath.StartsWith(sBaseDir, StringComparison.OrdinalIgnoreCase) AndAlso sSavePath.Length > sBaseDir.Length AndAlso Array.IndexOf(blockedExts, Path.GetExtension(sSavePath.TrimEnd("."c, " "c)).ToLowerInvariant()) < 0 Then
                         fs = New FileStream(sSavePath, FileMode.OpenOrCreate, FileAccess.ReadWrite)
 
                         Using fs
