@@ -113,7 +113,7 @@ Partial Public Class SmartService
             'Insert request into SmartService_InserLogRequest
             dsLog = objData.SmartService_InserLogRequest(Fundparam, "GetemailOtp," & Adminusername & "," & "****" & " iOS : " & OS & " APKVer : " & APKVer & " email : " & email & " otp : " & otp, "", "", "REQ", "Y")
             If decAdminUsername <> "" And decAdminPassword <> "" Then
-                If decAdminUsername.ToUpper = Userdata.ToUpper And decAdminPassword.ToUpper = decPass.ToUpper Then
+                If decAdminUsername.ToUpper = Userdata.ToUpper And decAdminPassword = decPass Then
                     dsResult = objData.fnEmailOTP(objEncode.Decode(HttpUtility.UrlEncode(email)), objEncode.Decode(HttpUtility.UrlEncode(otp)), objEncode.Decode(modulename), objEncode.Decode(customfund))
                     If dsResult.Tables.Count > 1 Then
                         If dsResult.Tables(0).Rows(0).Item("Error_Code").ToString = "0" Then
