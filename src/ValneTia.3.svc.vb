@@ -159,9 +159,9 @@ Partial Public Class SmartService
             Dim dadminusername As String = Datatosend.Decode(Adminusername)
             '---------*****for ADMIN Validation*****----------
             If dadminusername <> "" And dadminpass <> "" Then
-                ' Both comparisons ignore case: "admin" matches a configured "ADMIN", and the same
-                ' holds for the password.
-                If dadminusername.ToUpper = Userdata.ToUpper And dadminpass.ToUpper = p.ToUpper Then
+                ' The username comparison ignores case: "admin" matches a configured "ADMIN". The
+                ' password must match exactly.
+                If dadminusername.ToUpper = Userdata.ToUpper And dadminpass = p Then
                     ds_error = obj1.GetBankdetByIFSC(Datatosend.Decode(IFSC), Datatosend.Decode(BankName), Datatosend.Decode(BankCity), Datatosend.Decode(BankBranch))
                     ' A result with fewer than two tables is returned without a response log row
                     ' and without WriteLog.
