@@ -443,15 +443,14 @@ Partial Public Class GetData
     ''' </summary>
     Public Function TestMailForCurrency(reqno As String, toMail As String, amount As String)
         Using mailMessage As New System.Net.Mail.MailMessage()
-            Dim SmtpConnection As System.Net.Mail.SmtpClient
 
-            SmtpConnection = New System.Net.Mail.SmtpClient()
+            Using SmtpConnection As New System.Net.Mail.SmtpClient()
             SmtpConnection.Host = System.Configuration.ConfigurationManager.AppSettings("Server").ToString
             SmtpConnection.Credentials = New System.Net.NetworkCredential(System.Configuration.ConfigurationManager.AppSettings("smtpUserName").ToString, System.Configuration.ConfigurationManager.AppSettings("smtpPassword").ToString)
             ' A missing or non-numeric smtpserverport setting throws here, before anything is
             ' sent.
             SmtpConnection.Port = Convert.ToInt32(System.Configuration.ConfigurationManager.AppSettings("smtpserverport").ToString)
-            SmtpConnection.EnableSsl = False
+            SmtpConnection.EnableSsl = True
             mailMessage.From = New System.Net.Mail.MailAddress(System.Configuration.ConfigurationManager.AppSettings("frmEmailid").ToString)
             ' An address the mail library cannot parse throws here, before the body is built.
             mailMessage.To.Add(toMail)
@@ -478,6 +477,7 @@ Partial Public Class GetData
             mailMessage.IsBodyHtml = True
             mailMessage.Body = body.ToString()
             SmtpConnection.Send(mailMessage)
+            End Using
         End Using
         Return GetErrorcode(0, "Success")
 
