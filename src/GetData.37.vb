@@ -86,10 +86,11 @@ Partial Public Class GetData
 
     Private Function SendeKYCMail(ByVal Reqno As String, ByVal toAddress As String, ByVal subject As String, ByVal body As String, ByVal customfund As String) As DataSet
         Try
-            Dim smtp As New SmtpClient()
+            Using smtp As New SmtpClient()
             smtp.Host = System.Configuration.ConfigurationManager.AppSettings("Server").ToString()
             smtp.Credentials = New System.Net.NetworkCredential(System.Configuration.ConfigurationManager.AppSettings("smtpUserName").ToString(), System.Configuration.ConfigurationManager.AppSettings("smtpPassword").ToString())
             smtp.Port = Convert.ToInt32(System.Configuration.ConfigurationManager.AppSettings("smtpserverport").ToString)
+            smtp.EnableSsl = True
             Dim msg As New MailMessage
             msg.From = New MailAddress(System.Configuration.ConfigurationManager.AppSettings("frmEmailid").ToString)
             msg.To.Add(toAddress)
@@ -97,6 +98,7 @@ Partial Public Class GetData
             msg.IsBodyHtml = True
             msg.Body = body & "<p>Regards,<br/>" & GetCustomFundDesc(customfund) & "</p>"
             smtp.Send(msg)
+            End Using
             Return GetErrorcode(0, "Email sent successfully")
         Catch ex As Exception
             WriteLog_WithRef(Reqno, ex.Message, ex.Source, Date.Now.ToString, "eKYCMailSend", toAddress)
