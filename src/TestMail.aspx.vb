@@ -20,11 +20,11 @@ Partial Public Class TestMail
             If walletstatus = "Y" Then
 
                 Using MailMessage As New MailMessage()
-                    Dim SmtpClients As New SmtpClient()
+                    Using SmtpClients As New SmtpClient()
                     SmtpClients.Host = ConfigurationManager.AppSettings("TestMailServer").ToString()
                     SmtpClients.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("TestMailsmtpUserName").ToString(), ConfigurationManager.AppSettings("TestMailsmtpPassword").ToString())
                     SmtpClients.Port = Convert.ToInt32(ConfigurationManager.AppSettings("TestMailsmtpserverport").ToString())
-                    SmtpClients.EnableSsl = False
+                    SmtpClients.EnableSsl = True
                     MailMessage.From = New MailAddress(ConfigurationManager.AppSettings("frmEmailid").ToString())
                     MailMessage.Subject = "Test Mail"
                     MailMessage.To.Add(txtEmail.Text)
@@ -39,6 +39,7 @@ Partial Public Class TestMail
                     MailMessage.Headers.Add("X-APIHEADER", "TEST MAIL")
 
                     SmtpClients.Send(MailMessage)
+                    End Using
                     emailstatus = CStr(MailMessage.DeliveryNotificationOptions)
                     Response.Write("emailstatus" + emailstatus.ToString())
                     If emailstatus = "0" Then
