@@ -301,12 +301,11 @@ Public Class mobilePaymentConfirmation
             If Not TXT_Email = "" Then
                 'Create the msg object to be sent
                 Using msg As New System.Net.Mail.MailMessage
-                    Dim objMailConfig As System.Net.Mail.SmtpClient
-                    objMailConfig = New System.Net.Mail.SmtpClient
+                    Using objMailConfig As New System.Net.Mail.SmtpClient
                     objMailConfig.Host = ConfigurationManager.AppSettings("Server").ToString()
                     objMailConfig.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString(), ConfigurationManager.AppSettings("smtpPassword").ToString())
                     objMailConfig.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString())
-                    objMailConfig.EnableSsl = False
+                    objMailConfig.EnableSsl = True
                     msg.From = New System.Net.Mail.MailAddress(ConfigurationManager.AppSettings("frmEmailid").ToString())
                     msg.To.Add(TXT_Email)
                     msg.Subject = "Bill desk string-Success" & txn_msg
@@ -316,6 +315,7 @@ Public Class mobilePaymentConfirmation
                     msg.IsBodyHtml = True
                     msg.Body = MailTextbody.ToString()
                     objMailConfig.Send(msg)
+                    End Using
                 End Using
             Else
                 Dim sFilePath As String = System.AppDomain.CurrentDomain.BaseDirectory + "\\LogFile\\Error" + Date.Now.ToString("ddMMMyyyy") + ".log"
@@ -449,12 +449,11 @@ Public Class mobilePaymentConfirmation
             If Not TXT_Email = "" Then
                 'Create the msg object to be sent
                 Using msg As New System.Net.Mail.MailMessage
-                    Dim objMailConfig As System.Net.Mail.SmtpClient
-                    objMailConfig = New System.Net.Mail.SmtpClient
+                    Using objMailConfig As New System.Net.Mail.SmtpClient
                     objMailConfig.Host = ConfigurationManager.AppSettings("Server").ToString()
                     objMailConfig.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString(), ConfigurationManager.AppSettings("smtpPassword").ToString())
                     objMailConfig.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString())
-                    objMailConfig.EnableSsl = False
+                    objMailConfig.EnableSsl = True
                     msg.From = New System.Net.Mail.MailAddress(ConfigurationManager.AppSettings("frmEmailid").ToString())
                     msg.To.Add(TXT_Email)
                     msg.Subject = "Bill desk string-Failure"
@@ -464,6 +463,7 @@ Public Class mobilePaymentConfirmation
                     msg.IsBodyHtml = True
                     msg.Body = MailTextbody.ToString()
                     objMailConfig.Send(msg)
+                    End Using
                 End Using
             Else
                 Dim sFilePath As String = System.AppDomain.CurrentDomain.BaseDirectory + "\\LogFile\\Error" + Date.Now.ToString("ddMMMyyyy") + ".log"
