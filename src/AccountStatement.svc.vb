@@ -125,34 +125,30 @@ Partial Public Class GetData
                 pdfBuffer = objKfinMothila.Print_AccountStatement("" & Fund & "", p_RefNo, Fromdate1, Solderelmfsoa.StatementFrom.KBOLT, "" & Userid & "", "" & Branch & "", "N", True, False, Solderelmfsoa.LangType.English, False, "", "", "")
             End If
             If Not IsNothing(pdfBuffer) AndAlso pdfBuffer.Length > 0 Then
-                If pdfBuffer.Length > 0 Then
+                Dim i1 As Integer
+                i1 = CInt(Rnd(1) * 10000)
 
-                    Dim i1 As Integer
-                    i1 = CInt(Rnd(1) * 10000)
-
-                    Dim StatementFolder As String = Path.GetFullPath(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath.ToString() & "KtrackGo_Statements\")
-                    FilePath = Path.GetFullPath(StatementFolder & Trim(Fund) & Acno & Format(Now, "ddMMyyyyHHmmss") & i1 & Guid.NewGuid().ToString("N") & ".pdf")
-                    If Not String.Equals(Path.GetDirectoryName(FilePath), StatementFolder.TrimEnd("\"c, "/"c), StringComparison.OrdinalIgnoreCase) Then
-                        Throw New ArgumentException("Invalid fund or account number for statement file name")
-                    End If
-
-                    If System.IO.File.Exists(FilePath) Then
-                        System.IO.File.Delete(FilePath)
-                    End If
-                    Dim fs As New FileStream(FilePath, FileMode.Create)
-                    fs.Write(pdfBuffer, 0, pdfBuffer.Length)
-                    fs.Close()
-
-                    Dim str As String() = Split(FilePath, Path.DirectorySeparatorChar)
-                    Dim downloadpath As String = System.Configuration.ConfigurationManager.AppSettings("KrackGoAcStmtDwnldURL") & str(UBound(str))
-
-                    Dim dr = dtBSEFutSchemeTran.NewRow()
-                    dr("Error_Code") = "0"
-                    dr("Error_Message") = "Success"
-                    dr("FilePath") = downloadpath
-                    dtBSEFutSchemeTran.Rows.Add(dr)
-
+                Dim StatementFolder As String = Path.GetFullPath(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath.ToString() & "KtrackGo_Statements\")
+                FilePath = Path.GetFullPath(StatementFolder & Trim(Fund) & Acno & Format(Now, "ddMMyyyyHHmmss") & i1 & Guid.NewGuid().ToString("N") & ".pdf")
+                If Not String.Equals(Path.GetDirectoryName(FilePath), StatementFolder.TrimEnd("\"c, "/"c), StringComparison.OrdinalIgnoreCase) Then
+                    Throw New ArgumentException("Invalid fund or account number for statement file name")
                 End If
+
+                If System.IO.File.Exists(FilePath) Then
+                    System.IO.File.Delete(FilePath)
+                End If
+                Dim fs As New FileStream(FilePath, FileMode.Create)
+                fs.Write(pdfBuffer, 0, pdfBuffer.Length)
+                fs.Close()
+
+                Dim str As String() = Split(FilePath, Path.DirectorySeparatorChar)
+                Dim downloadpath As String = System.Configuration.ConfigurationManager.AppSettings("KrackGoAcStmtDwnldURL") & str(UBound(str))
+
+                Dim dr = dtBSEFutSchemeTran.NewRow()
+                dr("Error_Code") = "0"
+                dr("Error_Message") = "Success"
+                dr("FilePath") = downloadpath
+                dtBSEFutSchemeTran.Rows.Add(dr)
             Else
                 Dim dr = dtBSEFutSchemeTran.NewRow()
                 dr("Error_Code") = "1"

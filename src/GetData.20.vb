@@ -257,7 +257,6 @@ Partial Public Class GetData
                     client.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserNamecomfal89").ToString, ConfigurationManager.AppSettings("smtpPasswordcomfal89").ToString)
                     Content = Content + "|Port =" & client.Port.ToString + "|Username =" & CType(client.Credentials, NetworkCredential).UserName.ToString.ToString + "|Password =" & "****"
                 End If
-                client.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString)
                 client.EnableSsl = True
                 msg.From = New MailAddress(ConfigurationManager.AppSettings("ElvonexEmailId_New1").ToString)
                 msg.To.Add(email)

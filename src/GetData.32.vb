@@ -61,18 +61,6 @@ Partial Public Class GetData
                 If trtype.ToUpper = "S" Then
                     qparam = (ConfigurationManager.AppSettings("ProceedUrl_taltevia") & "?Mob=") + encdec.Encode(trtype) + "&qparam=" + encdec.Encode(Convert.ToString(ds.Tables(1).Rows(0)("REFNO"))) + "&InvDistFlag=" + encdec.Encode("M")
 
-                    ' For "S" the code is replaced again. It is drawn fresh from 1000 to 99998
-                    ' when the flag decodes to "M" and the code is empty. Otherwise the locally
-                    ' generated code is kept as is.
-                    If encdec.Decode(Invdistflag).ToString.ToUpper = "M" And (Convert.ToString(Otp) = "") Then
-
-                        Otp = GetSecureRandom(1000, 99999)
-
-                    Else
-                        Otp = Convert.ToString(Otp)
-
-                    End If
-
                 End If
                 If trtype.ToUpper = "R" Then
                     ' For "R" the Mob value is left empty, so the link carries no type.

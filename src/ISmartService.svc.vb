@@ -45,7 +45,6 @@ Partial Public Class SmartService
         Dim Dt As DataSet
         Dim reportno, ToEmailid, frmdt, todt, icode, zippwd1, uid, pwd, Reptyp, reqb, logflg As String
         Try
-            dsreq = Nothing
             ' Keep this array and strreqfields in the same order, field for field. Both go
             ' together to Preparereqrespstring and Checkvalidadmin_imei.
             reqparams = {Adminusername, Adminpassword, ReportNumber, Fund, FromDate, ToDate, ReqBy, Agent, ZipPwd, Userid, EmailID, LogInFlag, Reporttype}

@@ -6,6 +6,8 @@ Imports System.Web.HttpContext
 Imports ObjBAL
 Public Class Ktrackupload
     Inherits System.Web.UI.Page
+    ' Upload types the server would run or serve as configuration; UploadToTempFolder refuses them too.
+    Friend Shared ReadOnly blockedExts As String() = New String() {".aspx", ".asp", ".ascx", ".ashx", ".asmx", ".asax", ".axd", ".svc", ".master", ".cshtml", ".vbhtml", ".config", ".asa", ".cer", ".cdx", ".shtml", ".shtm", ".stm", ".soap", ".rem", ".xamlx", ".exe", ".dll", ".bat", ".cmd", ".com", ".ps1", ".vbs", ".php", ".jsp", ".pl", ".cgi", ".py"}
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
@@ -20,7 +22,6 @@ Public Class Ktrackupload
 
                 Dim upFileName As String = Path.GetFileName(FileUpload1.FileName).TrimEnd("."c, " "c)
                 Dim upExt As String = Path.GetExtension(upFileName).ToLowerInvariant()
-                Dim blockedExts As String() = New String() {".aspx", ".asp", ".ascx", ".ashx", ".asmx", ".asax", ".axd", ".svc", ".master", ".cshtml", ".vbhtml", ".config", ".asa", ".cer", ".cdx", ".shtml", ".shtm", ".stm", ".soap", ".rem", ".xamlx", ".exe", ".dll", ".bat", ".cmd", ".com", ".ps1", ".vbs", ".php", ".jsp", ".pl", ".cgi", ".py"}
                 If upFileName.Length = 0 OrElse upFileName.Contains(":") OrElse Array.IndexOf(blockedExts, upExt) >= 0 Then
                     sb.Append("Unable to save file <br/> File type not allowed")
                 Else

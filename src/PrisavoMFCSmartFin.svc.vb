@@ -17,7 +17,6 @@ Partial Public Class SmartService
     ''' </summary>
     Public Function GetOtherSchemesSwitch(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, category As String, fundCode As String, acno As String, trantype As String, schtype As String, divflag As String, Field As String, Scheme As String, Plan As String, opt As String) As String Implements ISmartService.GetOtherSchemesSwitch
         Try
-            dsreq = Nothing
             Dim responseparam(13) As String
             responseparam(0) = Adminusername
             responseparam(1) = Adminpassword
@@ -92,9 +91,12 @@ Partial Public Class SmartService
             ' Any exception is reported with error code 115 and its message, then logged as a
             ' failed response when a request row exists.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            If dsreq Is Nothing OrElse Not dsreq.Tables(0).Columns.Contains("KMR_Slno") Then Return response
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -105,7 +107,6 @@ Partial Public Class SmartService
     ''' </summary>
     Public Function GetMasterNewpur(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, opt As String, fund As String, schemetype As String, plntype As String, customfund As String, Scheme As String, Plan As String, Requid As String, Reqsource As String) As String Implements ISmartService.GetMasterNewpur
         Try
-            dsreq = Nothing
             Dim responseparam(10) As String
             responseparam(0) = Adminusername
             responseparam(1) = Adminpassword
@@ -164,9 +165,12 @@ Partial Public Class SmartService
 
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            If dsreq Is Nothing OrElse Not dsreq.Tables(0).Columns.Contains("KMR_Slno") Then Return response
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 

@@ -228,7 +228,6 @@ Partial Public Class SmartService
     ''' The requid and reqsource arguments are not part of the logged parameter list.
     ''' </summary>
     Function GetNCTKtrackgo(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, fund As String, ByVal requid As String, ByVal reqsource As String) As String Implements ISmartService.GetNCTKtrackgo
-        Dim logreq As DataSet = Nothing
         Try
             Dim parameters() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, fund}
             Dim desparameters As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, fund"
@@ -237,7 +236,6 @@ Partial Public Class SmartService
             ' Only Adminpassword at index 1 is blanked in the logged copy.
             responsestring = Preparereqrespstring(methodname, MaskForLog(parameters, 1), desparameters)
             dsreq = obj.SmartService_InserLogRequest(fundparam, responsestring, "", "", "REQ", "Y")
-            logreq = dsreq
             If Not requeststring = "" Then
                 Dim dsadmin As DataSet = Checkvalidadmin_imei(parameters, desparameters)
                 If dsadmin.Tables(0).Rows(0).Item("Error_Code").ToString = "500" And dsadmin.Tables(0).Rows(0).Item("Error_Message").ToString = "Sucess" Then
@@ -281,10 +279,10 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            ' The catch block reads logreq, which holds this call's REQ log row once the insert
-            ' near the top of the method has succeeded.
+            ' The catch block reads dsreq, which is assigned by the REQ insert near the top of the
+            ' method.
             Try
-                respDataset = obj.SmartService_InserLogRequest(fundparam, "", response.ToString(), logreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                respDataset = obj.SmartService_InserLogRequest(fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
             Catch
                 ' The error response is still returned when it cannot be logged.
@@ -297,7 +295,6 @@ Partial Public Class SmartService
     ''' GetNCTKtrackgo, with 28 positional parameters.
     ''' </summary>
     Function enachregdbilldesk(adminusername As String, adminpassword As String, imei As String, os As String, apkver As String, fund As String, name As String, email As String, contact As String, bank_code As String, bank_acno As String, bank_ifsc As String, userid As String, pan As String, txnamount As String, startdate As String, enddate As String, siamount As String, InvDistFlag As String, arncode As String, modulename As String, requid As String, reqsource As String, branch As String, customfund As String, acno As String, frequency As String, BankName As String) As String Implements ISmartService.enachregdbilldesk
-        Dim logreq As DataSet = Nothing
         Try
             ' The parameter names in desparameters must stay in this exact order for the logged
             ' string to label each value correctly.
@@ -309,7 +306,6 @@ Partial Public Class SmartService
             ' included, is logged as received.
             responsestring = Preparereqrespstring(methodname, MaskForLog(parameters, 1), desparameters)
             dsreq = obj.SmartService_InserLogRequest(fundparam, responsestring, "", "", "REQ", "Y")
-            logreq = dsreq
             If Not requeststring = "" Then
 
                 Dim dsadmin As DataSet = Checkvalidadmin_imei(parameters, desparameters)
@@ -352,7 +348,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
             Try
-                respDataset = obj.SmartService_InserLogRequest(fundparam, "", response.ToString(), logreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                respDataset = obj.SmartService_InserLogRequest(fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
             Catch
                 ' The error response is still returned when it cannot be logged.

@@ -31,7 +31,6 @@ Partial Public Class SmartService
             ' and Checkvalidadmin_imei together, so keep them in step when adding an argument.
             params = "Adminusername, Adminpassword, IMEI, OS, APKVer, i_City"
             methodname = "GetBranchAddress"
-            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, arr, params)
 
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")

@@ -8,7 +8,6 @@ Partial Public Class SmartService
 
     Public Function DeAssociateFolio(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Foliono As String) As String Implements ISmartService.DeAssociateFolio
         Try
-            dsreq = Nothing
             Dim allparameters() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Foliono}
             Dim allKeys As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Foliono"
             methodname = "DeAssociateFolio"
@@ -67,7 +66,6 @@ Partial Public Class SmartService
 
     Public Function GetPersonalDetailsbyPAN(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal PAN As String, ByVal Customfund As String) As String Implements ISmartService.GetPersonalDetailsbyPAN
         Try
-            dsreq = Nothing
             Dim allparameters() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, Customfund}
             Dim allKeys As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, Customfund"
             methodname = "GetPersonalDetailsbyPAN"

@@ -14,7 +14,6 @@ Partial Public Class SmartService
             Dim paramlist As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, Customfund, ModuleName}
             Dim paramname As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, Customfund, ModuleName"
             methodname = "GetFoliosByPan"
-            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, paramlist, paramname)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ")
             If responsestring <> "" Then
@@ -71,7 +70,6 @@ Partial Public Class SmartService
             Dim paramlist As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, pan, fund, aadharno, invname, dob, Gender, place, country, occupation, tokenno, UserId, Customfund, Ri_flg}
             Dim paramname As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, pan, fund, aadharno, invname, dob, Gender, place, country, occupation, tokenno, UserId, Customfund,Ri_flg"
             methodname = "SavePersonalDetails"
-            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, paramlist, paramname)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ")
             If responsestring <> "" Then
@@ -128,7 +126,6 @@ Partial Public Class SmartService
             Dim paramlist As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, IFSC, MICR, BankName, BankACNo, BranchName, Accounttype, bankadd, Slno, Customfund, Cheque, PennydropStatus, ChequePath}
             Dim paramname As String = " Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, IFSC, MICR, BankName, BankACNo, BranchName, Accounttype, bankadd, Slno, Customfund, Cheque, PennydropStatus, ChequePath"
             methodname = "SaveBankDetails"
-            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, paramlist, paramname)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ")
             If responsestring <> "" Then
@@ -186,7 +183,6 @@ Partial Public Class SmartService
             Dim paramlist As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, GrossAnnIncome, SourceOfWealth, Networth, NetworthDate, PEP, TaxResidentofanyCountry, CountryofTaxResident, TaxPayerIdentificationNumber, IdentificationType, Customfund, Nationality, CountryofBirth, CountryofTaxStatus, TaxId, City, PIN, State, Country, Address}
             Dim paramname As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, GrossAnnIncome, SourceOfWealth, Networth, NetworthDate, PEP, TaxResidentofanyCountry, CountryofTaxResident, TaxPayerIdentificationNumber, IdentificationType, Customfund, Nationality, CountryofBirth, CountryofTaxStatus, TaxId, City, PIN, State, Country, Address"
             methodname = "SaveFATCADetails"
-            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, paramlist, paramname)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ")
             If responsestring <> "" Then

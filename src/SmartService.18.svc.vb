@@ -20,7 +20,6 @@ Partial Public Class SmartService
             Dim values As String() = New String(17) {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, NomName, NomRelation, NomDOB, NomAdd, NomCity, NomState, NomCountry, NomPIN, Customfund, GuardianPan, GuardianName}
             Dim fields As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, PAN, NomName, NomRelation, NomDOB, NomAdd, NomCity, NomState, NomCountry, NomPIN, Customfund, GuardianPan, GuardianName"
             methodname = "SavNomineeDetails"
-            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, values, fields)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             If responsestring <> "" Then

@@ -6,7 +6,6 @@ Partial Public Class SmartService
             'Checking Admin credencials
             Dim PUBValue1() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, pan, Customfund, Ri_flg}
             Dim Value1 As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, pan, Customfund, Ri_flg"
-            dsreq = Nothing
             methodname = "panbasecommunicationdetails"
             responsestring = Preparereqrespstring(methodname, PUBValue1, Value1)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")

@@ -200,8 +200,7 @@ Partial Public Class SmartService
                     End If
                     Dim sSavePath As String = Path.GetFullPath(pFilePath & pFileName)
 
-                    Dim blockedExts As String() = New String() {".aspx", ".asp", ".ascx", ".ashx", ".asmx", ".asax", ".axd", ".svc", ".master", ".cshtml", ".vbhtml", ".config", ".asa", ".cer", ".cdx", ".shtml", ".shtm", ".stm", ".soap", ".rem", ".xamlx", ".exe", ".dll", ".bat", ".cmd", ".com", ".ps1", ".vbs", ".php", ".jsp", ".pl", ".cgi", ".py"}
-                    If sSavePath.StartsWith(sBaseDir, StringComparison.OrdinalIgnoreCase) AndAlso sSavePath.Length > sBaseDir.Length AndAlso Array.IndexOf(blockedExts, Path.GetExtension(sSavePath.TrimEnd("."c, " "c)).ToLowerInvariant()) < 0 Then
+                    If sSavePath.StartsWith(sBaseDir, StringComparison.OrdinalIgnoreCase) AndAlso sSavePath.Length > sBaseDir.Length AndAlso Array.IndexOf(Ktrackupload.blockedExts, Path.GetExtension(sSavePath.TrimEnd("."c, " "c)).ToLowerInvariant()) < 0 Then
                         fs = New FileStream(sSavePath, FileMode.OpenOrCreate, FileAccess.ReadWrite)
 
                         Using fs

@@ -28,7 +28,6 @@ Partial Public Class SmartService
 #Region "********** SaveNCTEmailData ***************"
 #End Region
     Public Function SaveNCTEmailData(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Pan As String, ByVal Email As String, ByVal Mobile As String, ByVal Paramtype As String, ByVal Old_Mobile As String, ByVal UpdateFlag As String) As String Implements ISmartService.SaveNCTEmailData
-        Dim dsreq As DataSet = Nothing
         Try
             Dim reqstring() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Pan, Email, Mobile, Paramtype, Old_Mobile, UpdateFlag}
             Dim reqstringName As String = "Adminusername, Adminpassword, IMEI, OS, APKVer,Pan,Email,Mobile, Paramtype, Old_Mobile, UpdateFlag"

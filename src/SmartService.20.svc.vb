@@ -26,7 +26,6 @@ Partial Public Class SmartService
 
         Try
 
-            dsreq = Nothing
             methodname = "CheckFoliobyPAN"
             responsestring = Preparereqrespstring(methodname, Allvalues, Allparam)
 
@@ -122,7 +121,6 @@ Partial Public Class SmartService
 
         Try
 
-            dsreq = Nothing
             methodname = "Addnominee"
             responsestring = Preparereqrespstring(methodname, Allvalues, Allparam)
 
@@ -222,7 +220,6 @@ Partial Public Class SmartService
 
         Try
 
-            dsreq = Nothing
             methodname = "CheckPANKotm"
             responsestring = Preparereqrespstring(methodname, Allvalues, Allparam)
 
@@ -322,7 +319,6 @@ Partial Public Class SmartService
 
         Try
 
-            dsreq = Nothing
             methodname = "GetPrimaryPan"
             responsestring = Preparereqrespstring(methodname, Allvalues, Allparam)
 
@@ -420,7 +416,6 @@ Partial Public Class SmartService
 
         Try
 
-            dsreq = Nothing
             methodname = "TokenUpdate"
             responsestring = Preparereqrespstring(methodname, Allvalues, Allparam)
 

@@ -22,7 +22,6 @@ Partial Public Class SmartService
             Dim clientparam() As String = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Appno, BankRefno, UpiOrderid}
             Dim clientparam_names As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Appno, BankRefno,UpiOrderid"
             methodname = "AddPurConfirmKOTM"
-            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, clientparam, clientparam_names)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             If responsestring <> "" Then
@@ -74,7 +73,6 @@ Partial Public Class SmartService
             Dim clientparam() As String = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno, Scheme, Plan, i_option, TargetSchPln, Distributor, Subbroker, Euin, Euinvalid, ToScheme, Toplan, Tooption, DividendOption, Freq, Trdate, Stdt, Enddt, NoofTransfer, Amount, Branch, Trtype, Entby, Ihno, Refno, Batchno, Remarks, Barcode, Errno, Sipcategory, Subarncode, Stpday, Stpoption, InvDistFlag, Scheduleddt, CustomFund}
             Dim clientparam_names As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Acno, Scheme, Plan, i_option, TargetSchPln, Distributor, Subbroker, Euin, Euinvalid, ToScheme, Toplan, Tooption, DividendOption, Freq, Trdate, Stdt, Enddt, NoofTransfer, Amount, Branch, Trtype, Entby, Ihno, Refno, Batchno, Remarks, Barcode, Errno, Sipcategory, Subarncode, Stpday, Stpoption, InvDistFlag, Scheduleddt, CustomFund"
             methodname = "SaveSTP"
-            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, clientparam, clientparam_names)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             If responsestring <> "" Then

@@ -30,7 +30,6 @@ Partial Public Class SmartService
             Dim strparams As String() = New String(12) {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Name, Folio, Email, Mobile, Content, pan, qrytype}
             Dim reqparams As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Name, Folio, Email, Mobile, Content,pan,qrytype"
             methodname = "Ktrack_complaint"
-            dsreq = Nothing
             responsestring = Preparereqrespstring(methodname, strparams, reqparams)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, [String].Empty, [String].Empty, "REQ", "Y")
             If responsestring <> "" Then

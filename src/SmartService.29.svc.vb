@@ -227,7 +227,6 @@ Partial Public Class SmartService
 
         Dim inputvalues, strConnection As String
         Dim reqparam() As String
-        dsreq = Nothing
         Try
             reqparam = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, InvName}
             inputvalues = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, InvName"
@@ -290,7 +289,6 @@ Partial Public Class SmartService
 
         Dim inputvalues, strConnection As String
         Dim reqparam() As String
-        dsreq = Nothing
         Try
             reqparam = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Userid}
             inputvalues = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Userid"

@@ -86,7 +86,6 @@ Partial Public Class SmartService
     Public Function InsertAcst_Ktrackgo(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Acno As String, Sch As String, Pln As String, Opt As String, Userid As String, Fromdate As String, Todate As String, Remarks As String, Detailed As String, Refno As String, Requestedby As String, IdProof As String, IdproofSubmitted As String, Source As String, Macid As String, Macip As String, Branch As String, Language As String, SoaType As String, MailBack As String, MailId As String) As String Implements ISmartService.InsertAcst_Ktrackgo
 
         Try
-            dsreq = Nothing
 
             Dim myparam(25) As String
             myparam(0) = Adminusername
@@ -289,9 +288,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            If dsreq Is Nothing OrElse Not dsreq.Tables(0).Columns.Contains("KMR_Slno") Then Return response
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function

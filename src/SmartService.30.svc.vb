@@ -10,7 +10,6 @@ Partial Public Class SmartService
     Implements ISmartService
     Public Function UserMigrationSave(Adminusername As String, Adminpassword As String, IMEI As String, OS As String, APKVer As String, Fund As String, Userid As String, Acceptflag As String) As String Implements ISmartService.UserMigrationSave
         Try
-            dsreq = Nothing
             Dim reqarr() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Userid, Acceptflag}
             ' The names are listed in the same order as reqarr, and both are passed together.
             ' Reordering one without the other changes the text that is logged and validated.
@@ -184,7 +183,6 @@ Partial Public Class SmartService
         Dim reqarr() As String
         Dim reqparam As String
         Try
-            dsreq = Nothing
             ' In reqarr, scheme and pln sit before EligibleFlag, which differs from the parameter
             ' order. reqparam follows the array, not the signature.
             reqarr = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, FolioNo, scheme, pln, EligibleFlag, Output}

@@ -17,7 +17,6 @@ Partial Public Class SmartService
 
     Public Function GetRedGuideLoad(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Text As String) As String Implements ISmartService.GetRedGuideLoad
         Dim ds As DataSet
-        dsreq = Nothing
         Try
             Dim arr() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Text}
             Dim params As String = "Adminusername, Adminpassword, IMEI, OS, APKVer,Text"
@@ -216,7 +215,6 @@ Partial Public Class SmartService
 
     Public Function GenerateOTP_New(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Folio As String, ByVal OtpPin As String, ByVal MobileNo As String, ByVal TranType As String, ByVal Amount As String, ByVal pan As String, ByVal modulename As String, ByVal customfund As String) As String Implements ISmartService.GenerateOTP_New
         Dim ds As DataSet
-        dsreq = Nothing
         Try
             Dim arr() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Folio, OtpPin, MobileNo, TranType, Amount, modulename, customfund}
             Dim params As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Folio, OtpPin, MobileNo, TranType,Amount, modulename, customfund"
@@ -272,7 +270,6 @@ Partial Public Class SmartService
 
     Public Function GenerateOTP_EmailOrMob(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal OtpPin As String, ByVal MobileNo As String, ByVal [Email] As String, ByVal TranType As String, ByVal Pan As String, ByVal Fund As String, ByVal CommMod As String, ByVal modulename As String, ByVal customfund As String, ByVal Validatepan As String) As String Implements ISmartService.GenerateOTP_EmailOrMob
         Dim ds As DataSet
-        dsreq = Nothing
         Try
             Dim arr() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, OtpPin, MobileNo, [Email], TranType, Pan, Fund, CommMod, modulename, customfund, Validatepan}
             Dim params As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, OtpPin, MobileNo, Email, TranType, Pan, Fund, CommMod, modulename, customfund, Validatepan"
