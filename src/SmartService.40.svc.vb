@@ -27,32 +27,34 @@ Partial Public Class SmartService
             Dim todate1 As String = obj1.Decode(todate)
             sconfig = ConfigurationSettings.AppSettings("mfdweb").ToString()
             constring = TamperProofStringDecode(sconfig, "KBCONSTR")
-            Dim sqlcon As New System.Data.SqlClient.SqlConnection(constring)
-            Dim cmd = New System.Data.SqlClient.SqlCommand()
-            cmd.Connection = sqlcon
-            cmd.CommandText = "SET_Mailback_PortfolioDetailsnew"
-            cmd.CommandType = System.Data.CommandType.StoredProcedure
+            Using sqlcon As New System.Data.SqlClient.SqlConnection(constring)
+                Dim cmd = New System.Data.SqlClient.SqlCommand()
+                cmd.Connection = sqlcon
+                cmd.CommandText = "SET_Mailback_PortfolioDetailsnew"
+                cmd.CommandType = System.Data.CommandType.StoredProcedure
 
-            cmd.Parameters.AddWithValue("@Fund", fund1)
-            cmd.Parameters.AddWithValue("@PAN", pan2)
-            cmd.Parameters.AddWithValue("@Emailid", email)
-            cmd.Parameters.AddWithValue("@Password", pswd1)
-            cmd.Parameters.AddWithValue("@IPAddress", ip1)
-            cmd.Parameters.AddWithValue("@PageType", pagetype1)
-            cmd.Parameters.AddWithValue("@fromdate", fromdate1)
-            cmd.Parameters.AddWithValue("@todate", todate1)
-            cmd.CommandTimeout = 1000
-            Dim dr As New System.Data.SqlClient.SqlDataAdapter
-            sqlcon.Open()
-            dr.SelectCommand = cmd
-            dr.Fill(dsresp)
-            serialize = New JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary(dsresp))
-            Return response
+                cmd.Parameters.AddWithValue("@Fund", fund1)
+                cmd.Parameters.AddWithValue("@PAN", pan2)
+                cmd.Parameters.AddWithValue("@Emailid", email)
+                cmd.Parameters.AddWithValue("@Password", pswd1)
+                cmd.Parameters.AddWithValue("@IPAddress", ip1)
+                cmd.Parameters.AddWithValue("@PageType", pagetype1)
+                cmd.Parameters.AddWithValue("@fromdate", fromdate1)
+                cmd.Parameters.AddWithValue("@todate", todate1)
+                cmd.CommandTimeout = 1000
+                Dim dr As New System.Data.SqlClient.SqlDataAdapter
+                sqlcon.Open()
+                dr.SelectCommand = cmd
+                dr.Fill(dsresp)
+                serialize = New JavaScriptSerializer()
+                response = serialize.Serialize(ToDictionary(dsresp))
+                Return response
+            End Using
         Catch ex As Exception
 
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            Return response
         End Try
 
 
@@ -106,8 +108,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -160,8 +166,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -215,8 +225,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -269,8 +283,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
