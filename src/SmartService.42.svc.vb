@@ -88,10 +88,14 @@ Partial Public Class SmartService
             ' instead of being rethrown.
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            ' This reads the serial from dsreq, so it depends on the request row having been
+            ' This reads the serial from dsreq, so it logs only when the request row was
             ' inserted before the exception.
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -146,8 +150,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -201,15 +209,19 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
     End Function
     ''' <summary>
     ''' Returns alternative-fund user details for a user id and login mode. The flow matches the
-    ''' other methods, except for the log flags and the exception path.
+    ''' other methods.
     ''' </summary>
     Public Function GetAIFUserInfo(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal UserId As String, ByVal LoginMode As String) As String Implements ISmartService.GetAIFUserInfo
         Try
@@ -233,36 +245,40 @@ Partial Public Class SmartService
                         ElseIf encDataset.Tables(0).Rows(0).Item("Error_Code").ToString() <> "0" Then
                             serialize = New JavaScriptSerializer
                             response = serialize.Serialize(ToDictionary(encDataset))
-                            ' Here the response row is marked "Y" even for a non-zero Error_Code.
-                            ' The failure shows only through the WriteLog call.
-                            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "Y")
+                            ' A non-zero Error_Code marks the response row "N" and also sends the
+                            ' reply to WriteLog.
+                            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
                             WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
                             Return response
                         End If
                     Else
                         serialize = New JavaScriptSerializer
                         response = serialize.Serialize(ToDictionary(encDataset))
-                        respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "Y")
+                        respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
                         WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
                         Return response
                     End If
                 Else
                     serialize = New JavaScriptSerializer
                     response = serialize.Serialize(ToDictionary(ds))
-                    ' An admin or device rejection is also logged with "Y" in this method.
-                    respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "Y")
+                    ' An admin or device rejection is logged with "N", as in the other methods.
+                    respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
                     WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
                     Return response
                 End If
             End If
         Catch ex As Exception
-            ' Unlike the other methods, no response row is inserted on an exception here. Only
-            ' WriteLog is called.
+            ' As in the other methods, a response row is inserted on an exception and WriteLog is
+            ' called.
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            ' WriteLog gets a fixed serial "1100" and the label "Login" instead of methodname. The
-            ' request string is prefixed with a fixed literal.
-            WriteLog("1100", response, Date.Now.ToString, "Login", "jdoe" + responsestring)
+            ' WriteLog gets the new response row's serial and methodname.
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
