@@ -85,8 +85,12 @@ Partial Public Class SmartService
             ' Any exception becomes error code 115 carrying the exception message, serialized
             ' like a normal reply.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -151,8 +155,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -187,9 +195,9 @@ Partial Public Class SmartService
                             ' and quoted in the reply.
                             refno = "WBCAP" + Convert.ToString(DtRes.Tables(0).Rows(0).Item("trno"))
                             ' This matches five letters, four digits and one letter, for
-                            ' example "ABCDE1234F". It is anchored only at the start, so
-                            ' longer strings with that prefix also match.
-                            Dim reg As New Regex("^[a-zA-Z]{5}[0-9]{4}[a-zA-Z]{1}")
+                            ' example "ABCDE1234F". It is anchored at both ends, so only a
+                            ' value of exactly that shape matches.
+                            Dim reg As New Regex("^[a-zA-Z]{5}[0-9]{4}[a-zA-Z]{1}$")
                             Using cmd12 As New SqlDataAdapter("Karvymfs_247SplReports_Insert", oConnection)
                                 cmd12.SelectCommand.CommandType = CommandType.StoredProcedure
                                 cmd12.SelectCommand.Parameters.AddWithValue("@fund", fund)
@@ -289,10 +297,9 @@ Partial Public Class SmartService
             Return str
 
         Catch Ex As Exception
-            ' The failure is logged with the pan as context before the generic error result is
-            ' returned.
+            ' The failure is logged with the pan as context before it is rethrown.
             WriteLog(Ex.Message, Ex.Source, DateTime.Now.ToString, "getemailbasedonpan()", pan)
-            Return GetErrorcode(100, "Error occured while processing the Request")
+            Throw
         End Try
     End Function
     Public Function CKYC_ClientRequest_pan(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Pan As String) As String Implements ISmartService.CKYC_ClientRequest_pan
@@ -303,7 +310,7 @@ Partial Public Class SmartService
             Dim arr As String() = New String() {Adminusername, Adminpassword, IMEI, OS, APKVer, Pan}
             myparams = arr
             myField = "Adminusername, Adminpassword, IMEI, OS, APKVer, Pan"
-            methodname = "Ktrack_Dist_DetailedTransaction_new"
+            methodname = "CKYC_ClientRequest_pan"
             responsestring = Preparereqrespstring(methodname, myparams, myField)
             ' The request is logged before the admin check so that its KMR_Slno can be passed
             ' to the KYC lookup and the response log.
@@ -352,10 +359,14 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             ' As in the other methods, any exception becomes error code 115 with its message.
-            ' This needs dsreq to hold a row, or the logging here throws.
+            ' It is logged only when dsreq holds a row.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
