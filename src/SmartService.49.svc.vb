@@ -39,7 +39,7 @@ Partial Public Class SmartService
             Dim strparaname As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Pan, Fund, Folio, Bank, CustomFund, ModuleName, UserId"
 
             ' Here str Array is passed to the preparereqrespstring Function along with the currect mwthod name
-            Me.methodname = "ktrack_getAgentName"
+            Me.methodname = "ValidateuserbyPANFOLIOBANK"
             Me.responsestring = Preparereqrespstring(methodname, str, strparaname)
 
             ' The request log row is written before any validation. Every later response log, and
@@ -117,8 +117,12 @@ Partial Public Class SmartService
             ' client always gets JSON instead of a fault.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
-            Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)
+            Try
+                Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -198,8 +202,12 @@ Partial Public Class SmartService
             ' Exceptions come back as error code 115 with the exception message.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
-            Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)
+            Try
+                Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -278,8 +286,12 @@ Partial Public Class SmartService
             ' Exceptions come back as error code 115 with the exception message.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
-            Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)
+            Try
+                Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -360,8 +372,12 @@ Partial Public Class SmartService
             ' Exceptions come back as error code 115 with the exception message.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
-            Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)
+            Try
+                Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
