@@ -55,8 +55,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New System.Web.Script.Serialization.JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -107,8 +111,12 @@ Partial Public Class SmartService
             'Method Failed due to an Exception
             serialize = New System.Web.Script.Serialization.JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))  'Method Failed due to an Exception 
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -149,7 +157,7 @@ Partial Public Class SmartService
                             End If
                             If InvDistflag.ToUpper() = "A" Or InvDistflag.ToUpper() = "W" Or InvDistflag.ToUpper() = "G" Or InvDistflag.ToUpper() = "M" Then
                                 If obj1.Decode(CustomFund) = "117" Then
-                                    proceedurl = System.Configuration.ConfigurationManager.AppSettings("ProceedUrl_taltevia") + "?Mob=" + "&qparam=" + obj1.Encode(Convert.ToString(encDataset.Tables(1).Rows(0)("refno"))) + "&InvDistFlag=" + i_InvDistFlag.ToUpper
+                                    proceedurl = System.Configuration.ConfigurationManager.AppSettings("ProceedUrl_taltevia") + "?Mob=" + "&qparam=" + obj1.Encode(Convert.ToString(encDataset.Tables(1).Rows(0)("refno"))) + "&InvDistFlag=" + obj1.Encode(InvDistflag.ToUpper())
                                 Else
                                     proceedurl = System.Configuration.ConfigurationManager.AppSettings("proceedurl") + "MobilePurchaseConfirmation1.aspx?Mob=" + "&qparam=" + obj1.Encode(Convert.ToString(encDataset.Tables(1).Rows(0)("refno")))
                                 End If
@@ -191,8 +199,12 @@ Partial Public Class SmartService
             'Method Failed due to an Exception
             serialize = New System.Web.Script.Serialization.JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))  'Method Failed due to an Exception 
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
