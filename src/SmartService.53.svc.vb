@@ -59,34 +59,40 @@ Partial Public Class SmartService
                                 Dim dt As DataTable
                                 Dim Today As String
                                 app = New Excel.Application
-                                wb = app.Workbooks.Add
-                                For Each dt In encDataset.Tables
-                                    ws = wb.Sheets.Add()
-                                    ws.Name = dt.TableName
-                                    For colIndex = 1 To dt.Columns.Count
-                                        ws.Cells(1, colIndex) = dt.Columns(colIndex - 1).ColumnName
-                                    Next
-                                    For rowIndex = 0 To dt.Rows.Count - 1
-                                        For colIndex = 0 To dt.Columns.Count - 1
-                                            ws.Cells(rowIndex + 2, colIndex + 1) = dt.Rows(rowIndex).ItemArray(colIndex).ToString
+                                Try
+                                    wb = app.Workbooks.Add
+                                    For Each dt In encDataset.Tables
+                                        ws = wb.Sheets.Add()
+                                        ws.Name = dt.TableName
+                                        For colIndex = 1 To dt.Columns.Count
+                                            ws.Cells(1, colIndex) = dt.Columns(colIndex - 1).ColumnName
+                                        Next
+                                        For rowIndex = 0 To dt.Rows.Count - 1
+                                            For colIndex = 0 To dt.Columns.Count - 1
+                                                ws.Cells(rowIndex + 2, colIndex + 1) = dt.Rows(rowIndex).ItemArray(colIndex).ToString
+                                            Next
                                         Next
                                     Next
-                                Next
-                                Today = Now.ToString("hhmmss")
-                                If (ihno <> Nothing) Then
-                                    xpath = obj1.Decode(Fund).ToUpper() + "_" + ihno + ".xlsx"
-                                Else
-                                    xpath = obj1.Decode(Fund).ToUpper + "_" + Today + ".xlsx"
-                                End If
-                                If xpath.IndexOfAny(System.IO.Path.GetInvalidFileNameChars()) >= 0 Then
-                                    Throw New ArgumentException("Invalid export file name.")
-                                End If
-                                If (System.IO.File.Exists(ConfigurationManager.AppSettings.Item("ObjectionKtrackGoFolderPath") + xpath) = False) Then
-                                    System.IO.File.Create(ConfigurationManager.AppSettings.Item("ObjectionKtrackGoFolderPath") + xpath)
-                                Else
-                                    System.IO.File.Delete(ConfigurationManager.AppSettings.Item("ObjectionKtrackGoFolderPath") + xpath)
-                                    System.IO.File.Create(ConfigurationManager.AppSettings.Item("ObjectionKtrackGoFolderPath") + xpath)
-                                End If
+                                    Today = Now.ToString("HHmmss")
+                                    If (ihno <> Nothing) Then
+                                        xpath = obj1.Decode(Fund).ToUpper() + "_" + ihno + ".xlsx"
+                                    Else
+                                        xpath = obj1.Decode(Fund).ToUpper + "_" + Today + ".xlsx"
+                                    End If
+                                    If xpath.IndexOfAny(System.IO.Path.GetInvalidFileNameChars()) >= 0 Then
+                                        Throw New ArgumentException("Invalid export file name.")
+                                    End If
+                                    If (System.IO.File.Exists(ConfigurationManager.AppSettings.Item("ObjectionKtrackGoFolderPath") + xpath) = False) Then
+                                        System.IO.File.Create(ConfigurationManager.AppSettings.Item("ObjectionKtrackGoFolderPath") + xpath).Dispose()
+                                    Else
+                                        System.IO.File.Delete(ConfigurationManager.AppSettings.Item("ObjectionKtrackGoFolderPath") + xpath)
+                                        System.IO.File.Create(ConfigurationManager.AppSettings.Item("ObjectionKtrackGoFolderPath") + xpath).Dispose()
+                                    End If
+                                    wb.SaveCopyAs(ConfigurationManager.AppSettings.Item("ObjectionKtrackGoFolderPath") + xpath)
+                                Finally
+                                    If wb IsNot Nothing Then wb.Close(False)
+                                    app.Quit()
+                                End Try
                             Else
                                 encDataset = PreparereturnDataSet("1", "File Not Found", "N", "File Not Found")
                             End If
@@ -125,8 +131,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New System.Web.Script.Serialization.JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, Date.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, Date.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -173,8 +183,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New System.Web.Script.Serialization.JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, Date.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, Date.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -184,7 +198,7 @@ Partial Public Class SmartService
             Dim ToFields As String
             ToArray(0) = Adminusername : ToArray(1) = Adminpassword : ToArray(2) = IMEI : ToArray(3) = OS : ToArray(4) = APKVer : ToArray(5) = Fund : ToArray(6) = Trdate : ToArray(7) = Branch : ToArray(8) = RefNo : ToArray(9) = email
             ToFields = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Trdate, Branch, RefNo, email"
-            methodname = "DepositSlip_Ktrackgo" : responsestring = Preparereqrespstring(methodname, ToArray, ToFields)
+            methodname = "DepositSlip_Ktrackgo_Test" : responsestring = Preparereqrespstring(methodname, ToArray, ToFields)
             dsreq = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), responsestring, "", "", "REQ", "Y")
             If (responsestring <> "") Then
                 Dim checkuser As DataSet = Checkvalidadmin_imei(ToArray, ToFields)
@@ -221,8 +235,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New System.Web.Script.Serialization.JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, Date.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, Date.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
