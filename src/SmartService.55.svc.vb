@@ -90,9 +90,8 @@ Partial Public Class SmartService
                         ' The code may have four or five digits.
                         Dim randomno As String = CStr(1000 + (BitConverter.ToUInt32(rndbytes, 0) Mod 98999UI))
 
-                        ' refno is replaced only when the column converts to True. A value CBool
-                        ' cannot convert throws and ends in the error 115 reply.
-                        If CBool(encDataset.Tables(1).Rows(0).Item("refno")) Then
+                        ' refno is replaced only when the column is not empty.
+                        If encDataset.Tables(1).Rows(0).Item("refno").ToString <> "" Then
                             refno = encDataset.Tables(1).Rows(0).Item("refno")
                         End If
                         If encDataset.Tables(1).Rows(0).Item("trtype").ToString <> "" Then
@@ -160,8 +159,12 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' Every exception is reported as error code 115 along with the exception message.
             response = serialize.Serialize(Me.ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -219,8 +222,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(Me.ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, tempds.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, tempds.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -282,8 +289,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(Me.ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
