@@ -63,8 +63,8 @@ Partial Public Class SmartService
                     ' A result with fewer than two tables is treated as a failure and
                     ' serialized as returned.
                     If encDataset.Tables.Count > 1 Then
-                        ' Success is judged from the second table's Error_Code here, while the
-                        ' failure test below reads the first table.
+                        ' Success is judged from the second table's Error_Code here; any other
+                        ' result is treated as a failure below.
                         If (encDataset.Tables(1).Rows(0)("Error_Code").ToString() = "0") Then
                             serialize = New JavaScriptSerializer()
                             response = serialize.Serialize(ToDictionary(encDataset))
@@ -72,7 +72,7 @@ Partial Public Class SmartService
                             ' path logs with "N" and also calls WriteLog.
                             respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "Y")
                             Return response
-                        ElseIf encDataset.Tables(0).Rows(0)("Error_Code").ToString() <> "0" Then
+                        Else
                             serialize = New JavaScriptSerializer()
                             response = serialize.Serialize(ToDictionary(encDataset))
                             respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
@@ -101,8 +101,12 @@ Partial Public Class SmartService
             ' shape built by GetErrorcode.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
             ' This reads the KMR_Slno from the request logged at the start of the call.
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -174,8 +178,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
@@ -225,8 +233,12 @@ Partial Public Class SmartService
             ' All three operations report exceptions through the same error shape built by
             ' GetErrorcode, so callers parse one format.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
