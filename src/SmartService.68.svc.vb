@@ -61,22 +61,24 @@ Partial Public Class SmartService
                    ' Table 1 of the save result may carry the generated ihno and the TrType
                    ' actually stored. Each one replaces the caller's value only when its
                    ' column is present.
-                   If encDataset.Tables(1).Columns.Contains("ihno") Then
+                   o_ihno = obj1.Decode(o_ihno)
+                   i_trtype = obj1.Decode(i_trtype)
+                   If encDataset.Tables.Count > 1 AndAlso encDataset.Tables(1).Columns.Contains("ihno") Then
                        o_ihno = encDataset.Tables(1).Rows(0).Item("ihno")
                    End If
-                   ' If TrType is not returned, i_trtype keeps the value exactly as received,
-                   ' without Decode, and that value goes into the link below.
-                   If encDataset.Tables(1).Columns.Contains("TrType") Then
+                   ' If TrType is not returned, i_trtype keeps the decoded value as received,
+                   ' and that value goes into the link below.
+                   If encDataset.Tables.Count > 1 AndAlso encDataset.Tables(1).Columns.Contains("TrType") Then
                        i_trtype = encDataset.Tables(1).Rows(0).Item("TrType")
                    End If
                    Dim resultDataset As New DataSet
-                   If encDataset.Tables.Count > 0 Then
+                   If encDataset.Tables.Count > 1 Then
                        ' The link is built as ProceedUrl_Onboarding + "?Mob=" +
                        ' Encode(trtype) + "&qparam=" + Encode(ihno) + "&InvDistFlag=" +
                        ' Encode("M"). Mob carries the transaction type, and InvDistFlag is
-                       ' always "M" on this path. ihno is read straight from table 1, not
-                       ' from o_ihno.
-                       Dim strUrl = ConfigurationManager.AppSettings("ProceedUrl_Onboarding") + "?Mob=" + obj1.Encode(i_trtype) + "&qparam=" + obj1.Encode(Convert.ToString(encDataset.Tables(1).Rows(0).Item("ihno"))) + "&InvDistFlag=" + obj1.Encode("M")
+                       ' always "M" on this path. ihno comes from o_ihno, which holds
+                       ' table 1's value when it is returned.
+                       Dim strUrl = ConfigurationManager.AppSettings("ProceedUrl_Onboarding") + "?Mob=" + obj1.Encode(i_trtype) + "&qparam=" + obj1.Encode(Convert.ToString(o_ihno)) + "&InvDistFlag=" + obj1.Encode("M")
 
                        ' The investor mail is the only one that gets the link and the
                        ' caller's OS.
@@ -165,7 +167,11 @@ Partial Public Class SmartService
            serialize = New JavaScriptSerializer()
 
            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-           respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+           Try
+               respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+           Catch
+               ' The error response is still returned when it cannot be logged.
+           End Try
 
            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
            Return response
