@@ -73,7 +73,11 @@ Partial Public Class SmartService
             serialize = New System.Web.Script.Serialization.JavaScriptSerializer()
             ' Any exception is reported as error code 115 with the exception's message.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
 
             WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, System.DateTime.Now.ToString(), methodname, responsestring)
             Return response
