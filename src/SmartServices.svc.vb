@@ -131,28 +131,29 @@ Partial Public Class SmartService
                     ' row.
                     encDataset = obj.SaveSIPPurchaseDetails_Taltevia(dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), obj1.Decode(i_fund), obj1.Decode(i_scheme), obj1.Decode(i_plan), obj1.Decode(i_option), obj1.Decode(i_appno), obj1.Decode(i_navdate), obj1.Decode(i_trtype), obj1.Decode(i_amount), obj1.Decode(i_macno), obj1.Decode(i_fname), obj1.Decode(i_mname), obj1.Decode(i_lname), obj1.Decode(i_email), obj1.Decode(i_mobileno), obj1.Decode(i_category), obj1.Decode(i_chqno), obj1.Decode(chqdt), obj1.Decode(chqbank), obj1.Decode(chqbranch), obj1.Decode(chqtype), obj1.Decode(i_chqcode), obj1.Decode(i_branch), obj1.Decode(i_depositdt), obj1.Decode(i_depslipno), obj1.Decode(i_depbankcode), obj1.Decode(i_depbankname), obj1.Decode(i_deposittype), obj1.Decode(i_remarks), obj1.Decode(i_coaflag), obj1.Decode(i_disitributorid), obj1.Decode(i_cuttime), obj1.Decode(i_entby), obj1.Decode(i_subBrokerCode), obj1.Decode(i_MOcode), obj1.Decode(i_ctdtr), obj1.Decode(o_ihno), obj1.Decode(o_refno), obj1.Decode(o_batchno), obj1.Decode(i_marketstatus), obj1.Decode(i_appldt), obj1.Decode(i_hvtoday), obj1.Decode(i_ddcharges), obj1.Decode(i_pangno), obj1.Decode(i_rcpno), obj1.Decode(i_multichqval), obj1.Decode(i_bnkacno), obj1.Decode(i_bnkacname), obj1.Decode(i_form6061), obj1.Decode(i_mapin), obj1.Decode(i_pangno2), obj1.Decode(i_pangno3), obj1.Decode(i_panverify), obj1.Decode(i_bnkacctype), obj1.Decode(i_bnkadd1), obj1.Decode(i_bnkadd2), obj1.Decode(i_bnkadd3), obj1.Decode(i_bnkcity), obj1.Decode(i_bnkpin), obj1.Decode(i_proxybrn), obj1.Decode(i_macid), obj1.Decode(i_options), obj1.Decode(i_salutation), obj1.Decode(i_dob), obj1.Decode(i_invgender), obj1.Decode(i_invadd1), obj1.Decode(i_invadd2), obj1.Decode(i_invadd3), obj1.Decode(i_invcity), obj1.Decode(i_invstate), obj1.Decode(i_invcountry), obj1.Decode(i_invpin), obj1.Decode(i_invphone1), obj1.Decode(i_invphone2), obj1.Decode(i_invfax), obj1.Decode(i_jholder1), obj1.Decode(i_jholder2), obj1.Decode(i_jh1dob), obj1.Decode(i_jh2dob), obj1.Decode(i_jh1circle), obj1.Decode(i_jh2circle), obj1.Decode(i_divoption), obj1.Decode(i_paymode), obj1.Decode(i_redmode), obj1.Decode(i_genoccpn), obj1.Decode(i_genstatus), obj1.Decode(i_gencntctperson), obj1.Decode(i_genMOH), obj1.Decode(i_genguardian), obj1.Decode(i_genguardianDOB), obj1.Decode(i_pan2Form6061), obj1.Decode(i_gencircle), obj1.Decode(i_pan3Form6061), obj1.Decode(i_pan2Mapin), obj1.Decode(i_pan3Mapin), obj1.Decode(i_Nominee), obj1.Decode(i_NomRelation), obj1.Decode(i_NomDOB), obj1.Decode(i_nomadd1), obj1.Decode(i_nomadd2), obj1.Decode(i_nomadd3), obj1.Decode(i_nomcity), obj1.Decode(i_nomstate), obj1.Decode(i_nompin), obj1.Decode(i_nriadd1), obj1.Decode(i_nriadd2), obj1.Decode(i_nriadd3), obj1.Decode(i_nricity), obj1.Decode(i_nristate), obj1.Decode(i_nricountry), obj1.Decode(i_nripin), obj1.Decode(i_Donor), obj1.Decode(i_DonorCircle), obj1.Decode(i_DonorDob), obj1.Decode(i_Donoradd1), obj1.Decode(i_Donoradd2), obj1.Decode(i_Donoradd3), obj1.Decode(i_Donorcity), obj1.Decode(i_Donorstate), obj1.Decode(i_Donorcountry), obj1.Decode(i_Donorpin), obj1.Decode(i_DonorEmail), obj1.Decode(i_DonorMobile), obj1.Decode(i_Donorphone1), obj1.Decode(i_Donorphone2), obj1.Decode(i_Donorfax), obj1.Decode(i_Assignee), obj1.Decode(i_AssigneeDob), obj1.Decode(i_Assigneeadd1), obj1.Decode(i_Assigneeadd2), obj1.Decode(i_Assigneeadd3), obj1.Decode(i_Assigneecity), obj1.Decode(i_Assigneestate), obj1.Decode(i_Assigneepin), obj1.Decode(i_Altchild), obj1.Decode(i_Altcadd1), obj1.Decode(i_Altcadd2), obj1.Decode(i_Altcadd3), obj1.Decode(i_Altccity), obj1.Decode(i_sipflag), obj1.Decode(i_sipstartdt), obj1.Decode(i_sipenddt), obj1.Decode(i_micrcode), obj1.Decode(i_ifsccode), obj1.Decode(i_guardianpan), obj1.Decode(i_nominee2), obj1.Decode(i_NomRelation2), obj1.Decode(i_NomDOB2), obj1.Decode(i_nomadd21), obj1.Decode(i_nomadd22), obj1.Decode(i_nomadd23), obj1.Decode(i_nomcity2), obj1.Decode(i_nomstate2), obj1.Decode(i_nompin2), obj1.Decode(i_nominee3), obj1.Decode(i_NomRelation3), obj1.Decode(i_NomDOB3), obj1.Decode(i_nomadd31), obj1.Decode(i_nomadd32), obj1.Decode(i_nomadd33), obj1.Decode(i_nomcity3), obj1.Decode(i_nomstate3), obj1.Decode(i_nompin3), obj1.Decode(i_Nominee1percentage), obj1.Decode(i_Nominee2percentage), obj1.Decode(i_Nominee3percentage), obj1.Decode(i_EUINno), obj1.Decode(i_EUINflag), obj1.Decode(i_EUINopt), obj1.Decode(i_EUINsubarncode), obj1.Decode(i_DPName), obj1.Decode(i_DPId), obj1.Decode(i_DPAcNo), obj1.Decode(i_DPOption), obj1.Decode(i_income), obj1.Decode(i_Occpn), obj1.Decode(FCountryofBirth), obj1.Decode(FNationality), obj1.Decode(FTaxResident), obj1.Decode(FForeignTaxId), obj1.Decode(SAnnualIncome), obj1.Decode(i_SOccpn), obj1.Decode(SCountryofBirth), obj1.Decode(SNationality), obj1.Decode(STaxResident), obj1.Decode(SForeignTaxId), obj1.Decode(TAnnualIncome), obj1.Decode(i_TOccpn), obj1.Decode(TCountryofBirth), obj1.Decode(TNationality), obj1.Decode(TTaxResident), obj1.Decode(TForeignTaxId), obj1.Decode(i_clientid), obj1.Decode(GAnnualIncome), obj1.Decode(GCountryofBirth), obj1.Decode(GNationality), obj1.Decode(GTaxResident), obj1.Decode(GForeignTaxId), obj1.Decode(FPEP), obj1.Decode(FRPEP), obj1.Decode(SPEP), obj1.Decode(SRPEP), obj1.Decode(TPEP), obj1.Decode(TRPEP), obj1.Decode(GPEP), obj1.Decode(GRPEP), obj1.Decode(i_nomGaurdian), obj1.Decode(i_nom2Gaurdian), obj1.Decode(i_nom3Gaurdian), obj1.Decode(i_invaadhaaruid), obj1.Decode(i_invPmistatus), obj1.Decode(i_Ckyc1), obj1.Decode(i_Ckyc2), obj1.Decode(i_Ckyc3), obj1.Decode(i_gckyc), obj1.Decode(i_nomcountry), obj1.Decode(i_nom2country), obj1.Decode(i_nom3country), obj1.Decode(i_GoalAmount), obj1.Decode(i_Goalsip), obj1.Decode(o_errno), obj1.Decode(Invdistflag), obj1.Decode(CustomFund), obj1.Decode(i_urnno), obj1.Decode(i_frequency), obj1.Decode(i_noofinst))
 
-                    ' Tables(1) is read here before any table count check. A result with fewer
-                    ' than two tables therefore throws, and the Catch answers it with error
-                    ' 115.
-                    If encDataset.Tables(1).Columns.Contains("ihno") Then
+                    ' Table 1 is read only when the result has two or more tables; a shorter
+                    ' result is answered below as it is returned.
+                    o_ihno = obj1.Decode(o_ihno)
+                    i_trtype = obj1.Decode(i_trtype)
+                    If encDataset.Tables.Count > 1 AndAlso encDataset.Tables(1).Columns.Contains("ihno") Then
                         o_ihno = encDataset.Tables(1).Rows(0).Item("ihno")
                     End If
                     ' i_trtype is overwritten with the stored transaction type when the result
                     ' carries one. The onboarding link below is then built from the saved
                     ' record rather than from what the client sent.
-                    If encDataset.Tables(1).Columns.Contains("TrType") Then
+                    If encDataset.Tables.Count > 1 AndAlso encDataset.Tables(1).Columns.Contains("TrType") Then
                         i_trtype = encDataset.Tables(1).Rows(0).Item("TrType")
                     End If
 
                     Dim dsdecproc As New DataSet
-                    If encDataset.Tables.Count > 0 Then
+                    If encDataset.Tables.Count > 1 Then
                         ' The onboarding link is the ProceedUrl_Onboarding app setting
                         ' followed by three values, each passed through obj1.Encode: the
-                        ' transaction type, the ihno from the second result table and the
+                        ' transaction type, the ihno (the second result table's) and the
                         ' fixed flag "M". If the setting is missing, VB string + treats
                         ' Nothing as empty, so the link begins at "?Mob=". Only the investor
                         ' mail receives this link.
-                        Dim ProceedDirect_stting As String = ConfigurationManager.AppSettings("ProceedUrl_Onboarding") + "?Mob=" + obj1.Encode(i_trtype) + "&qparam=" + obj1.Encode(Convert.ToString(encDataset.Tables(1).Rows(0).Item("ihno"))) + "&InvDistFlag=" + obj1.Encode("M")
+                        Dim ProceedDirect_stting As String = ConfigurationManager.AppSettings("ProceedUrl_Onboarding") + "?Mob=" + obj1.Encode(i_trtype) + "&qparam=" + obj1.Encode(Convert.ToString(o_ihno)) + "&InvDistFlag=" + obj1.Encode("M")
                         ' Both mails are sent before Error_Code is checked, so a save that
                         ' reports a nonzero code still mails the investor and the distributor.
                         ' If either mail call throws, the Catch answers with error 115 even
@@ -209,11 +210,14 @@ Partial Public Class SmartService
             ' Every exception in the block becomes error 115 carrying the exception's message
             ' text. This covers validation, save, mail and serialization failures.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            ' This reuses dsreq from the request log. If that log call is what threw, dsreq
-            ' was not set by this call, and a throw while reading it here escapes the
-            ' function.
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, "" + System.DateTime.Now.ToString, methodname, responsestring)
+            ' This reuses dsreq from the request log, so it logs only when that call returned a
+            ' row.
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, "" + System.DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 
