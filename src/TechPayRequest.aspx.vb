@@ -63,6 +63,11 @@ Public Class TechPayRequest
                     lblError.Text = Nothing
                     SendRequestReqString = rsa.SendRequest(requestType, txtMerchantCode, TXT_MerchantTxnRefNo.Text, txtItc, txtAmount, txtCurrencycode, ReferenceNo, txtReturnURL, txtTPSLTXNID, TxtEchoField, txtShoppingcartdetails, txtTxnDate, txtEmail, txtmobileNo, txtBankcode, txtcustomerName, txtOptionalField1, txtOptionalField2, txtIsKey, txtIsIv)
                     responseMessage = SendRequestReqString.ToUpper()
+                    If (responseMessage.StartsWith("ERROR") = True) Then
+                        lblResponse.Text = SendRequestReqString
+                    Else
+                        isVerifyFlag = True
+                    End If
                 Else
                     lblResponse.Text = SendRequestReqString
                 End If
