@@ -40,6 +40,7 @@ Public Class Translation
             Return TranslatedString
 
         Catch ex As Exception
+            Response.Write("<script>alert('translation failed')</script>")
 
         Finally
 
