@@ -75,7 +75,7 @@ Partial Public Class SmartService
                             Dim jsonString1 As String
                             jsonString1 = jsSerialize.Serialize(ToDictionary(ds))
                             Return jsonString1
-                        ElseIf enf = "N" Then
+                        Else
                             Dim jsSerialize As JavaScriptSerializer
                             jsSerialize = New JavaScriptSerializer()
                             Dim jsonString1 As String
@@ -458,7 +458,11 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
             'InserLog_Response / InserLog_Response with Failure
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             'log for if for SmartService
             WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
             'log for if for SmartService
