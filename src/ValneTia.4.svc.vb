@@ -136,8 +136,11 @@ Partial Public Class SmartService
                             End If
 
                             fs = New FileStream(filepath, FileMode.Create)
-                            fs.Write(pdfstream, 0, pdfstream.Length)
-                            fs.Close()
+                            Try
+                                fs.Write(pdfstream, 0, pdfstream.Length)
+                            Finally
+                                fs.Close()
+                            End Try
 
                             filenameparts = Split(filepath, "\")
                             filenameparts = Split(filepath, Path.DirectorySeparatorChar)
@@ -146,6 +149,8 @@ Partial Public Class SmartService
                             ' separator.
                             url = ConfigurationManager.AppSettings("whatsappAcstmtrtnUrl") & filenameparts(UBound(filenameparts))
                             encDataset = PreparereturnDataSet("0", "Success", "N", url)
+                        Else
+                            encDataset = PreparereturnDataSet("1", "File Not Found", "N", "File Not Found")
                         End If
                     Else
                         encDataset = PreparereturnDataSet("1", "File Not Found", "N", "File Not Found")
@@ -276,8 +281,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
