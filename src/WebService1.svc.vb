@@ -19,7 +19,7 @@ Partial Public Class SmartService
             Dim strarr As String() = {adminusername, adminpassword, imei, os, apkver, Customfund}
             Dim params As String = "adminusername, adminpassword, imei, os, apkver,Customfund"
             ' This tag is stored in the error log through WriteLog.
-            methodname = "GetCities"
+            methodname = "GetBanks_Taltevia"
             responsestring = Preparereqrespstring(methodname, strarr, params)
             ' The request is logged before validation so that even rejected calls get a row. Its
             ' KMR_Slno is the key that every response log entry and data query below refers to.
@@ -73,11 +73,15 @@ Partial Public Class SmartService
         Catch ex As Exception
             ' Any exception becomes error code 115 carrying the exception message. It is
             ' serialized the same way as a normal reply, so the client always receives JSON.
-            ' Logging here reads dsreq, so the request must already have been logged.
+            ' Logging here reads dsreq, so it happens only when the request was already logged.
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -90,7 +94,7 @@ Partial Public Class SmartService
             Dim strarr As String() = {adminusername, adminpassword, imei, os, apkver, Customfund, state}
             ' The state is logged and validated in its encoded form, as received.
             Dim params As String = "adminusername, adminpassword, imei, os, apkver,Customfund,state"
-            methodname = "GetCities"
+            methodname = "Getcitybtstate_Taltevia"
             responsestring = Preparereqrespstring(methodname, strarr, params)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             If responsestring <> "" Then
@@ -130,8 +134,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -181,20 +189,23 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
     ''' <summary>
-    ''' This method returns the state list with the same flow. The error log records the tag set
-    ''' below, not the method name.
+    ''' This method returns the state list with the same flow.
     ''' </summary>
     Public Function GetStates(ByVal adminusername As String, ByVal adminpassword As String, ByVal imei As String, ByVal os As String, ByVal apkver As String, ByVal Customfund As String) As String Implements ISmartService.GetStates
         Try
             Dim strarr As String() = {adminusername, adminpassword, imei, os, apkver, Customfund}
             Dim params As String = "adminusername, adminpassword, imei, os, apkver,Customfund"
-            methodname = "GetCountries"
+            methodname = "GetStates"
             responsestring = Preparereqrespstring(methodname, strarr, params)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             If responsestring <> "" Then
@@ -232,8 +243,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -246,7 +261,7 @@ Partial Public Class SmartService
             Dim strarr As String() = {adminusername, adminpassword, imei, os, apkver, fund, scheme, Plan, Trtype, InvestorCategory}
             ' The ten names here must stay in the same order as strarr above.
             Dim params As String = "adminusername, adminpassword, imei, os, apkver,fund,scheme,Plan,Trtype,InvestorCategory"
-            methodname = "GetCountries"
+            methodname = "GetNavData"
             responsestring = Preparereqrespstring(methodname, strarr, params)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             If responsestring <> "" Then
@@ -291,8 +306,12 @@ Partial Public Class SmartService
             ' This path also covers decode failures on the selectors, since the decoding happens
             ' inside the Try.
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
