@@ -21,6 +21,7 @@ Partial Public Class enach
         Try
             Dim str As String = ""
             Dim ChecksumKey As String = "YOUR_CHECKSUM_KEY" 'inserted for Testing on 20-09-2019'
+            Randomize()
             Dim rand As Integer = Rnd(1) * 10000
             Dim MilliSec As String = TimeOfDay.Minute.ToString + TimeOfDay.Second.ToString
             Dim requestORDid = rand.ToString + MilliSec.ToString
