@@ -81,11 +81,12 @@ Public Class mobilePaymentConfirmation
     Dim crdate As String
 
     Sub rtnbilldeskparams()
-        strPGResponse = Request("msg").ToString
+        strPGResponse = Convert.ToString(Request("msg"))
 
         Session("responseValue") = strPGResponse
+        responseValue = strPGResponse
         Session("SubmissionDate") = DateTime.Now
-        If strPGResponse <> "" Or strPGResponse IsNot Nothing Then
+        If strPGResponse <> "" AndAlso strPGResponse IsNot Nothing Then
             DisplayResult = "Response :: " & strPGResponse
             Dim ObjRequestURL As DotNetIntegrationKit.RequestURL = New DotNetIntegrationKit.RequestURL()
             Dim VerifyResponse As String = Nothing
@@ -130,6 +131,9 @@ Public Class mobilePaymentConfirmation
             End If
         End If
 
+        If ResponseDecrypt Is Nothing OrElse ResponseDecrypt.StartsWith("ERROR") Then
+            Exit Sub
+        End If
         splittedValue = ResponseDecrypt.Split("|")
         For Each item As String In splittedValue
             finalSplittedValue = item.Split("=")
@@ -168,6 +172,10 @@ Public Class mobilePaymentConfirmation
         Try
 
             Call rtnbilldeskparams()
+            If ResponseDecrypt Is Nothing OrElse ResponseDecrypt.StartsWith("ERROR") Then
+                divFailure.Style.Add("display", "")
+                Exit Sub
+            End If
             res = Session("outputValues")
             splittedValue = res.Split("|")
 
@@ -201,7 +209,7 @@ Public Class mobilePaymentConfirmation
 
             If tpsl_txn_time = "NA" Then
 
-                crdate = Format(Now(), "dd/MM/yyyy hh:mm:ss")
+                crdate = Format(Now(), "MM/dd/yyyy HH:mm:ss")
 
             Else
                 crdate = tpsl_txn_time.Split("-")(1) & "/" & tpsl_txn_time.Split("-")(0) & "/" & tpsl_txn_time.Split("-")(2)
@@ -236,7 +244,7 @@ Public Class mobilePaymentConfirmation
 
             If dsgetdata.Tables.Count > 0 Then
                 dsgetdata.Tables(0).TableName = "Dtinformation"
-                dsgetdata.Tables(1).TableName = "DtData"
+                If dsgetdata.Tables.Count > 1 Then dsgetdata.Tables(1).TableName = "DtData"
             Else
                 Dim Errtbl As New DataTable
                 Errtbl.Columns.Add("Error_Code")
@@ -323,7 +331,7 @@ Public Class mobilePaymentConfirmation
                     Try
                         System.IO.File.Create(sFilePath).Dispose()
                     Catch ex As Exception
-                        MsgBox("Error Creating Log File")
+                        Trace.Warn("Error Creating Log File")
                     End Try
 
                     Dim fs As New System.IO.StreamWriter(sFilePath, True)
@@ -374,13 +382,13 @@ Public Class mobilePaymentConfirmation
             adpdet.SelectCommand.CommandTimeout = 1000
             adpdet.Fill(dsgetdata)
 
-            If dsgetdata.Tables.Count > 0 Then
+            If dsgetdata.Tables.Count > 1 Then
                 dsgetdata.Tables(0).TableName = "Dtinformation"
                 dsgetdata.Tables(1).TableName = "DtData"
                 lblRefno.Text = Convert.ToString(dsgetdata.Tables(1).Rows(0)("appno"))
                 lblScheme.Text = Convert.ToString(dsgetdata.Tables(1).Rows(0)("scheme"))
                 lblFund.Text = Convert.ToString(dsgetdata.Tables(1).Rows(0)("fund"))
-            Else
+            ElseIf dsgetdata.Tables.Count > 0 Then
                 dsgetdata.Tables(0).TableName = "Dtinformation"
             End If
 
@@ -423,7 +431,7 @@ Public Class mobilePaymentConfirmation
 
             If dsgetdata.Tables.Count > 0 Then
                 dsgetdata.Tables(0).TableName = "Dtinformation"
-                dsgetdata.Tables(1).TableName = "DtData"
+                If dsgetdata.Tables.Count > 1 Then dsgetdata.Tables(1).TableName = "DtData"
             Else
                 Dim Errtbl As New DataTable
                 Errtbl.Columns.Add("Error_Code")
@@ -472,7 +480,7 @@ Public Class mobilePaymentConfirmation
                     Try
                         System.IO.File.Create(sFilePath).Dispose()
                     Catch ex As Exception
-                        MsgBox("Error Creating Log File")
+                        Trace.Warn("Error Creating Log File")
                     End Try
 
                     Dim fs As New System.IO.StreamWriter(sFilePath, True)
@@ -518,7 +526,7 @@ Public Class mobilePaymentConfirmation
                 Views.Tables(0).TableName = "Dtinformation"
                 Views.Tables(1).TableName = "DtData"
 
-            Else
+            ElseIf Views.Tables.Count > 0 Then
                 Views.Tables(0).TableName = "Dtinformation"
 
             End If
