@@ -185,7 +185,7 @@ Partial Public Class mobilePurchaseConfirmation_new
         If hdnQparam.Value <> Nothing Then
 
             ds = GetTransactiondetails(Convert.ToString(hdnQparam.Value))
-            If Not ds.Tables.Count = 0 Then
+            If ds IsNot Nothing AndAlso Not ds.Tables.Count = 0 Then
                 If ds.Tables(0).Rows.Count > 0 Then
                     pfund = ds.Tables(0).Rows(0).Item("i_Fund").ToString()
                     Session("qparam") = ds
@@ -194,25 +194,25 @@ Partial Public Class mobilePurchaseConfirmation_new
         End If
         dsconfdata = New DataSet
         If hdnTrtype.Value = "P" Then
-            qparam = hdnQparam.Value
-            btnConfirmpay.Attributes.Add("OnClick", "javascript:sebi();")
-            qparam1 = hdnQparam.Value.Split("|"c)
-
-            fund = ds.Tables(0).Rows(0)("i_Fund").ToString()
-            Session("fundcode") = fund
-            panno = ds.Tables(0).Rows(0)("PanNo").ToString()
-            folio = ds.Tables(0).Rows(0)("i_Acno").ToString()
-            Session("acno") = folio
-            arncode = ds.Tables(0).Rows(0)("ARNCode").ToString()
-            subarn = ds.Tables(0).Rows(0)("ARNCode").ToString()
-            subbroker = ds.Tables(0).Rows(0)("Subbroker").ToString()
-            euin = ds.Tables(0).Rows(0)("EuinCode").ToString()
-            euindeclaration = ds.Tables(0).Rows(0)("EuinValid").ToString()
-            amount = ds.Tables(0).Rows(0)("i_UntAmtValue").ToString()
-            entby = ds.Tables(0).Rows(0)("EuinValid").ToString()
             Try
+                qparam = hdnQparam.Value
                 btnConfirmpay.Attributes.Add("OnClick", "javascript:sebi();")
-                TrsSavedDate = Now.Date
+                qparam1 = hdnQparam.Value.Split("|"c)
+
+                fund = ds.Tables(0).Rows(0)("i_Fund").ToString()
+                Session("fundcode") = fund
+                panno = ds.Tables(0).Rows(0)("PanNo").ToString()
+                folio = ds.Tables(0).Rows(0)("i_Acno").ToString()
+                Session("acno") = folio
+                arncode = ds.Tables(0).Rows(0)("ARNCode").ToString()
+                subarn = ds.Tables(0).Rows(0)("ARNCode").ToString()
+                subbroker = ds.Tables(0).Rows(0)("Subbroker").ToString()
+                euin = ds.Tables(0).Rows(0)("EuinCode").ToString()
+                euindeclaration = ds.Tables(0).Rows(0)("EuinValid").ToString()
+                amount = ds.Tables(0).Rows(0)("i_UntAmtValue").ToString()
+                entby = ds.Tables(0).Rows(0)("EuinValid").ToString()
+                btnConfirmpay.Attributes.Add("OnClick", "javascript:sebi();")
+                TrsSavedDate = Now
                 pgiaction.Value = ds.Tables(0).Rows(0)("Paymenttype").ToString
                 cfund = Session("FType")
                 PaymentType = ds.Tables(0).Rows(0)("Paymenttype").ToString
@@ -265,7 +265,7 @@ Partial Public Class mobilePurchaseConfirmation_new
                         Else
                             additional_info7 = "NRI-NRO"
                         End If
-                        additional_info8 = Format(TrsSavedDate, "yyyyMMddhhmmss")
+                        additional_info8 = Format(TrsSavedDate, "yyyyMMddHHmmss")
                         additional_info9 = ds.Tables(0).Rows(0)("i_Scheme").ToString()
                         additional_info10 = "NA"
 
@@ -389,17 +389,18 @@ Partial Public Class mobilePurchaseConfirmation_new
                                                       customerName,
                                                       amount,
                                                       Currencycode,
-                                                      MerchantTxnRefNo,
-                                                      ReturnUrl,
+                                                      txtMerchantUserRefNo,
                                                       RU,
-                                                      MerchantTxnRefNo,
-                                                      amount,
+                                                      RU,
+                                                      hdnQparam.Value,
+                                                      res_id,
                                                        Format(Now, "dd/MM/yyyy"),
                                                         Email,
                                                        mobile,
                                                         BankID,
                                                        customerName, "DCB", txtMerchantUserRefNo, IsKey, IsIv)
                                     strError = strIs.ToUpper
+                                    blnFatalError = Not strError.StartsWith("ERROR")
                                 End If
                             Else
                                 blnFatalError = True
@@ -420,11 +421,12 @@ Partial Public Class mobilePurchaseConfirmation_new
                                         Dim Logpath As String
                                         Logpath = "C:\PrisavoMfsLive\LogFile\" & " " & "Log.txt"
                                         Dim sw As StreamWriter = File.AppendText(AppDomain.CurrentDomain.BaseDirectory() & "\LogFile\Error" & Format((Now.Date), "MMMyyyy") & ".log")
+                                        sw.Close()
                                         If Not File.Exists(Logpath) Then
                                             Try
                                                 File.Create(Logpath).Dispose()
                                             Catch ex As Exception
-                                                MsgBox("Error Creating Log File")
+                                                Trace.Warn("Error Creating Log File")
                                             End Try
                                             Dim swCreate As New StreamWriter(Logpath, True)
                                             swCreate.WriteLine(Environment.NewLine & "Error occured while sending mail. Email doesn't exist." & Environment.NewLine + "Error Date & Time: " & DateTime.Now)
@@ -451,7 +453,6 @@ Partial Public Class mobilePurchaseConfirmation_new
                     Session("Error") = ex
                 End If
             End Try
-            booError = False
             If booError Then
                 Response.Redirect("../General/ErrorPage.aspx")
             End If
