@@ -8,6 +8,6 @@ Public Class test
         Dim TrnNo As String = "sample user"
         Dim scheme As String = "city"
         Dim Status As String = "state"
-        Response.Redirect("test2.aspx?lblRefno=" + TrnNo + " &lblScheme=" + scheme + "&status=" + Status)
+        Response.Redirect("test2.aspx?lblRefno=" + HttpUtility.UrlEncode(TrnNo) + "&lblScheme=" + HttpUtility.UrlEncode(scheme) + "&status=" + HttpUtility.UrlEncode(Status))
     End Sub
 End Class
