@@ -91,13 +91,18 @@ Public Class RequestPage_1
             Dim flag As Boolean = False
             If str.StartsWith("ERROR") Then
 
-                ' On ERROR073 the request is sent once more with the fourth argument empty. The
-                ' second reply is not checked again.
+                ' On ERROR073 the request is sent once more with the fourth argument empty, and
+                ' the second reply is checked as the first.
                 If (str = "ERROR073") Then
                     flag = False
                     lblError.Text = Nothing
                     msg = URL.SendRequest("T", "YOUR_MERCHANT_CODE", "1122018111418", "", "1.00", "INR", "1122018111418", "http://localhost:13778/ResponsePage.aspx", "", "", "FIRST_1.00_0.0", "01-12-2018", "testuser@mail.example", "9000000000", "", "democustomer", "", "", "YOUR_ENCRYPTION_KEY", "YOUR_ENCRYPTION_IV")
                     str = msg.ToUpper()
+                    If str.StartsWith("ERROR") Then
+                        lblResponse.Text = msg
+                    Else
+                        flag = True
+                    End If
 
                 Else
                     lblResponse.Text = msg

@@ -42,10 +42,10 @@ Public Class ResponsePage
     Private txn_amt As Double
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        strPGResponse = Request("msg").ToString
+        strPGResponse = Convert.ToString(Request("msg"))
         Session("responseValue") = strPGResponse
         Session("SubmissionDate") = DateTime.Now
-        If strPGResponse = "" AndAlso strPGResponse Is Nothing Then
+        If strPGResponse = "" OrElse strPGResponse Is Nothing Then
         Else
 
             LBL_DisplayResult.Text = "Response :: " + HttpUtility.HtmlEncode(strPGResponse)
@@ -79,6 +79,9 @@ Public Class ResponsePage
                     lblValidate.Text = "Transaction Fail ERROR:" + strPGTxnString(1)
                 End If
             End If
+        End If
+        If lblResponseDecrypted.Text = "" OrElse lblResponseDecrypted.Text.StartsWith("ERROR") Then
+            Exit Sub
         End If
         splittedValue = lblResponseDecrypted.Text.Split("|")
         For Each words As String In splittedValue

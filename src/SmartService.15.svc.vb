@@ -66,8 +66,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, System.DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, System.DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             PrimaryPANUpdate = response
         End Try
     End Function
@@ -128,8 +132,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, System.DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, System.DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             ShowpurchaseconfirmationData = response
         End Try
     End Function
@@ -138,7 +146,7 @@ Partial Public Class SmartService
 
             Dim Inputvalues() = {Adminusername, Adminpassword, IMEI, OS, APKVer, Trtype, Refno, OrderId, customfund, ModuleName, umrn, neft_utrno, neft_amt, neft_date, neft_bnkname_sch, neft_invaccno, neft_invifsc, neft_bnkname}
             Dim parameter As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, Trtype, Refno, OrderId, customfund, ModuleName, umrn, neft_utrno, neft_amt, neft_date, neft_bnkname_sch, neft_invaccno, neft_invifsc, neft_bnkname"
-            methodname = "ShowpurchaseconfirmationData"
+            methodname = "SaveDTRWeb"
 
             responsestring = Preparereqrespstring(methodname, Inputvalues, parameter)
 
@@ -191,8 +199,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, System.DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, System.DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             SaveDTRWeb = response
         End Try
     End Function
@@ -261,8 +273,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, System.DateTime.Now.ToString(), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, System.DateTime.Now.ToString(), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             GetTrxnDatabyFund = response
         End Try
     End Function

@@ -111,8 +111,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -154,8 +158,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -204,8 +212,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -253,8 +265,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, System.DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function

@@ -31,7 +31,7 @@ Partial Public Class SmartService
         Try
             Dim reqstring() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Pan, Email, Mobile, Paramtype, Old_Mobile, UpdateFlag}
             Dim reqstringName As String = "Adminusername, Adminpassword, IMEI, OS, APKVer,Pan,Email,Mobile, Paramtype, Old_Mobile, UpdateFlag"
-            methodname = "GetEmailData"
+            methodname = "SaveNCTEmailData"
             responsestring = Preparereqrespstring(methodname, reqstring, reqstringName)
 
             dsreq = obj.SmartService_InserLogRequest(Me.Fundparam, responsestring, "", "", "REQ", "Y")
@@ -168,8 +168,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Me.Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Me.Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -294,8 +298,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
-            respDataset = obj.SmartService_InserLogRequest(Me.Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Me.Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, CDate(DateTime.Now.ToString()), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function

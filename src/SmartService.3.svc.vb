@@ -213,8 +213,12 @@ Partial Public Class SmartService
         Catch ex As Exception
             Dim serialize As New JavaScriptSerializer()
             Dim response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message))))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function

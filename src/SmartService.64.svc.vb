@@ -119,9 +119,13 @@ Partial Public Class SmartService
             ' Any exception becomes error code 115, with the exception message placed in the
             ' response sent to the client.
             response = serialize.Serialize(ToDictionary(CType(obj.GetErrorcode(115, ex.Message), DataSet)))
-            ' This reads dsreq, so it depends on the request log call having returned a row.
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, CDate(Date.Now.ToString), methodname, responsestring)
+            ' This reads dsreq, so it logs only when the request log call returned a row.
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, CDate(Date.Now.ToString), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
     End Function
@@ -187,8 +191,12 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' Exceptions map to error code 115, and ex.Message is returned to the client.
             response = serialize.Serialize(ToDictionary(CType(obj.GetErrorcode(115, ex.Message), DataSet)))
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
-            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, CDate(Date.Now.ToString), methodname, responsestring)
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
+                WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, CDate(Date.Now.ToString), methodname, responsestring)
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
             Return response
         End Try
 

@@ -41,7 +41,7 @@ Partial Public Class SmartService
                                                                                 "i_Tscheme, i_Tplan, i_Toption, i_Tacno, i_Agent, i_Mapinid," & _
                                                                                 "i_entby, ARNCode, EUINFlag, Subbroker, SubbrokerArn, EuinCode," & _
                                                                                 "EuinValid, o_ErrNo, Otp, trtype, PanNo, Desci, IMEINO, Bankid, Scheduleddt, CustomFund"
-            methodname = "SentpurchasemailRed"
+            methodname = "PurchaseSaveAllTransaction"
 
             responsestring = Preparereqrespstring(methodname, values, keys)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
@@ -128,7 +128,11 @@ Partial Public Class SmartService
 
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
 
             WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
 
@@ -214,7 +218,11 @@ Partial Public Class SmartService
 
             response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
 
-            respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+            Try
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+            Catch
+                ' The error response is still returned when it cannot be logged.
+            End Try
 
 
             WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)
