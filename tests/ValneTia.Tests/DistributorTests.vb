@@ -69,9 +69,10 @@ Public Class DistributorTests
 
     <Fact>
     Public Sub J74_EmpanelmentTakesTheMailedOtpAndIsRegisteredOnce()
-        CallService("GenerateEmpanelOtp", AdminLower().Concat({"fund", "117", "otp", "", "mobile", "9800022222", "email", "", "arncode", "ARN-67890", "active", "Y", "ipadd", "127.0.0.1"}).ToArray())
+        CallService("GenerateEmpanelOtp", AdminLower().Concat({"fund", "117", "otp", "", "mobile", "9800022222", "email", "care@kaveriwealth.example", "arncode", "ARN-67890", "active", "Y", "ipadd", "127.0.0.1"}).ToArray())
         Dim otp As String = StandInRows("SELECT OTP FROM empanel_otps WHERE ARN = 'ARN-67890' AND Active = 'Y'").Rows(0)(0).ToString()
         Assert.Contains(otp, MailText(MailReceived().Last()))
+        Assert.Contains("To: care@kaveriwealth.example", MailReceived().Last())
         Dim validate = Function(code As String) Cell(CallService("ValidateEmpanelOtp", AdminLower().Concat({"arncode", "ARN-67890", "otp", code}).ToArray()), "Dtinformation", "Error_Code")
         Assert.Equal("1", validate("1"))
         Assert.Equal("0", validate(otp))
@@ -96,6 +97,7 @@ Public Class DistributorTests
         Dim mails = MailReceived().Skip(before).Select(AddressOf MailText).ToArray()
         Assert.Contains(mails, Function(m) m.Contains("To: meena.iyer@example.com") AndAlso m.Contains("qparam=" & CStr(New EncodingDecoding().Encode(ihno))))
         Assert.Contains(mails, Function(m) m.Contains("To: care@kaveriwealth.example"))
+        Assert.Equal("1", Cell(CallService("SavePurchaseDetails_Taltevia", Admin().Concat({"i_fund", "117", "i_trtype", "NEW", "i_amount", "7500", "i_pangno", "", "CustomFund", "117"}).ToArray()), "Dtinformation", "Error_Code"))
     End Sub
 
     <Fact>

@@ -96,6 +96,7 @@ Public Class PaymentPageTests
         Assert.Contains("<div id=""divFailure"" style=""display:;"">", p.Html)
         Assert.Equal("Payment pending", PurchaseStatus("PUR5166"))
         Assert.Equal("Fail", CStr(StandInRows("SELECT Kind FROM payment_log ORDER BY Slno DESC LIMIT 1").Rows(0)(0)))
+        Assert.Contains("<div id=""divFailure"" style=""display:;"">", New PageClient().Open("mobilePaymentConfirmation.aspx"))
     End Sub
 
     <Fact>
