@@ -45,7 +45,7 @@ Public Class ResponsePage
         strPGResponse = Convert.ToString(Request("msg"))
         Session("responseValue") = strPGResponse
         Session("SubmissionDate") = DateTime.Now
-        If strPGResponse = "" OrElse strPGResponse Is Nothing Then
+        If strPGResponse = "" Then
         Else
 
             LBL_DisplayResult.Text = "Response :: " + HttpUtility.HtmlEncode(strPGResponse)

@@ -3,7 +3,7 @@ Imports System.IO
 Public Class enachresponse
     Inherits System.Web.UI.Page
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim ky As String = If(Request("msg"), String.Empty)
+        Dim ky As String = Convert.ToString(Request("msg"))
         Response.Write(Server.HtmlEncode(ky))
         WriteLog_WithRef_webhook("11", ky, ky, Now.Date.ToString, "", "")
     End Sub

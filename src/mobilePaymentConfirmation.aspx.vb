@@ -86,7 +86,7 @@ Public Class mobilePaymentConfirmation
         Session("responseValue") = strPGResponse
         responseValue = strPGResponse
         Session("SubmissionDate") = DateTime.Now
-        If strPGResponse <> "" AndAlso strPGResponse IsNot Nothing Then
+        If strPGResponse <> "" Then
             DisplayResult = "Response :: " & strPGResponse
             Dim ObjRequestURL As DotNetIntegrationKit.RequestURL = New DotNetIntegrationKit.RequestURL()
             Dim VerifyResponse As String = Nothing
