@@ -75,7 +75,7 @@ CREATE TABLE IF NOT EXISTS bank_branches (
     IFSC TEXT PRIMARY KEY COLLATE NOCASE, MICR TEXT, BankName TEXT, Branch TEXT, Address TEXT, City TEXT, State TEXT
 );
 
--- J56-J60: change requests (NCT), NCT nominees, e-mandates, links sent, visually-impaired flags.
+-- Change requests (NCT), NCT nominees, e-mandates, links sent, visually-impaired flags.
 CREATE TABLE IF NOT EXISTS nct_requests (
     ReqNo INTEGER PRIMARY KEY AUTOINCREMENT, PAN TEXT COLLATE NOCASE, ReqType TEXT, NewValue TEXT, OldValue TEXT,
     EntBy TEXT, EntDate TEXT DEFAULT (datetime('now'))
@@ -98,7 +98,7 @@ CREATE TABLE IF NOT EXISTS link_log (
 );
 CREATE TABLE IF NOT EXISTS visually_impaired (Fund TEXT, Acno TEXT, SavedOn TEXT DEFAULT (datetime('now')), PRIMARY KEY (Fund, Acno));
 
--- Investor profile (J43-J50): personal details beyond the folio, extra bank accounts, nominees,
+-- Investor profile: personal details beyond the folio, extra bank accounts, nominees,
 -- FATCA declarations and minors under a guardian's PAN, all by the investor's PAN.
 CREATE TABLE IF NOT EXISTS inv_profiles (
     PAN TEXT PRIMARY KEY COLLATE NOCASE, Gender TEXT, Aadhaar TEXT, PlaceOfBirth TEXT, Country TEXT,
@@ -139,12 +139,12 @@ SELECT f.UserID, f.PAN, f.InvName FROM folios f WHERE f.UserID IS NOT NULL
 UNION
 SELECT g.UserID, f.PAN, f.InvName FROM inv_minors m JOIN folios g ON g.PAN = m.PAN AND g.UserID IS NOT NULL
   JOIN folios f ON f.Fund = m.Fund AND f.Acno = m.Acno;
--- Folio links, dividends and NAV alerts (J11-J17): folio-link requests (the reference number and OTP
+-- Folio links, dividends and NAV alerts: folio-link requests (the reference number and OTP
 -- the investor was sent), dividends paid on a folio's scheme, e-mails subscribed to NAV mails.
 CREATE TABLE IF NOT EXISTS folio_link_requests (Refno INTEGER PRIMARY KEY, UserID TEXT COLLATE NOCASE, PAN TEXT COLLATE NOCASE, OTP TEXT);
 CREATE TABLE IF NOT EXISTS dividends (Fund TEXT, Acno TEXT, Scheme TEXT, Plan TEXT, Opt TEXT, DivDate TEXT, Rate REAL, Units REAL, Amount REAL, Mode TEXT);
 CREATE TABLE IF NOT EXISTS nav_subscriptions (Email TEXT PRIMARY KEY COLLATE NOCASE, SubscribedOn TEXT DEFAULT (datetime('now')));
--- KYC, bank checks and penny drop (J51-J55).
+-- KYC, bank checks and penny drop.
 -- KRA status codes and texts (the REST service answers codes, the SOAP one texts); KYCBlock Y = no KYC.
 CREATE TABLE IF NOT EXISTS kra_status (Code TEXT PRIMARY KEY, StatusText TEXT, Description TEXT, KYCBlock TEXT);
 -- The last KRA status saved for a PAN (ktrack_pan_krastatus_save).
@@ -160,13 +160,13 @@ CREATE TABLE IF NOT EXISTS penny_drops (
 );
 CREATE TABLE IF NOT EXISTS penny_drop_dest (Fund TEXT, APPID TEXT, UserID TEXT, Passwd TEXT);
 CREATE TABLE IF NOT EXISTS penny_drop_sessions (PasswordKey TEXT PRIMARY KEY, SecurityPassword TEXT);
--- Issue 7 (registration): a user's answer to the account migration.
+-- Registration: a user's answer to the account migration.
 CREATE TABLE IF NOT EXISTS user_migration (UserID TEXT PRIMARY KEY COLLATE NOCASE, AcceptFlag TEXT, SavedOn TEXT);
 
--- Issue 7 (verification links): references of e-mail / mobile verifications.
+-- Verification links: references of e-mail / mobile verifications.
 CREATE TABLE IF NOT EXISTS contact_verification (Refno TEXT PRIMARY KEY, Fund TEXT, Mobile TEXT, Email TEXT, Verified TEXT, VerifiedOn TEXT);
 
--- Issue 7 (OTPs): the SMS queue (one row per SMS, no gateway) and e-mail OTPs for new addresses.
+-- OTPs: the SMS queue (one row per SMS, no gateway) and e-mail OTPs for new addresses.
 CREATE TABLE IF NOT EXISTS sms_log (
     Slno INTEGER PRIMARY KEY AUTOINCREMENT,
     Fund TEXT, Folio TEXT, TrNo TEXT, TrType TEXT, IHNo TEXT, MobileNo TEXT, OtpNo TEXT, Msg TEXT, CustomFund TEXT,
@@ -174,7 +174,7 @@ CREATE TABLE IF NOT EXISTS sms_log (
 );
 CREATE TABLE IF NOT EXISTS email_otp (Email TEXT PRIMARY KEY COLLATE NOCASE, Otp TEXT, CustomFund TEXT, CreatedOn TEXT);
 
--- Issue 7 (housekeeping, terms, ratings): push tokens, page views, terms and their acceptance,
+-- Housekeeping, terms, ratings: push tokens, page views, terms and their acceptance,
 -- app and transaction ratings (a transaction rating carries the rater's name and device).
 CREATE TABLE IF NOT EXISTS device_tokens (UserID TEXT PRIMARY KEY COLLATE NOCASE, Token TEXT, UpdatedOn TEXT);
 CREATE TABLE IF NOT EXISTS page_log (
@@ -189,7 +189,7 @@ CREATE TABLE IF NOT EXISTS app_ratings (
     RatedOn TEXT DEFAULT (datetime('now'))
 );
 
--- Statements, capital gains, mail-backs, CAMS holdings (J18-J26).
+-- Statements, capital gains, mail-backs, CAMS holdings.
 -- Every statement or report a job queues or prints (Kind: SOA, ELSS, ACST, CAS, CAN, CG, GF, PV, TR).
 CREATE TABLE IF NOT EXISTS statement_requests (
     ReqNo INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Kind TEXT, Fund TEXT, Folio TEXT, Scheme TEXT,
@@ -205,7 +205,7 @@ CREATE TABLE IF NOT EXISTS cams_holdings (
     PAN TEXT COLLATE NOCASE, Email TEXT, AMC TEXT, Folio TEXT, Scheme TEXT, Units REAL, NAV REAL, PRIMARY KEY (PAN, Folio, Scheme)
 );
 
--- Transactions and SIPs (J27-J34): the investor's own cap on instant redemption per folio
+-- Transactions and SIPs: the investor's own cap on instant redemption per folio
 -- (ktrack_redemption_limit_save), new-investor purchase applications saved tab by tab until the
 -- folio is created. Links sent and SMS rows go to link_log and sms_log above.
 CREATE TABLE IF NOT EXISTS red_limits (Fund TEXT, Acno TEXT, RedLimit REAL, PAN TEXT, UserId TEXT, SavedAt TEXT, PRIMARY KEY (Fund, Acno));
@@ -215,8 +215,8 @@ CREATE TABLE IF NOT EXISTS newpur_apps (
     Nominee TEXT, LastTab TEXT, Acno TEXT, Status TEXT
 );
 
--- J35–J42 (STP/SWP, payment record, re-initiation, scheduled transactions, pre-checks, exit load,
--- transact without login): transactions awaiting confirmation, payment or their scheduled date.
+-- STP/SWP, payment record, re-initiation, scheduled transactions, pre-checks, exit load,
+-- transact without login: transactions awaiting confirmation, payment or their scheduled date.
 CREATE TABLE IF NOT EXISTS pending_txns (
     Ihno INTEGER PRIMARY KEY AUTOINCREMENT, RefNo TEXT, Fund TEXT, Acno TEXT, Scheme TEXT, Plan TEXT, Opt TEXT,
     TScheme TEXT, TPlan TEXT, TOpt TEXT, TrType TEXT, Amount REAL, Freq TEXT, CycleDay TEXT, StartDate TEXT,
@@ -259,7 +259,7 @@ FROM pending_txn_view v;
 
 
 -- Notifications, SIP reminders, complaints, branches, WhatsApp opt-ins, free-text SMS,
--- UI translations, voice search (J61–J68). A notification's Recipient is an investor's UserID or
+-- UI translations, voice search. A notification's Recipient is an investor's UserID or
 -- a distributor's PAN.
 CREATE TABLE IF NOT EXISTS notifications (
     SlNo INTEGER PRIMARY KEY AUTOINCREMENT,
@@ -287,7 +287,7 @@ CREATE TABLE IF NOT EXISTS sms_messages (
 CREATE TABLE IF NOT EXISTS translations (Type TEXT COLLATE NOCASE, Lang TEXT COLLATE NOCASE, TextKey TEXT, Text TEXT);
 CREATE TABLE IF NOT EXISTS voice_keywords (Keyword TEXT, InvDistFlag TEXT COLLATE NOCASE, Action TEXT, Screen TEXT);
 
--- KTrack Go branch desk (J78–J80) and the test operations (J82). Passwd holds the password as
+-- KTrack Go branch desk and the test operations. Passwd holds the password as
 -- EncryptString_Ktrackgo turns it (each character + 127).
 CREATE TABLE IF NOT EXISTS ktrackgo_users (
     UserID TEXT PRIMARY KEY COLLATE NOCASE, Fund TEXT, Branch TEXT, UserType TEXT, Passwd TEXT, TPin TEXT, UserName TEXT,
@@ -300,7 +300,7 @@ CREATE TABLE IF NOT EXISTS ktrackgo_ncts (NctNo TEXT PRIMARY KEY, Fund TEXT, Acn
 CREATE TABLE IF NOT EXISTS test_employees (id TEXT PRIMARY KEY, name TEXT, sal TEXT, doj TEXT);
 
 
--- J69-J77: distributor users, favourite clients, report requests, empanelment, links and NFOs, address masters.
+-- Distributor users, favourite clients, report requests, empanelment, links and NFOs, address masters.
 CREATE TABLE IF NOT EXISTS dist_users (
     UserName TEXT PRIMARY KEY COLLATE NOCASE, ARN TEXT COLLATE NOCASE, FullName TEXT, Add1 TEXT, Add2 TEXT, City TEXT,
     Email TEXT, Passwd TEXT, TPin TEXT, Funds TEXT, IsPrimary TEXT, CreatedOn TEXT DEFAULT (datetime('now'))
@@ -330,11 +330,11 @@ CREATE TABLE IF NOT EXISTS countries (CountryCode TEXT PRIMARY KEY, CountryName 
 CREATE TABLE IF NOT EXISTS cities (City TEXT, State TEXT, CountryCode TEXT);
 CREATE TABLE IF NOT EXISTS iti_links (slno INTEGER PRIMARY KEY, ARN TEXT, growth TEXT, payout TEXT, reinvest TEXT, SentOn TEXT);
 
--- Pages P06–P14: the app version set by VersionUpdate.aspx, the FAQ.
+-- Other pages: the app version set by VersionUpdate.aspx, the FAQ.
 CREATE TABLE IF NOT EXISTS app_version (Ver TEXT);
 CREATE TABLE IF NOT EXISTS faqs (QNo INTEGER PRIMARY KEY, Question TEXT, Answer TEXT);
 
--- Purchase payment pages (P04-P05): the payment gateway's merchant per fund; each payment request,
+-- Purchase payment pages: the payment gateway's merchant per fund; each payment request,
 -- gateway answer, confirmation and failure.
 CREATE TABLE IF NOT EXISTS payment_merchants (Fund TEXT PRIMARY KEY, FundName TEXT, Mid TEXT, Mchksumid TEXT);
 CREATE TABLE IF NOT EXISTS payment_log (
@@ -342,7 +342,7 @@ CREATE TABLE IF NOT EXISTS payment_log (
     Remark TEXT, SavedOn TEXT DEFAULT (datetime('now'))
 );
 
--- e-NACH pages (P01-P03): the e-mandate gateway's requests and answers as the pages log them.
+-- e-NACH pages: the e-mandate gateway's requests and answers as the pages log them.
 CREATE TABLE IF NOT EXISTS enach_gateway_log (
     Slno INTEGER PRIMARY KEY AUTOINCREMENT, Fund TEXT, RequestString TEXT, ResponseString TEXT, UserId TEXT, Pan TEXT, Ihno TEXT,
     StatusCode TEXT, LogDate TEXT DEFAULT (datetime('now'))

@@ -56,11 +56,11 @@ INSERT INTO bank_branches VALUES
  ('ICBK0000123', '600555002', 'Indus Coast Bank', 'Adyar', '21 LB Road, Adyar', 'Chennai', 'Tamil Nadu'),
  ('DRBK0000456', '560444003', 'Deccan Rural Bank', 'Basavanagudi', '9 Bull Temple Road', 'Bengaluru', 'Karnataka');
 
--- J58: a nominee change request already on Ravi's folio.
+-- A nominee change request already on Ravi's folio.
 INSERT INTO nct_nominees (Fund, Acno, PAN, NomName, Relation, Address1, City, State, Country, Pincode, DOB, Percentage, NomType, PrimaryFlag)
  VALUES ('117', '1170001001', 'ABCPK1234F', 'Lakshmi Kumar', 'Spouse', '12 Lake View Road', 'Chennai', 'Tamil Nadu', 'India', '600041', '1986-07-01', 100, 'N', 'Y');
 
--- J69-J77: a distributor's online user, NFOs open now, countries and cities.
+-- A distributor's online user, NFOs open now, countries and cities.
 INSERT INTO dist_users (UserName, ARN, FullName, Email, IsPrimary, Funds) VALUES ('sunrise.admin', 'ARN-12345', 'Sunrise Investments', 'desk@sunrise-invest.example', 'Y', '117,120');
 INSERT INTO nfo_schemes VALUES ('117', 'MC', 'Taltevia Midcap Opportunities Fund', '2026-12-01', '2026-12-31', 5000), ('117', 'GB', 'Taltevia Gilt Bond Fund', '2026-12-10', '2027-01-09', 1000);
 INSERT INTO countries VALUES ('IN', 'India'), ('AE', 'United Arab Emirates'), ('SG', 'Singapore'), ('US', 'United States');
@@ -69,7 +69,7 @@ INSERT INTO iti_links (slno, ARN, growth, payout, reinvest) VALUES (1, 'ARN-1234
 INSERT INTO dist_mailback_reports VALUES
  ('', 'MFSD248', 'Client-wise SOA'), ('', 'MFSD201', 'Transaction report'), ('', 'MFSD211', 'AUM report'), ('', 'MFSD221', 'Brokerage report'),
  ('117', 'MFSD248', 'Client-wise SOA'), ('117', 'MFSD201', 'Transaction report'), ('117', 'MFSD231', 'SIP registrations');
--- Investor profile (J43-J50). Ravi: gender, an extra bank account, two nominees, a FATCA
+-- Investor profile. Ravi: gender, an extra bank account, two nominees, a FATCA
 -- declaration, and two minors, Aarav with his own folio 1170001003; Meena: gender only.
 INSERT INTO folios VALUES
  ('117', '1170001003', 'AKMPK9012M', 'Aarav Kumar', NULL, NULL, NULL, '2015-06-01', 'Minor', 'Single',
@@ -86,7 +86,7 @@ INSERT INTO inv_fatca (PAN, PlaceOfBirth, CountryOfBirth, Nationality, GrossInco
 INSERT INTO inv_minors (PAN, MinorName, DOB, FolioCreationDate, Gender, Fund, Acno) VALUES
  ('ABCPK1234F', 'Aarav Kumar', '01/06/2015', '10/02/2024', 'M', '117', '1170001003'),
  ('ABCPK1234F', 'Diya Kumar', '18/11/2019', '', 'F', NULL, NULL);
--- Folio links, dividends and NAV alerts (J11-J17): Ravi's request 5001 (OTP 731904) links the folios
+-- Folio links, dividends and NAV alerts: Ravi's request 5001 (OTP 731904) links the folios
 -- of his PAN; dividends paid on three folios; Meena is subscribed to NAV mails.
 INSERT INTO folio_link_requests VALUES (5001, 'ravi.kumar', 'ABCPK1234F', '731904');
 INSERT INTO dividends VALUES
@@ -94,7 +94,7 @@ INSERT INTO dividends VALUES
  ('120', '1200002002', 'BF', 'DR', 'GR', '2026-09-25', 0.80, 322.0000, 257.60, 'Reinvest'),
  ('117', '1170001002', 'TS', 'RG', 'GR', '2026-06-19', 2.00, 113.4800, 226.96, 'Payout');
 INSERT INTO nav_subscriptions VALUES ('meena.iyer@example.com', '2026-11-02 09:15:00');
--- KYC, bank checks and penny drop (J51-J55).
+-- KYC, bank checks and penny drop.
 INSERT INTO kra_status VALUES
  ('07', 'KYC REGISTERED', 'KYC registered with the KRA', 'N'),
  ('02', 'KYC VALIDATED', 'KYC validated by the KRA', 'N'),
@@ -104,7 +104,7 @@ INSERT INTO penny_drop_dest VALUES ('117', 'KTRACK', 'pdtaltevia', 'Pd#2026');
 INSERT INTO pan_bank_accounts VALUES
  ('ABCPK1234F', '117', '501100220033', 'SB', 'ICBK0000123', 'Y'), ('ABCPK1234F', '117', '33004400111', 'SB', 'DRBK0000456', 'N'),
  ('ABCPK1234F', '120', '501100220033', 'SB', 'ICBK0000123', 'Y'), ('ABCPI5678K', '117', '33004455667', 'SB', 'DRBK0000456', 'Y');
--- Issue 7 (passwords, registration, OTPs): two accounts the tests change. Passwords Arjun@2026 and
+-- Passwords, registration, OTPs: two accounts the tests change. Passwords Arjun@2026 and
 -- Kiran@2026 (converted as above); Kiran's is for custom fund 117's portal.
 INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) VALUES ('arjun.nair', 'ÝîöéòÜ®¬®ª', 'Arjun Nair', 'ABCPN2468L', 'arjun.nair@example.com', '9876500003', '');
 INSERT INTO inv_users (UserID, Passwd, InvName, PAN, Email, Mobile, CustomFund) VALUES ('kiran.rao', '×õîýòÜ®¬®ª', 'Kiran Rao', 'ABCPR1357M', 'kiran.rao@example.com', '9876500004', '117');
@@ -120,12 +120,12 @@ INSERT INTO custom_funds (CustomFund, FundDesc) VALUES ('176', 'Elvonex Mutual F
 -- The terms an investor accepts, and an earlier app rating.
 INSERT INTO terms VALUES (1, 'Transactions are processed at the applicable NAV of the day of receipt.'), (2, 'You keep your user ID, password and OTPs to yourself.');
 INSERT INTO app_ratings (UserID, Rating, Comment, RatedOn) VALUES ('ravi.kumar', '4', 'Easy to use', '2026-11-20 10:00:00');
--- Statements, capital gains, mail-backs (J18-J26): Ravi's CAN and two earlier requests of his.
+-- Statements, capital gains, mail-backs: Ravi's CAN and two earlier requests of his.
 INSERT INTO mfu_cans VALUES ('15012345AB', 'ABCPK1234F');
 INSERT INTO statement_requests (Kind, Fund, Folio, PAN, Email, FromDate, ToDate, ReqBy, UserID, Status, ReqDate) VALUES
  ('SOA', '117', '1170001001', 'ABCPK1234F', 'ravi.kumar@example.com', '01/04/2026', '30/09/2026', 'I', 'ravi.kumar', 'Mailed', '2026-10-02 10:15:00'),
  ('CG', '', '', 'ABCPK1234F', 'ravi.kumar@example.com', '01/04/2025', '31/03/2026', 'I', 'ravi.kumar', 'Mailed', '2026-04-08 18:40:00');
--- Transactions and SIPs (J27-J34): three more SIPs of Ravi (two due on today's day of the month, one
+-- Transactions and SIPs: three more SIPs of Ravi (two due on today's day of the month, one
 -- paused), one of Meena.
 INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN, PauseFrom, PauseTo) VALUES
  ('117', '1170001001', 'TS', 'RG', 'GR', 500.00, 'Monthly', '2026-03-01', '2029-02-01', 1, 'Paused', 'ARN-12345', '2026-12-01', '2027-02-01');
@@ -135,7 +135,7 @@ INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, E
  ('117', '1170001002', 'EQ', 'DR', 'GR', 1000.00, 'Monthly', '2026-02-20', '2029-01-20', 20, 'Active', 'ARN-67890');
 INSERT INTO transactions (Fund, Acno, Scheme, Plan, Opt, PAN, TrType, TrDate, Amount, Units, NAV, Status, RefNo, ARN, Mode) VALUES
  ('117', '1170001001', 'EQ', 'DR', 'GR', 'ABCPK1234F', 'SIPC', '2025-12-20', 2000.00, 0, 0, 'Processed', 'SIPC0001', 'ARN-12345', 'Online');
--- J35–J42: transactions awaiting payment (PUR), a distributor's purchase to re-initiate, scheduled
+-- Transactions awaiting payment (PUR), a distributor's purchase to re-initiate, scheduled
 -- ones (SCH), purchases started without login (KOTM); exit loads and the redemption guide.
 INSERT INTO pending_txns (RefNo, Fund, Acno, Scheme, Plan, Opt, TScheme, TPlan, TOpt, TrType, Amount, Freq, CycleDay, StartDate, EndDate, NoOfInst, PayMode, ScheduleDate, InvDistFlag, ARN, EUIN, Mode, Status, EntBy) VALUES
  ('PUR5001', '117', '1170001001', 'EQ', 'DR', 'GR', '', '', '', 'P', 10000, '', '', '', '', 0, 'NEFT', '', 'A', 'ARN-12345', 'E123456', 'Online', 'Awaiting payment', 'ARN-12345'),
@@ -151,8 +151,8 @@ INSERT INTO exit_loads VALUES
 INSERT INTO guide_texts VALUES
  ('REDEMPTION', 1, 'Redemption proceeds are paid to the bank account registered in the folio.'),
  ('REDEMPTION', 2, 'Units held for less than the exit-load period are charged the exit load.');
--- Notifications, SIP reminders, complaints, branches, WhatsApp, SMS, translations, voice search
--- (J61–J68). Ihno points at the transaction a notification is about.
+-- Notifications, SIP reminders, complaints, branches, WhatsApp, SMS, translations, voice search.
+-- Ihno points at the transaction a notification is about.
 INSERT INTO notifications (Recipient, Fund, Ihno, Title, Message, NotifDate, ReadFlag) VALUES
  ('ravi.kumar', '117', '2', 'SIP processed', 'Your SIP of Rs 4500 in Taltevia Equity Fund is processed', '2026-11-05', 'N'),
  ('ravi.kumar', '120', '4', 'Purchase processed', 'Your purchase of Rs 9800 in Ornavel Balanced Advantage Fund is processed', '2026-04-20', 'Y'),
@@ -172,7 +172,7 @@ INSERT INTO voice_keywords VALUES
  ('sip', 'I', 'SIP', 'SipDetails'), ('portfolio', 'I', 'PORTFOLIO', 'Portfolio'), ('statement', 'I', 'ACST', 'AccountStatement'),
  ('client', 'D', 'CLIENTS', 'ClientList'), ('aum', 'D', 'AUM', 'AumSummary');
 
--- KTrack Go (J78–J80): two branch desk users (passwords Desk@117 and Blr#2026, TPINs 4417 and 5521),
+-- KTrack Go: two branch desk users (passwords Desk@117 and Blr#2026, TPINs 4417 and 5521),
 -- DTR objections and pending NCTs of fund 117.
 INSERT INTO ktrackgo_users (UserID, Fund, Branch, UserType, Passwd, TPin, UserName) VALUES
  ('chn01.desk', '117', 'CHN01', 'BR', 'Ãäòê¿°°¶', '4417', 'Chennai Adyar desk'),
@@ -187,14 +187,14 @@ INSERT INTO ktrackgo_ncts VALUES
  ('NCT1003', '117', '1170001001', 'Nominee update', '2026-10-20', 'Completed'),
  ('NCT1004', '120', '1200002002', 'Change of e-mail', '2026-12-07', 'Pending');
 
--- Pages P06–P14: a SIP of Meena's for the cancellation page, the app version, the FAQ.
+-- Other pages: a SIP of Meena's for the cancellation page, the app version, the FAQ.
 INSERT INTO sips (Fund, Acno, Scheme, Plan, Opt, Amount, Frequency, StartDate, EndDate, SipDay, Status, ARN) VALUES
  ('117', '1170001002', 'LF', 'DR', 'GR', 1200.00, 'Monthly', '2026-05-15', '2028-04-15', 15, 'Active', 'ARN-67890');
 INSERT INTO app_version VALUES ('17.0');
 INSERT INTO faqs VALUES
  (1, 'How do I cancel a SIP?', 'Choose the SIP under My SIPs, tap Cancel and confirm with the OTP sent to you.'),
  (2, 'When is the NAV applied?', 'Requests received before 3 pm get the same day''s NAV.');
--- Purchase payment pages (P04-P05): fund 166 (paid through the payment kit; not among the active funds), Lakshmi Rao's folio there
+-- Purchase payment pages: fund 166 (paid through the payment kit; not among the active funds), Lakshmi Rao's folio there
 -- and her purchase PUR5166, awaiting payment by debit card.
 INSERT INTO schemes VALUES
  ('166', 'GF', 'DR', 'GR', 'Pravelo Growth Fund - Direct Growth', 'Equity', 'INF000P01GF1', 41.2500, '2026-12-11', 1000, 500, 500, 'Y', 'Nil');
@@ -204,7 +204,7 @@ INSERT INTO folios VALUES
 INSERT INTO payment_merchants VALUES ('117', 'Taltevia Asset Mutual Fund', 'TALTEVIAMF', 'tal-chk-117'), ('166', 'Pravelo Mutual Fund', 'PRAVELOMF', 'prv-chk-166');
 INSERT INTO pending_txns (RefNo, Fund, Acno, Scheme, Plan, Opt, TrType, Amount, PayMode, InvDistFlag, ARN, EUIN, Mode, Status, PaymentType, BankId, EntBy) VALUES
  ('PUR5166', '166', '1660003001', 'GF', 'DR', 'GR', 'P', 5000, 'DCB', 'I', '', '', 'Online', 'Payment pending', 'DCB', 'ICBK~DC~501100330044', 'lakshmi.rao');
--- e-NACH pages (P01-P03): mandates awaiting the investor, opened by ShowEnachdata_Common.aspx (9001) and
+-- e-NACH pages: mandates awaiting the investor, opened by ShowEnachdata_Common.aspx (9001) and
 -- ShowEnachData.aspx / ShowEnachData_New.aspx (9002, 9003) with qparam = the encoded number.
 INSERT INTO enach_mandates (en_ihno, en_fund, en_customername, en_email, en_contact, en_bankid, en_accountnumber, en_accounttype, en_ifsccode,
     en_status, en_siamount, en_userid, en_pan, en_txnamount, en_startdate, en_enddate, en_frequency, en_arncode, en_branch, en_invdistflag,
@@ -216,7 +216,7 @@ INSERT INTO enach_mandates (en_ihno, en_fund, en_customername, en_email, en_cont
  (9003, '120', 'Ravi Kumar', 'ravi.kumar@example.com', '9876500001', 'ICBK', '501100220033', 'SB', 'ICBK0000123', 'Initiated', '5000',
   'ravi.kumar', 'ABCPK1234F', '5000', '2027-03-01', '2029-02-28', 'M', 'ARN-12345', 'CHN01', 'I', '', '1200002002', 'Indus Coast Bank');
 
--- Capital gains (J22): Ravi bought BF units in May 2025 and redeemed them in February 2026.
+-- Capital gains: Ravi bought BF units in May 2025 and redeemed them in February 2026.
 INSERT INTO transactions (Fund, Acno, Scheme, Plan, Opt, PAN, TrType, TrDate, Amount, Units, NAV, Status, RefNo, ARN, Mode) VALUES
  ('120', '1200002002', 'BF', 'DR', 'GR', 'ABCPK1234F', 'Purchase', '2025-05-12', 2800.00, 100.0000, 28.0000, 'Processed', 'TXN0901', '', 'Online'),
  ('120', '1200002002', 'BF', 'DR', 'GR', 'ABCPK1234F', 'Redemption', '2026-02-16', 3010.00, 100.0000, 30.1000, 'Processed', 'TXN0902', '', 'Online');

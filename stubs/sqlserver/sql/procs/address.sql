@@ -1,4 +1,4 @@
--- J77: address and bank masters for the transaction forms.
+-- Address and bank masters for the transaction forms.
 
 -- PROCEDURE WB99_TALTEVIA_NEWPopulateCountryDetails
 SELECT 0 AS Error_Code, 'Success' AS Error_Message, 'N' AS EncryptionFlag;

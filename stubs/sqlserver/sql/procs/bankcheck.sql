@@ -1,4 +1,4 @@
--- J53-J55: PAN / folio / bank-account checks, penny drop, bank branches by IFSC or MICR.
+-- PAN / folio / bank-account checks, penny drop, bank branches by IFSC or MICR.
 
 -- PROCEDURE ktrack_valid_pan
 -- IF EXISTS (SELECT 1 FROM folios WHERE PAN = @pan AND (IFNULL(@customfund, '') = '' OR Fund = @customfund))

@@ -1,4 +1,4 @@
--- J64: all branches, and the branches of a city, nearest to the caller's position first.
+-- All branches, and the branches of a city, nearest to the caller's position first.
 
 -- PROCEDURE Branchlist_V17
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;

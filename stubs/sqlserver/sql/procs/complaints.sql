@@ -1,4 +1,4 @@
--- J63: a query/complaint about a folio (GetComplaint) and a complaint mailed to support
+-- A query/complaint about a folio (GetComplaint) and a complaint mailed to support
 -- (Ktrackcomplaint; the mail sender first looks the address up with ktrack_checkemail_v17).
 
 -- PROCEDURE ValneTia_QryComplaintsV13

@@ -1,4 +1,4 @@
--- J69-J74, J76: distributors' sign-up and users, dashboard and AUM, clients, reports, ARN / EUIN
+-- Distributors' sign-up and users, dashboard and AUM, clients, reports, ARN / EUIN
 -- look-ups, empanelment, transaction links and NFO mailers. A distributor's clients are the
 -- folios that carry its ARN; AUM is units held times the scheme's latest NAV.
 
@@ -374,7 +374,7 @@ SELECT i.slno, i.growth, i.payout, i.reinvest, d.Name AS agentname, d.Email AS e
 -- PROCEDURE KTrack_get_NFOLink_iti
 UPDATE iti_links SET SentOn = datetime('now') WHERE slno = @slno;
 
--- J75: a purchase or SIP keyed in by a distributor waits in pending_txns for the investor's
+-- A purchase or SIP keyed in by a distributor waits in pending_txns for the investor's
 -- confirmation; the four result sets are what the mails read (status, transaction, investor, distributor).
 -- PROCEDURE WB99_117_Kbolt_NewPurSave
 -- PROCEDURE WB99_117_Kbolt_NewPurSave_ISIP

@@ -1,4 +1,4 @@
--- J59: e-mandate (e-NACH) registration, its masters and the link sent to the investor; J60: the
+-- E-mandate (e-NACH) registration, its masters and the link sent to the investor; the
 -- visually-impaired flag of a folio.
 
 -- PROCEDURE ktrack_EnachBilldesk

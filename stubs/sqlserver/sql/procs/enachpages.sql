@@ -1,4 +1,4 @@
--- P01-P03: the e-NACH pages (mandate review, confirmation, gateway request and response).
+-- The e-NACH pages (mandate review, confirmation, gateway request and response).
 
 -- PROCEDURE ktrack_EnachBilldesk_get_taltevia
 -- IF EXISTS (SELECT 1 FROM enach_mandates WHERE en_ihno = @ihno AND en_customfund = @customfund AND en_umrn IS NULL)

@@ -1,4 +1,4 @@
--- J11-J13: link / unlink folios, look up folios, schemes and folio contacts, value a folio.
+-- Link / unlink folios, look up folios, schemes and folio contacts, value a folio.
 
 -- PROCEDURE ValneTia_AssociateFolio_new_V17
 -- IF EXISTS (SELECT 1 FROM folio_link_requests WHERE Refno = @refno AND OTP = @otp)

@@ -1,4 +1,4 @@
--- J02: recover the user id, a password (the app's OTP is mailed) or the online PIN. A match
+-- Recover the user id, a password (the app's OTP is mailed) or the online PIN. A match
 -- answers Error_Code 0 and the row the mail is built from; no match only the status.
 
 -- PROCEDURE ValneTia_ForgotUsernameVer13_V17

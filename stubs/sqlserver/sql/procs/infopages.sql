@@ -1,4 +1,4 @@
--- Pages P06–P14: SIP cancellation confirmation (the OTP is the latest sms_log row of the
+-- Other pages: SIP cancellation confirmation (the OTP is the latest sms_log row of the
 -- registration, see otp.sql), app version, FAQ (the ITI NFO links are in distributor.sql).
 
 -- PROCEDURE ktrack_Sip_cancellation

@@ -1,4 +1,4 @@
--- J78–J80: KTrack Go branch desk: login (web, mobile with TPIN), password check and change,
+-- KTrack Go branch desk: login (web, mobile with TPIN), password check and change,
 -- folio look-ups within a fund, cost of acquisition, DTR objections, dashboards, pending NCTs.
 
 -- PROCEDURE Ktrack_LoginValidate

@@ -1,4 +1,4 @@
--- J51: KYC status of a PAN (KRA, CKYC), KYC address and the funds' KYC codes.
+-- KYC status of a PAN (KRA, CKYC), KYC address and the funds' KYC codes.
 
 -- A PAN may be checked unless it is another online user's PAN (skipped with @Ignoreflag Y).
 -- PROCEDURE ktrack_primarypancheck_V17

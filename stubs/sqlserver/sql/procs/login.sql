@@ -1,4 +1,4 @@
--- J01: an investor logs in with user id and password (already passed through GetConvertedLogin).
+-- An investor logs in with user id and password (already passed through GetConvertedLogin).
 -- A match answers Error_Code 0 and the investor's row; a mismatch only the status (Error_Code 1).
 
 -- PROCEDURE ValneTia_AuthenticateUserVer14_V17

@@ -1,4 +1,4 @@
--- J30: fund and scheme masters for the transaction forms (new purchase, SIP, switch).
+-- Fund and scheme masters for the transaction forms (new purchase, SIP, switch).
 
 -- PROCEDURE ValneTia_GetActiveFunds
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;

@@ -1,4 +1,4 @@
--- J16-J17: NAVs and NAV graphs from nav_history, NAV mail subscriptions. A scheme code is the
+-- NAVs and NAV graphs from nav_history, NAV mail subscriptions. A scheme code is the
 -- scheme alone (EQ) or with plan and option (EQDRGR); empty means every scheme of the fund.
 
 -- Navflag L: the latest NAV of each scheme; H: the last @i_NoDays NAVs between @i_Frmdt and @i_Todt (yyyy-MM-dd).

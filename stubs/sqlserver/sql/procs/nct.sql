@@ -1,4 +1,4 @@
--- J56-J58: change requests (NCT) for e-mail / mobile, bank and nominees. A request is recorded in
+-- Change requests (NCT) for e-mail / mobile, bank and nominees. A request is recorded in
 -- nct_requests; an e-mail, mobile or bank change with the update flag "Y" (a bank change always)
 -- is applied to the PAN's folios at once.
 

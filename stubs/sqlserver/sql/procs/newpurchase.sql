@@ -1,4 +1,4 @@
--- J29: a new investor's purchase: the application is saved tab by tab (@id empty starts one),
+-- A new investor's purchase: the application is saved tab by tab (@id empty starts one),
 -- then NewpurFolioCreation opens the folio (KYC) with the purchase awaiting payment, or
 -- registers the SIP of a folio already opened.
 

@@ -1,4 +1,4 @@
--- J61, J62: notifications of an investor (by user id) or a distributor (by PAN), the transaction a
+-- Notifications of an investor (by user id) or a distributor (by PAN), the transaction a
 -- notification is about, SIP reminder settings (by SIP id), and marking a notification read.
 
 -- PROCEDURE KTRACK_getNotifications

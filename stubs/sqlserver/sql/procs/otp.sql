@@ -1,4 +1,4 @@
--- J06, J07: OTPs. The app makes the OTP; an SMS is the row written to sms_log (no gateway), an
+-- OTPs. The app makes the OTP; an SMS is the row written to sms_log (no gateway), an
 -- e-mail OTP for a new address is kept in email_otp. Both hold the OTP as sent.
 
 -- PROCEDURE KTrack_get_email_v17

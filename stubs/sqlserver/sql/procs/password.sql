@@ -1,5 +1,5 @@
--- J03: change, reset or first-set the online password. Passwords arrive as GetConvertedLogin
--- turns them, as J01's login compares them.
+-- Change, reset or first-set the online password. Passwords arrive as GetConvertedLogin
+-- turns them, as the login compares them.
 
 -- PROCEDURE ValneTia_getChangepasswordVer13_V17
 -- IF NOT EXISTS (SELECT 1 FROM inv_users WHERE UserID = @i_Userid AND Passwd = @i_oldpassword)

@@ -1,4 +1,4 @@
--- Purchase payment pages (P04-P05): the payment page, the gateway's answer (confirmed or failed) and
+-- Purchase payment pages: the payment page, the gateway's answer (confirmed or failed) and
 -- the TechProcess save; the payment links' decryption.
 
 -- The payment links carry their values encoded as EncodingDecoding.Encode does (Base64, zero-padded).

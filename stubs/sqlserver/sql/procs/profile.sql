@@ -1,4 +1,4 @@
--- J43-J50: the investor profile by PAN (or folio, or login): personal and contact details on the
+-- The investor profile by PAN (or folio, or login): personal and contact details on the
 -- folios and inv_profiles, bank accounts (the folios' own plus inv_banks), nominees, FATCA, minors,
 -- completeness (view profile_parts) and the login's primary PAN (view user_pans).
 -- A PAN with no folio (in the fund or custom fund asked for, if any) answers Error_Code 1.
@@ -114,7 +114,7 @@ SELECT UserID, InvName, PAN, Email, Mobile, CustomFund, (SELECT COUNT(*) FROM fo
 SELECT 1 AS Error_Code, 'User ID is not registered with us' AS Error_Message;
 -- END IF
 
--- J44: both callers of the personal-details save pass only some of these; what one leaves empty keeps its value.
+-- Both callers of the personal-details save pass only some of these; what one leaves empty keeps its value.
 -- PROCEDURE ktrack_profile_personaldetails_save_V17
 -- IF NOT EXISTS (SELECT 1 FROM folios WHERE PAN = @pan)
 SELECT 1 AS Error_Code, 'No folio found for this PAN' AS Error_Message;
@@ -147,7 +147,7 @@ UPDATE inv_profiles SET Photo = @image WHERE PAN = @pan;
 SELECT PAN, length(Photo) AS ImageSize FROM inv_profiles WHERE PAN = @pan;
 -- END IF
 
--- J45: a serial number of 0 or none adds an account, one of the PAN's own accounts is updated.
+-- A serial number of 0 or none adds an account, one of the PAN's own accounts is updated.
 -- PROCEDURE ktrack_BankDetails_save_V17
 -- IF NOT EXISTS (SELECT 1 FROM folios WHERE PAN = @pan) OR (IFNULL(@slno, '') NOT IN ('', '0') AND NOT EXISTS (SELECT 1 FROM inv_banks WHERE Slno = @slno AND PAN = @pan))
 SELECT 1 AS Error_Code, 'Invalid PAN or bank account serial number' AS Error_Message;
@@ -176,7 +176,7 @@ SELECT 0 AS Error_Code, 'Bank account deleted' AS Error_Message;
 SELECT Slno, BankName, BankAcno, IFSC FROM inv_banks WHERE PAN = @pan ORDER BY Slno;
 -- END IF
 
--- J46: as the bank accounts; the two callers name the address differently.
+-- As the bank accounts; the two callers name the address differently.
 -- PROCEDURE ktrack_NomineeDetails_save_V17
 -- IF NOT EXISTS (SELECT 1 FROM folios WHERE PAN = @pan) OR (IFNULL(@slno, '') NOT IN ('', '0') AND NOT EXISTS (SELECT 1 FROM inv_nominees WHERE Slno = @slno AND PAN = @pan))
 SELECT 1 AS Error_Code, 'Invalid PAN or nominee serial number' AS Error_Message;
@@ -215,7 +215,7 @@ SELECT PAN, InvName, Address1 AS NomAddress, City AS NomCity, State AS NomState,
 SELECT 1 AS Error_Code, 'No folio found for this PAN' AS Error_Message;
 -- END IF
 
--- J47: one declaration per PAN; the two callers pass different fields, an empty one keeps its value.
+-- One declaration per PAN; the two callers pass different fields, an empty one keeps its value.
 -- PROCEDURE ktrack_income_fatca_details_save_V17
 -- IF NOT EXISTS (SELECT 1 FROM folios WHERE PAN = @pan)
 SELECT 1 AS Error_Code, 'No folio found for this PAN' AS Error_Message;
@@ -238,7 +238,7 @@ SELECT 0 AS Error_Code, 'FATCA details saved' AS Error_Message;
 SELECT * FROM inv_fatca WHERE PAN = @pan;
 -- END IF
 
--- J48: minors under a guardian's PAN.
+-- Minors under a guardian's PAN.
 -- PROCEDURE ktrack_minordetailssave
 -- IF NOT EXISTS (SELECT 1 FROM folios WHERE PAN = @pan) OR IFNULL(@minorname, '') = '' OR (IFNULL(@slno, '') NOT IN ('', '0') AND NOT EXISTS (SELECT 1 FROM inv_minors WHERE Slno = @slno AND PAN = @pan))
 SELECT 1 AS Error_Code, 'Invalid guardian PAN, minor name or serial number' AS Error_Message;
@@ -282,7 +282,7 @@ SELECT m.Fund, m.Acno, m.MinorName, m.PAN AS GuardianPan, (SELECT InvName FROM f
 SELECT 1 AS Error_Code, 'No guardian on this folio' AS Error_Message;
 -- END IF
 
--- J49: 20 points for each part of profile_parts that is filled in.
+-- 20 points for each part of profile_parts that is filled in.
 -- PROCEDURE ktrack_profile_percentage_V17
 -- IF EXISTS (SELECT 1 FROM profile_parts WHERE UserID = @userid)
 SELECT UserID, PAN, Personal, Contact, Bank, Nominee, FATCA,
@@ -322,7 +322,7 @@ SELECT UserID, PAN, Personal, Contact, Bank, Nominee, FATCA FROM profile_parts W
 SELECT 1 AS Error_Code, 'User ID and PAN do not match' AS Error_Message;
 -- END IF
 
--- J50: the PANs of a login (by user id or its primary PAN), and the choice of its primary PAN.
+-- The PANs of a login (by user id or its primary PAN), and the choice of its primary PAN.
 -- PROCEDURE ktrack_getprimarypan_v17
 -- IF EXISTS (SELECT 1 FROM inv_users WHERE UserID = @uid OR PAN = @uid)
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;

@@ -1,4 +1,4 @@
--- J27: additional purchase (unpaid until the investor pays through the link), redemption and
+-- Additional purchase (unpaid until the investor pays through the link), redemption and
 -- switch in an existing folio, each saved as transactions awaiting confirmation. A refusal also
 -- answers an empty second table row: the callers read its ID / REFNO before the status.
 

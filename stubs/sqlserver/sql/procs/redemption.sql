@@ -1,4 +1,4 @@
--- J28: instant redemption. Liquid (Debt) holdings are eligible up to 90% of their value, at most
+-- Instant redemption. Liquid (Debt) holdings are eligible up to 90% of their value, at most
 -- 50000 a day, and at most the limit the investor saved for the folio.
 
 -- PROCEDURE Validate_InstaRedemption

@@ -1,4 +1,4 @@
--- J04: register an online account (an investor with folios, or one without), register a user
+-- Register an online account (an investor with folios, or one without), register a user
 -- for a custom fund, record a user's answer to the account migration, attach an e-mail to a user.
 
 -- The password is stored in the form login compares (GetConvertedLogin: each character XOR 156).

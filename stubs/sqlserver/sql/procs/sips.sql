@@ -1,4 +1,4 @@
--- J31-J34: register, view, cancel and pause SIPs (table sips; a cancellation or pause is also a
+-- Register, view, cancel and pause SIPs (table sips; a cancellation or pause is also a
 -- transaction, TrType SIPC / PAUS, awaiting the investor's confirmation through the mailed link).
 -- Dates in and out are yyyy-mm-dd, except CalcSIPEnddt's answer (dd/mm/yyyy, as the app shows it).
 

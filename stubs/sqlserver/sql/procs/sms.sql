@@ -1,4 +1,4 @@
--- J66: a free-text SMS is queued as a row (no gateway is called).
+-- A free-text SMS is queued as a row (no gateway is called).
 
 -- PROCEDURE KTrack_Mob_InsertSMSLog_v17_karvymfs
 -- IF length(COALESCE(@i_MobileNo, '')) = 10 AND @i_MobileNo NOT GLOB '*[^0-9]*'

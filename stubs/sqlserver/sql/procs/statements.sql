@@ -1,4 +1,4 @@
--- J18-J26: statements, capital gains, valuation and transaction reports, mail-backs, CAMS holdings.
+-- Statements, capital gains, valuation and transaction reports, mail-backs, CAMS holdings.
 -- A request is a row of statement_requests (queued, or printed now by the statement service).
 
 -- PROCEDURE valnetia_InsertSOArequestv13_V17

@@ -1,4 +1,4 @@
--- J82: the test operations: TestSave's row (its request log and testmail's link log use the shared blocks).
+-- The test operations: TestSave's row (its request log and testmail's link log use the shared blocks).
 
 -- PROCEDURE Testsave
 -- IF COALESCE(@id, '') <> ''

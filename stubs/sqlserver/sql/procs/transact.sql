@@ -1,4 +1,4 @@
--- J35–J42: STP/SWP registration, trigger STP, confirmation and payment record, re-initiation,
+-- STP/SWP registration, trigger STP, confirmation and payment record, re-initiation,
 -- scheduled transactions, pre-checks, exit load, transact without login (tables pending_txns,
 -- trigger_stps, exit_loads, guide_texts, sms_log, txn_link_log, dist_notifications, views over pending_txns).
 
@@ -63,7 +63,7 @@ SELECT * FROM pending_txn_view WHERE refno = @refno;
 SELECT 1 AS Error_Code, 'No STP or SWP with this reference number' AS Error_Message;
 -- END IF
 
--- J36: target schemes are the fund's schemes of another asset class than the source scheme's.
+-- Target schemes are the fund's schemes of another asset class than the source scheme's.
 -- PROCEDURE ktrack_Triggertoschemes
 -- IF EXISTS (SELECT 1 FROM schemes WHERE Fund = @fund AND AssetClass <> @AssetClass)
 SELECT 0 AS Error_Code, 'Success' AS Error_Message, 'N' AS EncryptionFlag;
@@ -88,7 +88,7 @@ SELECT 0 AS Error_Code, 'Trigger STP registered' AS Error_Message;
 SELECT * FROM trigger_stps WHERE TrgId = (SELECT MAX(TrgId) FROM trigger_stps);
 -- END IF
 
--- J37: a transaction's confirmation; with a payment type the payment details are recorded first.
+-- A transaction's confirmation; with a payment type the payment details are recorded first.
 -- PROCEDURE Ktrack_Txndata_v17
 -- IF EXISTS (SELECT 1 FROM pending_txns WHERE RefNo = @i_refno AND TrType = @i_trtype) AND IFNULL(@Paymenttype, '') <> ''
 UPDATE pending_txns SET PaymentType = @Paymenttype, BankId = @BANKID, UpiOrderId = @upi_orderid, UMRN = @umrn, Status = 'Confirmed' WHERE RefNo = @i_refno;
@@ -141,7 +141,6 @@ SELECT * FROM pending_txn_view WHERE refno = @i_refno;
 SELECT 1 AS Error_Code, 'No scheduled transaction with this reference number' AS Error_Message;
 -- END IF
 
--- J38
 -- PROCEDURE Ktrack_Txndata_reinitiate
 -- IF EXISTS (SELECT 1 FROM pending_txns WHERE Ihno = @i_ihno AND Fund = @i_fund)
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;
@@ -161,7 +160,6 @@ SELECT * FROM pending_txn_view WHERE IHNO = @i_ihno;
 SELECT 1 AS Error_Code, 'No transaction awaiting the investor with this number' AS Error_Message;
 -- END IF
 
--- J39
 -- PROCEDURE ktrack_Schedule_tran_list
 -- IF EXISTS (SELECT 1 FROM pending_txn_view WHERE UserID = @uid AND Status = 'Scheduled')
 SELECT 0 AS Error_Code, 'Success' AS Error_Message;
@@ -185,7 +183,7 @@ SELECT 0 AS Error_Code, 'The scheduled transaction has been modified' AS Error_M
 SELECT IHNO, refno, trtype, scheme_desc, Amount, Freq, CycleDay, StartDate, EndDate, NoOfInst, PayMode, ScheduleDate FROM pending_txn_view WHERE IHNO = @ihno;
 -- END IF
 
--- J40: the minimum is the scheme's SIP minimum with the SIP flag, the additional-purchase minimum
+-- The minimum is the scheme's SIP minimum with the SIP flag, the additional-purchase minimum
 -- for ADD, else the new-purchase minimum.
 -- PROCEDURE ktrack_TransactionValidation
 -- IF NOT EXISTS (SELECT 1 FROM schemes WHERE Fund = @Fund AND Scheme = @Scheme)
@@ -239,7 +237,7 @@ SELECT CASE WHEN EXISTS (SELECT 1 FROM guide_texts WHERE Topic = @text) THEN 0 E
        CASE WHEN EXISTS (SELECT 1 FROM guide_texts WHERE Topic = @text) THEN 'Success' ELSE 'No guide for this topic' END AS Error_Message, 'N' AS EncryptionFlag;
 SELECT Slno, Line FROM guide_texts WHERE Topic = @text ORDER BY Slno;
 
--- J41: units are redeemed first in, those held at least the load period are free of the load;
+-- Units are redeemed first in, those held at least the load period are free of the load;
 -- with no units the amount is turned into units at the scheme's NAV. A folio without the scheme
 -- answers no result set.
 -- PROCEDURE ExitLoadCalculator
@@ -273,7 +271,7 @@ SELECT CASE WHEN EXISTS (SELECT 1 FROM exit_loads WHERE Fund = @fund AND Scheme 
        CASE WHEN EXISTS (SELECT 1 FROM exit_loads WHERE Fund = @fund AND Scheme = @scheme AND Plan = @pln) THEN 'Success' ELSE 'No exit load details for this scheme' END AS Error_Message;
 SELECT Caption, Days, LoadPct FROM exit_loads WHERE Fund = @fund AND Scheme = @scheme AND Plan = @pln ORDER BY Days DESC;
 
--- J42: a PAN with its folio (KOTM) or with any folio in the fund (AOTM, folio "0"), and the holdings.
+-- A PAN with its folio (KOTM) or with any folio in the fund (AOTM, folio "0"), and the holdings.
 -- PROCEDURE ktrack_pancheckKotm_V17
 -- IF EXISTS (SELECT 1 FROM folios WHERE Fund = @fund AND Acno = @acno AND PAN = @pan)
 SELECT 0 AS Error_Code, 'PAN and folio verified' AS Error_Message;

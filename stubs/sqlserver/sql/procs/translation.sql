@@ -1,4 +1,4 @@
--- J67: the UI texts of a screen in a language.
+-- The UI texts of a screen in a language.
 
 -- PROCEDURE KTrack_Translationdata
 -- IF EXISTS (SELECT 1 FROM translations WHERE Type = @type AND Lang = @Lang)

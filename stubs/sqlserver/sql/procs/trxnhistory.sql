@@ -1,4 +1,4 @@
--- J14-J15: transaction history and status, dividends. A transaction type matches by its first
+-- Transaction history and status, dividends. A transaction type matches by its first
 -- letters (P: Purchase, S: SIP ...); an empty filter matches all.
 
 -- By investor PAN, or by distributor (ARN in @uid) when @i_invdstflg is D; @acno 0 = every folio.

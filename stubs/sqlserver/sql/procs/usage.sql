@@ -1,4 +1,4 @@
--- J08-J10: a device's push token, page views, the terms and their acceptance, ratings.
+-- A device's push token, page views, the terms and their acceptance, ratings.
 
 -- PROCEDURE ktrack_update_token
 -- IF NOT EXISTS (SELECT 1 FROM inv_users WHERE UserID = @uid) OR IFNULL(@token, '') = ''

@@ -1,4 +1,4 @@
--- J05: the e-mail verification mail (Ktrack_sentmail) stores its answer in the older response
+-- The e-mail verification mail (Ktrack_sentmail) stores its answer in the older response
 -- log; a verification link marks its reference as verified.
 
 -- PROCEDURE Ktrack_mobilevarification_V17

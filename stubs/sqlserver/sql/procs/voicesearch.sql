@@ -1,4 +1,4 @@
--- J68: spoken text → the app actions whose keyword it contains (investor I / distributor D) and
+-- Spoken text → the app actions whose keyword it contains (investor I / distributor D) and
 -- the schemes whose name contains it.
 
 -- PROCEDURE ktrack_voice_search

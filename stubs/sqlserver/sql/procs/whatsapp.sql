@@ -1,4 +1,4 @@
--- J65: WhatsApp opt-in/out of a mobile number. The save runs twice: first with the app's choice
+-- WhatsApp opt-in/out of a mobile number. The save runs twice: first with the app's choice
 -- (answers the stored opt), then with the gateway's answer (@reason, @NetcoreOpt).
 
 -- PROCEDURE ktrack_whatsapp_optinout_save
