@@ -7,7 +7,7 @@ Imports System.ServiceModel.Channels
 ''' <summary>
 ''' Base class of GetData: the shared helpers of the data layer (error tables, settings decoding,
 ''' the request/response log and the error log). They follow SmartService's own copies in
-''' ValneTia.2.svc.vb.
+''' SmartService.AdminCheckAndLog.vb.
 ''' </summary>
 Public Class CoreFunction
 

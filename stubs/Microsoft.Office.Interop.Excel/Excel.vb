@@ -1,10 +1,10 @@
 ' Stand-in for Microsoft.Office.Interop.Excel.dll (COM interop with Microsoft Excel, a host program
-' that this machine lacks). Only what GetData.21.vb and SmartService.53.svc.vb use. Workbooks, sheet
+' that this machine lacks). Only what GetData.DepositSlips.vb and SmartService.KtrackGoObjectionsAndDepositSlips.vb use. Workbooks, sheet
 ' names and cells live in memory; a workbook is opened from, and saved as, an XML Spreadsheet 2003
 ' file (the form the ReportViewer stand-in renders).
 Namespace Microsoft.Office.Interop.Excel
 
-    ' Only named by an Imports alias in SmartService.53.svc.vb.
+    ' Only named by an Imports alias in SmartService.KtrackGoObjectionsAndDepositSlips.vb.
     Public Enum XlFileFormat
         xlWorkbookNormal = -4143
     End Enum

@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft.ReportViewer.WebForms.dll (the ReportViewer control for SQL Server Reporting
-' Services). Only what GetData.21.vb uses, plus the credentials interface its MyReportServerCredentials
+' Services). Only what GetData.DepositSlips.vb uses, plus the credentials interface its MyReportServerCredentials
 ' implements. No report server exists here: ServerReport.Render renders plainly, as an Excel (XML
 ' Spreadsheet 2003) workbook with one sheet named after the report that lists its path and parameters.
 Imports System.Net
