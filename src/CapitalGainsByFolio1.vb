@@ -131,24 +131,24 @@ Public Class CapitalGainsByFolio1
             Dim obresidence As System.Data.SqlClient.SqlParameter
             Dim objctgry As System.Data.SqlClient.SqlParameter
             '05-Sep-2014
-            Dim tipp1(4) As String
+            Dim dateParts(4) As String
             ' The input is day-month-year, as in the sample above. "05-Sep-2014" becomes
             ' "Sep/05/2014". A value with fewer than three "-" parts throws
             ' IndexOutOfRangeException, which is rethrown.
-            tipp1(0) = ftdt.Split("-")(1)
-            tipp1(1) = "/"
-            tipp1(2) = ftdt.Split("-")(0)
-            tipp1(3) = "/"
-            tipp1(4) = ftdt.Split("-")(2)
-            ftdt = String.Concat(tipp1)
+            dateParts(0) = ftdt.Split("-")(1)
+            dateParts(1) = "/"
+            dateParts(2) = ftdt.Split("-")(0)
+            dateParts(3) = "/"
+            dateParts(4) = ftdt.Split("-")(2)
+            ftdt = String.Concat(dateParts)
 
-            tipp1 = New String(4) {}
-            tipp1(0) = tdt.Split("-")(1)
-            tipp1(1) = "/"
-            tipp1(2) = tdt.Split("-")(0)
-            tipp1(3) = "/"
-            tipp1(4) = tdt.Split("-")(2)
-            tdt = String.Concat(tipp1)
+            dateParts = New String(4) {}
+            dateParts(0) = tdt.Split("-")(1)
+            dateParts(1) = "/"
+            dateParts(2) = tdt.Split("-")(0)
+            dateParts(3) = "/"
+            dateParts(4) = tdt.Split("-")(2)
+            tdt = String.Concat(dateParts)
 
 
             Dim getresidcon As String
@@ -428,16 +428,16 @@ Public Class CapitalGainsByFolio1
         Dim logdate As String = System.DateTime.Now.ToString
         Dim conStr As String
         Dim decodecon As String
-        Dim tiepd(4) As String
+        Dim timeParts(4) As String
         ' This runs before the Try, so a malformed sttime throws directly to the caller.
         ' "05-Sep-2014 10:30" becomes "Sep-05-2014 10:30": only the first three "-" parts are
         ' kept, and the time stays attached to the year.
-        tiepd(0) = sttime.Split("-")(1)
-        tiepd(1) = "-"
-        tiepd(2) = sttime.Split("-")(0)
-        tiepd(3) = "-"
-        tiepd(4) = sttime.Split("-")(2)
-        sttime = String.Concat(tiepd)
+        timeParts(0) = sttime.Split("-")(1)
+        timeParts(1) = "-"
+        timeParts(2) = sttime.Split("-")(0)
+        timeParts(3) = "-"
+        timeParts(4) = sttime.Split("-")(2)
+        sttime = String.Concat(timeParts)
         Try
             decodecon = System.Configuration.ConfigurationManager.AppSettings("MFDWEB").ToString
             conStr = Me.TamperProofStringDecode(decodecon, "KBCONSTR")

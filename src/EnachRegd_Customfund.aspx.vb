@@ -41,7 +41,7 @@ Public Class EnachRegd_Customfund
             Dim bankId As String
             Dim reqType As String
             Dim curType As String
-            Dim txnArenu As String
+            Dim txnAmount As String
             Dim siAmount As String
             Dim siType As String
             Dim siFrom As String
@@ -93,7 +93,7 @@ Public Class EnachRegd_Customfund
 
 
                 If DS.Tables(1).Columns.Contains("en_txnamount") = True Then
-                    txnArenu = DS.Tables(1).Rows(0)("en_txnamount").ToString & ".00"
+                    txnAmount = DS.Tables(1).Rows(0)("en_txnamount").ToString & ".00"
                 End If
 
                 If DS.Tables(1).Columns.Contains("en_siamount") = True Then
@@ -189,7 +189,7 @@ Public Class EnachRegd_Customfund
             bankId = ConfigurationManager.AppSettings("customBankId_Live").ToString
             UserId = ConfigurationManager.AppSettings("customUserId_Live").ToString
             ChecksumKey = ConfigurationManager.AppSettings("customChecksum_Live").ToString
-            Strdata = merchantId & "|" & _Filler4 & "|" & AdditionalInfo4 & "|" & txnArenu & "|" & bankId & "|NA|NA|INR|DIRECT|R|" & UserId & "|NA|NA|F|" & consumerRefNo & "|" & pan & "|NA|NA|NA|NA|" & BankId_aggrigator & "|" & billdeskResponseUrl
+            Strdata = merchantId & "|" & _Filler4 & "|" & AdditionalInfo4 & "|" & txnAmount & "|" & bankId & "|NA|NA|INR|DIRECT|R|" & UserId & "|NA|NA|F|" & consumerRefNo & "|" & pan & "|NA|NA|NA|NA|" & BankId_aggrigator & "|" & billdeskResponseUrl
             ChecksumValue = objChecksum.GenerateCheckSum(Strdata, ChecksumKey)
             msg.Value = Strdata & "|" & ChecksumValue
             obj1.Emandate_BilldeskLog(fund, msg.Value, "", usernames, pan, _itgcode, "")

@@ -29,8 +29,8 @@ Partial Public Class GetData
             Dim Nom As String = ""
             ' AppSettings returns Nothing for a missing key, so ToString throws here. The Catch
             ' turns that into error code 100.
-            Dim umbrenum As String = ConfigurationManager.AppSettings("117").ToString
-            Dim con As New SqlConnection(TamperProofStringDecode(umbrenum, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("117").ToString
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim da As New SqlDataAdapter("WB99_117_ARNbased_Empanelment_Registration_checker", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             da.SelectCommand.Parameters.Add("@fund", SqlDbType.VarChar, 100).Value = fund
@@ -128,8 +128,8 @@ Partial Public Class GetData
     Public Function ValidateArncode_Taltevia(ByVal Reqno As String, ByVal Fund As String, ByVal Arncode As String) As System.Data.DataSet
         Try
             Dim ds As New DataSet()
-            Dim twobitno As String = ConfigurationManager.AppSettings("117").ToString
-            Dim con As New SqlConnection(TamperProofStringDecode(twobitno, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("117").ToString
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim da As New SqlDataAdapter("WB99_117_ARNbased_Empanelment_Validation", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             ' A fund value longer than 15 characters is cut to 15 before the procedure sees it.

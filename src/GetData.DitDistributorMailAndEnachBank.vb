@@ -284,11 +284,11 @@ Partial Public Class GetData
             Dim SQLDA As SqlDataAdapter
             Dim SQLDB As SqlConnection
             Dim cmd As New System.Data.SqlClient.SqlCommand
-            Dim pGEncrptKey As String
+            Dim encodedConnection As String
             ' The connection string is kept encoded in this setting and decoded with
             ' TamperProofStringDecode under KBCONSTR.
-            pGEncrptKey = ConfigurationManager.AppSettings("Kbolt").ToString()
-            SQLDB = New SqlConnection(TamperProofStringDecode(pGEncrptKey, "KBCONSTR"))
+            encodedConnection = ConfigurationManager.AppSettings("Kbolt").ToString()
+            SQLDB = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             SQLDA = New SqlDataAdapter("ktrack_taltevia_EB_amt_validation", SQLDB)
             SQLDA.SelectCommand.CommandType = CommandType.StoredProcedure
             SQLDA.SelectCommand.Parameters.Add("@pan", SqlDbType.VarChar, 10).Value = pan
@@ -335,10 +335,10 @@ Partial Public Class GetData
             Dim SQLDA As SqlDataAdapter
             Dim SQLDB As SqlConnection
             Dim cmd As New System.Data.SqlClient.SqlCommand
-            Dim pGEncrptKey As String
-            pGEncrptKey = ""
-            pGEncrptKey = ConfigurationManager.AppSettings("KBOLT").ToString()
-            SQLDB = New SqlConnection(TamperProofStringDecode(pGEncrptKey, "KBCONSTR"))
+            Dim encodedConnection As String
+            encodedConnection = ""
+            encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString()
+            SQLDB = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             SQLDA = New SqlDataAdapter("ktrack_DIT_txncnfmlink_log_save", SQLDB)
             SQLDA.SelectCommand.CommandType = CommandType.StoredProcedure
             SQLDA.SelectCommand.Parameters.Add("@kdtl_fund", SqlDbType.VarChar, 10).Value = Fund
@@ -370,14 +370,14 @@ Partial Public Class GetData
             Dim SQLDA As SqlDataAdapter
             Dim SQLDB As SqlConnection
             Dim cmd As New System.Data.SqlClient.SqlCommand
-            Dim pGEncrptKey As String
+            Dim encodedConnection As String
             ' An empty acno is replaced by 0, which VB converts back to the string "0" before it
             ' is sent.
             If acno = "" Then
                 acno = 0
             End If
-            pGEncrptKey = ConfigurationManager.AppSettings("KBOLT").ToString()
-            SQLDB = New SqlConnection(TamperProofStringDecode(pGEncrptKey, "KBCONSTR"))
+            encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString()
+            SQLDB = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             SQLDA = New SqlDataAdapter("ktrack_getbanknames_bypan", SQLDB)
             SQLDA.SelectCommand.CommandType = CommandType.StoredProcedure
             SQLDA.SelectCommand.Parameters.Add("@fund", SqlDbType.VarChar, 10).Value = fund
@@ -400,8 +400,8 @@ Partial Public Class GetData
             Return ds
 
         Catch ex As Exception
-            Dim Kauthenticate As String = Reqno & "," & fund & "," & pan & "," & acno
-            WriteLog_WithRef(Reqno, ex.Message, ex.Source, DateTime.Now.ToString, "GetEnachBankByFolio", Kauthenticate)
+            Dim logValues As String = Reqno & "," & fund & "," & pan & "," & acno
+            WriteLog_WithRef(Reqno, ex.Message, ex.Source, DateTime.Now.ToString, "GetEnachBankByFolio", logValues)
             Return GetErrorcode(100, Reqno & "Error occured while processing the Request")
 
         Finally
@@ -416,9 +416,9 @@ Partial Public Class GetData
             Dim SQLDA As SqlDataAdapter
             Dim SQLDB As SqlConnection
             Dim cmd As New System.Data.SqlClient.SqlCommand
-            Dim pGEncrptKey As String
-            pGEncrptKey = ConfigurationManager.AppSettings("KBOLT").ToString()
-            SQLDB = New SqlConnection(TamperProofStringDecode(pGEncrptKey, "KBCONSTR"))
+            Dim encodedConnection As String
+            encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString()
+            SQLDB = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             SQLDA = New SqlDataAdapter("ktrack_enach_frequency_get", SQLDB)
             SQLDA.SelectCommand.CommandType = CommandType.StoredProcedure
             SQLDA.SelectCommand.CommandTimeout = 1000
@@ -452,11 +452,11 @@ Partial Public Class GetData
             Dim SQLDA As SqlDataAdapter
             Dim SQLDB As SqlConnection
             Dim cmd As New System.Data.SqlClient.SqlCommand
-            Dim pGEncrptKey As String
+            Dim encodedConnection As String
             Dim KYCBlock As String
-            pGEncrptKey = ""
-            pGEncrptKey = ConfigurationManager.AppSettings("KBOLT").ToString()
-            SQLDB = New SqlConnection(TamperProofStringDecode(pGEncrptKey, "KBCONSTR"))
+            encodedConnection = ""
+            encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString()
+            SQLDB = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             SQLDA = New SqlDataAdapter("KTRACK_getkrastatus_CVL_V17", SQLDB)
             SQLDA.SelectCommand.CommandType = CommandType.StoredProcedure
             SQLDA.SelectCommand.Parameters.Add("@Status", SqlDbType.VarChar, 150).Value = Krastatus

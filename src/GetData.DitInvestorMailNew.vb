@@ -84,7 +84,7 @@ Partial Public Class GetData
             Dim value As String = ""
             Dim InvTokenNo As String
 
-            Dim EachInvestor As String
+            Dim todayMmDdYyyy As String
 
 
             
@@ -213,7 +213,7 @@ Partial Public Class GetData
             End If
 
             ' Takes the current date as dd-MM-yyyy and swaps its first two parts into MM-dd-yyyy.
-            EachInvestor = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(1) & "-" & String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(0) & "-" & String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(2)
+            todayMmDdYyyy = String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(1) & "-" & String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(0) & "-" & String.Format(Now.ToString("dd-MM-yyyy"), "MM/dd/yyyy").Split("-")(2)
             Dim Trdate As String = ""
 
             If trandate <> "" Then
@@ -228,7 +228,7 @@ Partial Public Class GetData
             ' The notification is saved before the mail is built and sent, so a later send failure
             ' still leaves the notification recorded with no mail delivered.
             If ihno <> "" Then
-                WriteLog_WithRef("200100", "pk11" & EachInvestor.ToString(), "pk11" & Trdate.ToString(), Date.Now.ToString(), "ktrack_dist_signup ", "pk11")
+                WriteLog_WithRef("200100", "pk11" & todayMmDdYyyy.ToString(), "pk11" & Trdate.ToString(), Date.Now.ToString(), "ktrack_dist_signup ", "pk11")
 
                 ' With flag G the notification uses RM wording and is filed under userid and
                 ' fname. Otherwise it uses distributor wording and is filed under the investor
@@ -237,11 +237,11 @@ Partial Public Class GetData
 
                     
 
-                    Save_distnotofications("117", EachInvestor, trantype, trantype, "Authorisation required for RM Initiated   " & trantype & " Transaction - Ref " & appno, Trdate, userid, fname, appno, InvTokenNo, pangno, url, Os)
+                    Save_distnotofications("117", todayMmDdYyyy, trantype, trantype, "Authorisation required for RM Initiated   " & trantype & " Transaction - Ref " & appno, Trdate, userid, fname, appno, InvTokenNo, pangno, url, Os)
                     ''//117 is the process code from dist_notifi_processmaster.
                 Else
                     Dim op As String
-                    Save_distnotofications("117", EachInvestor, trantype, trantype, "Authorisation required for Distributor Initiated " & trantype & " Transaction – Ref " & appno, Trdate, lname, "0", appno, InvTokenNo, value, url, "vesrsion")
+                    Save_distnotofications("117", todayMmDdYyyy, trantype, trantype, "Authorisation required for Distributor Initiated " & trantype & " Transaction – Ref " & appno, Trdate, lname, "0", appno, InvTokenNo, value, url, "vesrsion")
                     ''//117 is the process code from dist_notifi_processmaster.
 
 
@@ -250,7 +250,7 @@ Partial Public Class GetData
 
             ElseIf appno <> "" Then
 
-                WriteLog_WithRef("200200", "pk22" & EachInvestor.ToString(), "pk22" & Trdate.ToString(), Date.Now.ToString(), "ktrack_dist_signup ", "pk22")
+                WriteLog_WithRef("200200", "pk22" & todayMmDdYyyy.ToString(), "pk22" & Trdate.ToString(), Date.Now.ToString(), "ktrack_dist_signup ", "pk22")
             End If
 
             ' CDO is created late-bound, so the COM component must be registered on the server and

@@ -172,7 +172,7 @@ Partial Public Class GetData
             bodyBuilder.Append("<tr><td>&nbsp;</td></tr>")
 
             If invdistflag.ToUpper() = "G" Then
-                ' An RM name of "ABC" gives "RM-ABC". An empty name leaves just "RM".
+                ' An RM name of "deliveryOption" gives "RM-deliveryOption". An empty name leaves just "RM".
                 Dim RmNm As String = "RM"
                 If enach_rmname <> "" Then
                     RmNm = RmNm + "-" + enach_rmname
@@ -323,12 +323,12 @@ Partial Public Class GetData
             ' Send is synchronous, and an SMTP or authentication error raises a COM exception
             ' here.
             iMsg.Send()
-            Dim abc As String = CStr(mail.DeliveryNotificationOptions)
+            Dim deliveryOption As String = CStr(mail.DeliveryNotificationOptions)
 
 
             ' The "0" result logs success and renames the caller's tables in place. A DataSet is
             ' passed by reference, so the caller sees "Dtinformation" and "DtData" afterwards.
-            If abc = "0" Then
+            If deliveryOption = "0" Then
                 Ktrack_SaveLinkLog(mandateid, RefNo, Fund, userid, url, strrmname, "", "Sent to Investor", strmailid, "")
                 If dsgetdata.Tables.Count > 1 Then
                     dsgetdata.Tables(0).TableName = "Dtinformation"
@@ -344,7 +344,7 @@ Partial Public Class GetData
 
             ' Drops the reference to the COM object so it can be released.
             iMsg = Nothing
-            Return If(abc = "0", "Sent to Investor", "MailSent Failed to Investor")
+            Return If(deliveryOption = "0", "Sent to Investor", "MailSent Failed to Investor")
         Catch ex As Exception
             ' mandateid and RefNo are still "" if the failure happened before they were read, so
             ' this entry can carry no reference.

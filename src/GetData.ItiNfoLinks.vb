@@ -33,11 +33,11 @@ Partial Public Class GetData
             Dim dsOpResults As New DataSet
             Dim SPCmd As New SqlCommand
             
-            Dim mKbOlt As String = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString()
             ' The configured value is held encoded and is decoded with the key name "KBCONSTR"
             ' before use.
-            Dim conString As SqlConnection = New SqlConnection(TamperProofStringDecode(mKbOlt, "KBCONSTR"))
-            Dim sdaOLTDetails As New SqlDataAdapter("ktrack_iti_link_get", conString)
+            Dim connection As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
+            Dim sdaOLTDetails As New SqlDataAdapter("ktrack_iti_link_get", connection)
             sdaOLTDetails.SelectCommand.CommandType = CommandType.StoredProcedure
             sdaOLTDetails.SelectCommand.CommandTimeout = 600
             ' Fill opens and closes the connection itself, so no explicit Open or Close is needed.
@@ -116,9 +116,9 @@ Partial Public Class GetData
             Dim dsOpResults As New DataSet
             Dim SPCmd As New SqlCommand
 
-            Dim mKbOlt As String = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Dim conString As SqlConnection = New SqlConnection(TamperProofStringDecode(mKbOlt, "KBCONSTR"))
-            Dim sdaOLTDetails As New SqlDataAdapter("KTrack_get_NFOLink_iti", conString)
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim connection As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
+            Dim sdaOLTDetails As New SqlDataAdapter("KTrack_get_NFOLink_iti", connection)
             ' slno is sent as varchar(30), so longer values are cut to 30 characters.
             sdaOLTDetails.SelectCommand.Parameters.Add("@slno", SqlDbType.VarChar, 30).Value = slno
             sdaOLTDetails.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -175,7 +175,7 @@ Partial Public Class GetData
     ''' </summary>
     Public Function fnSendNFOlinkMail_ITI(ByVal fund As String, ByVal agentname As String, ByVal agentemail As String, ByVal invdistflag As String, ByVal growthurl As String, ByVal payouturl As String, ByVal reinvesturl As String) As String
         Try
-            Dim muaResult As String
+            Dim deliveryOption As String
             Dim strMailTo As String = ""
 
             ' Every setting is read as a string. A missing key makes ToString throw, and the catch
@@ -256,14 +256,14 @@ Partial Public Class GetData
             End With
 
             objCDOMail = Nothing
-            muaResult = Nothing
-            Dim vbMsgBox As New MailMessage()
+            deliveryOption = Nothing
+            Dim message As New MailMessage()
 
             ' A new MailMessage always starts with DeliveryNotificationOptions set to None, which
             ' converts to "0". So this returns Success whenever Send returned without throwing. It
             ' says nothing about delivery.
-            muaResult = vbMsgBox.DeliveryNotificationOptions
-            If muaResult = "0" Then
+            deliveryOption = message.DeliveryNotificationOptions
+            If deliveryOption = "0" Then
                 Return "Success"
             Else
                 Return "Something went wrong"
@@ -288,9 +288,9 @@ Partial Public Class GetData
 
             ' Reads the MFDWEB setting rather than KBOLT, but decodes it with the same "KBCONSTR"
             ' key.
-            Dim mKbOlt As String = ConfigurationManager.AppSettings("MFDWEB").ToString()
-            Dim conString As SqlConnection = New SqlConnection(TamperProofStringDecode(mKbOlt, "KBCONSTR"))
-            Dim sdaOLTDetails As New SqlDataAdapter("Ktrack_WB99_GetNextRefno_Cons", conString)
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("MFDWEB").ToString()
+            Dim connection As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
+            Dim sdaOLTDetails As New SqlDataAdapter("Ktrack_WB99_GetNextRefno_Cons", connection)
             sdaOLTDetails.SelectCommand.CommandType = CommandType.StoredProcedure
             ' The declared sizes of 50, 50 and 10 cap what is sent, and longer values are
             ' truncated to them.

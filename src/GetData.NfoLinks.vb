@@ -38,14 +38,14 @@ Partial Public Class GetData
             Dim nominee2per As Integer = If(nom2per = "", 0, nom2per)
             Dim nominee3per As Integer = If(nom3per = "", 0, nom3per)
             Dim encdec As New EncodingDecoding()
-            Dim EDBI As String
+            Dim encodedConnection As String
             dtinfo = New DataSet
             Dim sdacmd As New SqlCommand
-            EDBI = ConfigurationManager.AppSettings("rmftest").ToString()
+            encodedConnection = ConfigurationManager.AppSettings("rmftest").ToString()
             ' If the "rmftest" key is absent, AppSettings returns Nothing and ToString throws.
             ' That ends in the logged error result, not an unhandled fault. This method reads
             ' "rmftest", while the other methods here read "KBOLT".
-            conn = New SqlConnection(TamperProofStringDecode(EDBI, "KBCONSTR"))
+            conn = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             sdainfo = New SqlDataAdapter("ktrack_Nct_NomineeDetails_Save_V17", conn)
             sdainfo.SelectCommand.CommandType = CommandType.StoredProcedure
             ' With a Size set, a longer input string is cut to that many characters before it is
@@ -158,11 +158,11 @@ Partial Public Class GetData
             Dim dtinfo As DataSet
             Dim encdec As New EncodingDecoding()
 
-            Dim TPF As String
+            Dim encodedConnection As String
             dtinfo = New DataSet
             Dim sdacmd As New SqlCommand
-            TPF = ConfigurationManager.AppSettings("KBOLT").ToString()
-            conn = New SqlConnection(TamperProofStringDecode(TPF, "KBCONSTR"))
+            encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString()
+            conn = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             sdainfo = New SqlDataAdapter("Ktrack_Dist_Dashboard_KB", conn)
             ' Parameters may be added before CommandType is set, because nothing runs until Fill.
             sdainfo.SelectCommand.Parameters.Add("@agentcode", SqlDbType.VarChar, 20).Value = agentcode
@@ -198,11 +198,11 @@ Partial Public Class GetData
             Dim sdainfo As SqlDataAdapter
             Dim dtinfo As DataSet
             Dim encdec As New EncodingDecoding()
-            Dim EDBI As String
+            Dim encodedConnection As String
             dtinfo = New DataSet
             Dim sdacmd As New SqlCommand
-            EDBI = ConfigurationManager.AppSettings("KBOLT").ToString()
-            conn = New SqlConnection(TamperProofStringDecode(EDBI, "KBCONSTR"))
+            encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString()
+            conn = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             sdainfo = New SqlDataAdapter("ktrack_nfo_schemes", conn)
             sdainfo.SelectCommand.CommandType = CommandType.StoredProcedure
             sdainfo.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -241,10 +241,10 @@ Partial Public Class GetData
             Dim encdec As New EncodingDecoding()
             dtinfo = New DataSet
             Dim sdacmd As New SqlCommand
-            Dim EDBI As String = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Dim mamasatu As String
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim nfoLink As String
 
-            conn = New SqlConnection(TamperProofStringDecode(EDBI, "KBCONSTR"))
+            conn = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             sdainfo = New SqlDataAdapter("KTrack_NFOLink", conn)
             sdainfo.SelectCommand.Parameters.Add("@fund", SqlDbType.VarChar, 30).Value = fund
             sdainfo.SelectCommand.Parameters.Add("@scheme", SqlDbType.VarChar, 30).Value = scheme
@@ -260,7 +260,7 @@ Partial Public Class GetData
             sdainfo.SelectCommand.CommandType = CommandType.StoredProcedure
             sdainfo.SelectCommand.CommandTimeout = 600
             sdainfo.Fill(dtinfo)
-            mamasatu = ""
+            nfoLink = ""
             ' The first row of the first result set carries Error_Code, and "0" means success. If
             ' the procedure returns no table or no row, this line throws and the Catch returns the
             ' error result.
@@ -271,12 +271,12 @@ Partial Public Class GetData
                 ' Query parameters are appended straight after the configured "NFOlink" value.
                 ' That value must therefore already end in "?" or "&". Each value is passed
                 ' through EncodingDecoding.Encode before being placed in the URL.
-                mamasatu = System.Configuration.ConfigurationManager.AppSettings("NFOlink").ToString() + "Mob=" + encdec.Encode("NFO") + "&qparam=" + encdec.Encode(ID) + "&InvDistflag=" + encdec.Encode(invdistflag)
+                nfoLink = System.Configuration.ConfigurationManager.AppSettings("NFOlink").ToString() + "Mob=" + encdec.Encode("NFO") + "&qparam=" + encdec.Encode(ID) + "&InvDistflag=" + encdec.Encode(invdistflag)
                 ' From here the caller receives UpdateNFOLink's result, not KTrack_NFOLink's.
                 ' UpdateNFOLink catches its own failures and returns the error result, so those
                 ' never reach the Catch below. When Error_Code is not "0", the KTrack_NFOLink
                 ' result sets are returned unchanged.
-                dtinfo = UpdateNFOLink(ReqNo, fund, ID, mamasatu)
+                dtinfo = UpdateNFOLink(ReqNo, fund, ID, nfoLink)
             End If
 
             ' The table names are set on whichever DataSet is current at this point.
@@ -308,11 +308,11 @@ Partial Public Class GetData
             Dim dtinfo As DataSet
             Dim encdec As New EncodingDecoding()
 
-            Dim tpf As String
+            Dim encodedConnection As String
             dtinfo = New DataSet
             Dim sdacmd As New SqlCommand
-            tpf = ConfigurationManager.AppSettings("KBOLT").ToString()
-            conn = New SqlConnection(TamperProofStringDecode(tpf, "KBCONSTR"))
+            encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString()
+            conn = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             sdainfo = New SqlDataAdapter("ktrack_get_nfolink", conn)
             sdainfo.SelectCommand.Parameters.Add("@id", SqlDbType.VarChar, 30).Value = id
             ' With no Size given, the parameter size is taken from the link string, so a URL of

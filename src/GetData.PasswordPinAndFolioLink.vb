@@ -24,16 +24,16 @@ Partial Public Class GetData
 
     Private Function Genpdf_New(dsinvdet As DataSet, userid As String, Optional ByVal modulename As String = "", Optional ByVal customfund As String = "") As String
         Try
-            Dim oPdfPath As String
+            Dim customerCareContact As String
             Dim ocustomfundname As String
             Dim oFromEmailID As String
             ocustomfundname = GetCustomFundDesc(customfund)
             Dim ocustomfundemailid As String
             Dim oSmartService As SmartService = New SmartService
-            Dim stngeno As String = oSmartService.GetConvertedLogin(dsinvdet.Tables(1).Rows(0).Item("pdfpwd"))
+            Dim pdfUserPassword As String = oSmartService.GetConvertedLogin(dsinvdet.Tables(1).Rows(0).Item("pdfpwd"))
             Dim savePath As String = ConfigurationManager.AppSettings("pdfpath").ToString()
             ocustomfundemailid = ConfigurationManager.AppSettings("CustomfundEmailId").ToString()
-            oPdfPath = ConfigurationManager.AppSettings("DORVIMEXCustomerCare").ToString()
+            customerCareContact = ConfigurationManager.AppSettings("DORVIMEXCustomerCare").ToString()
             oFromEmailID = "mfspins@mail.example"
             If Not Directory.Exists(savePath + "Statements") Then
                 Directory.CreateDirectory(savePath + "Statements")
@@ -50,7 +50,7 @@ Partial Public Class GetData
             Dim doc As Document
             doc = New Document(PageSize.A4)
             Dim writer As PdfWriter = PdfWriter.GetInstance(doc, New FileStream(oPath, System.IO.FileMode.Create))
-            writer.SetEncryption(True, stngeno, "<PDF_OWNER_PASSWORD>", PdfWriter.AllowPrinting)
+            writer.SetEncryption(True, pdfUserPassword, "<PDF_OWNER_PASSWORD>", PdfWriter.AllowPrinting)
             doc.Open()
             s = New StringBuilder("")
             doc.Add(New Paragraph(s.ToString(), header))
@@ -75,7 +75,7 @@ Partial Public Class GetData
 
                 s2.AppendLine("")
                 s3.AppendLine("")
-                doc.Add(New Paragraph("For any further clarifications, please get In touch with us on" + " " + oPdfPath + " " + "or write a mail to us on :" + ocustomfundemailid + "", normal))
+                doc.Add(New Paragraph("For any further clarifications, please get In touch with us on" + " " + customerCareContact + " " + "or write a mail to us on :" + ocustomfundemailid + "", normal))
                 s3.AppendLine("")
                 doc.Add(New Paragraph(s3.ToString(), normal))
                 doc.Add(New Paragraph(""))

@@ -56,7 +56,7 @@ Partial Public Class GetData
 
         invstmail = System.Web.HttpUtility.UrlDecode(invstmail)
         Try
-            Dim FromEmailId As String
+            Dim smtpServer As String
             Dim fromname As String
             Dim distibutormail As String
             Dim tplan As String
@@ -69,9 +69,9 @@ Partial Public Class GetData
             Dim userlogin As String = userid
 
             fromname = "mfspins@mfs.example"
-            ' FromEmailId holds the SMTP server host from the "Server" key, not a sender address;
+            ' smtpServer holds the SMTP server host from the "Server" key, not a sender address;
             ' it is used only as the CDO smtpserver field.
-            FromEmailId = System.Configuration.ConfigurationManager.AppSettings("Server").ToString
+            smtpServer = System.Configuration.ConfigurationManager.AppSettings("Server").ToString
 
             ' Each .ToString() throws if the appSettings key is missing. Every key read here is
             ' therefore required for any mail to go out.
@@ -305,7 +305,7 @@ Partial Public Class GetData
             ' only at run time. A misspelling fails when the line runs, not at compile time.
             Dim cdo As Object = CreateObject("CDO.Message")
             With cdo.Configuration.Fields
-                .Item("http://schemas.microsoft.com/cdo/configuration/smtpserver") = FromEmailId
+                .Item("http://schemas.microsoft.com/cdo/configuration/smtpserver") = smtpServer
                 .Item("http://schemas.microsoft.com/cdo/configuration/smtpserverport") = smtpserverport
                 .Item("http://schemas.microsoft.com/cdo/configuration/sendusing") = sendusing
                 .Item("http://schemas.microsoft.com/cdo/configuration/smtpauthenticate") = smtpauthenticate

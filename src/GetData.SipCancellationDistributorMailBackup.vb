@@ -55,7 +55,7 @@ Partial Public Class GetData
         emailuserid = HttpUtility.UrlDecode(emailuserid)
         Dim senderemailid1 As String
         Dim PreferredEmailID As String
-        Dim DtSchSetup As String
+        Dim distributorFromEmail As String
         Dim machine_name As String
         Dim status As String
         Dim amt As String
@@ -93,7 +93,7 @@ Partial Public Class GetData
             sendusing = ConfigurationManager.AppSettings("sendusing").ToString
             Smtpauthenticate = ConfigurationManager.AppSettings("smtpauthenticate").ToString
 
-            DtSchSetup = ConfigurationManager.AppSettings("frmEmailid_distributor").ToString()
+            distributorFromEmail = ConfigurationManager.AppSettings("frmEmailid_distributor").ToString()
             BCC = ConfigurationManager.AppSettings("LinkMailBCC").ToString()
 
             Dim body As New StringBuilder()
@@ -260,7 +260,7 @@ Partial Public Class GetData
             body.Append("<br> &nbsp;")
             body.Append("<br> Regards,")
             body.Append("<br> Fundline Distributor Services")
-            body.Append("<br><br> <span style='font-family:trebuchet ms;font-size: 10px'>Please write to us at  " & DtSchSetup & " for further assistance.</span>")
+            body.Append("<br><br> <span style='font-family:trebuchet ms;font-size: 10px'>Please write to us at  " & distributorFromEmail & " for further assistance.</span>")
             body.Append("</body></html>")
 
             Dim ObjSendMail_Riskometer As Object
@@ -287,7 +287,7 @@ Partial Public Class GetData
             End With
             ' The same configured distributor address is the sender and the help address in the
             ' footer.
-            ObjSendMail_Riskometer.From = DtSchSetup
+            ObjSendMail_Riskometer.From = distributorFromEmail
             ObjSendMail_Riskometer.To = agentmailid
             ObjSendMail_Riskometer.bcc = BCC
             ' The subject quotes appno while the body's reference row shows ihno, so the two

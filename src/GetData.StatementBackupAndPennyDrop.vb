@@ -66,10 +66,10 @@ Partial Public Class GetData
                 Dim dad_Refno As SqlDataAdapter, dad_kbolt As SqlDataAdapter
 
 
-                Dim konnection As New SqlConnection(TamperProofStringDecode(KbConnection, "KBCONSTR"))
+                Dim connection As New SqlConnection(TamperProofStringDecode(KbConnection, "KBCONSTR"))
 
 
-                dad_Refno = New SqlDataAdapter("Ktrack_AcstRefnoGeneration", konnection)
+                dad_Refno = New SqlDataAdapter("Ktrack_AcstRefnoGeneration", connection)
                 dad_Refno.SelectCommand.CommandType = CommandType.StoredProcedure
                 dad_Refno.SelectCommand.Parameters.Add("@RefNo", SqlDbType.VarChar, 5).Value = 0
                 dad_Refno.SelectCommand.CommandTimeout = 1000
@@ -79,7 +79,7 @@ Partial Public Class GetData
                     Refnumber = Convert.ToInt32(ds_kbolt.Tables(0).Rows(0)("RefNo").ToString)
                 End If
 
-                dad_kbolt = New SqlDataAdapter("KTRACK_InsertAcst_kboltGo", konnection)
+                dad_kbolt = New SqlDataAdapter("KTRACK_InsertAcst_kboltGo", connection)
 
                 dad_kbolt.SelectCommand.CommandType = CommandType.StoredProcedure
                 dad_kbolt.SelectCommand.CommandTimeout = 1000
@@ -114,7 +114,7 @@ Partial Public Class GetData
                 Dim UTIsignd As New ValneTia.UTIWebReference.AccountStatementService
                 Dim SOAArabic As New ValneTia.SOAArabicservice.AccountStatementService
                 Dim Acstlic As New ValneTia.AccountStatementService.AccountStatementService
-                Dim Telvero As New ValneTia.accountstatement222.AccountStatementService
+                Dim statementService As New ValneTia.accountstatement222.AccountStatementService
                 Dim Solderelmfs As New ValneTia.Solderelmfsoa.AccountStatementService
 
                 Dim BAcstmail As Boolean = False
@@ -127,7 +127,7 @@ Partial Public Class GetData
 
                 If Fund = "128" Then
 
-                    KBoltdata = Telvero.Print_AccountStatement(Fund & "", Refnumber, Fromdtnew, 1, Userid & "", Branch & "", "N", Iscommit, False, 2, IsAttach, "", "", "")
+                    KBoltdata = statementService.Print_AccountStatement(Fund & "", Refnumber, Fromdtnew, 1, Userid & "", Branch & "", "N", Iscommit, False, 2, IsAttach, "", "", "")
 
 
                 ElseIf Fund = "103" Then
@@ -142,11 +142,11 @@ Partial Public Class GetData
                 ElseIf Fund = "108" Then
 
                     Dim signdroptnew As Integer = 2
-                    KBoltdata = Telvero.Print_AccountStatement(Fund & "", Refnumber, Fromdtnew, signdroptnew, Userid & "", Branch & "", "N", Iscommit, False, 2, IsAttach, "", "", "")
+                    KBoltdata = statementService.Print_AccountStatement(Fund & "", Refnumber, Fromdtnew, signdroptnew, Userid & "", Branch & "", "N", Iscommit, False, 2, IsAttach, "", "", "")
                 ElseIf Fund = "127" Or Fund = "107" Or Fund = "101" Or Fund = "116" Or Fund = "123" Or Fund = "130" Then
                     KBoltdata = Solderelmfs.Print_AccountStatement(Fund & "", Refnumber, Fromdtnew, Solderelmfsoa.StatementFrom.KBOLT, Userid & "", Branch & "", "N", Iscommit, False, Solderelmfsoa.LangType.English, False, "", "", "")
                 ElseIf Fund = "RMF" Then
-                    KBoltdata = Telvero.Print_AccountStatement(Fund & "", Refnumber, Fromdtnew, 1, Userid & "", Branch & "", "N", Iscommit, False, 2, IsAttach, "", "", "")
+                    KBoltdata = statementService.Print_AccountStatement(Fund & "", Refnumber, Fromdtnew, 1, Userid & "", Branch & "", "N", Iscommit, False, 2, IsAttach, "", "", "")
 
 
                 ElseIf Fund = "105" Or Fund = "109" Then
@@ -231,11 +231,11 @@ Partial Public Class GetData
                     Dim filepath() As String
 
                     Dim arrfiles As String
-                    Using CSBSMTPC As New SmtpClient()
-                    CSBSMTPC.Host = ConfigurationManager.AppSettings("Server").ToString()
-                    CSBSMTPC.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString(), ConfigurationManager.AppSettings("smtpPassword").ToString())
-                    CSBSMTPC.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString())
-                    CSBSMTPC.EnableSsl = True
+                    Using client As New SmtpClient()
+                    client.Host = ConfigurationManager.AppSettings("Server").ToString()
+                    client.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString(), ConfigurationManager.AppSettings("smtpPassword").ToString())
+                    client.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString())
+                    client.EnableSsl = True
                     MailMessage.From = New MailAddress(ConfigurationManager.AppSettings("frmEmailid").ToString())
                     MailMessage.[To].Add(mailid)
                     MailMessage.Bcc.Add("statements.archive@mail.example,statements.test@mail.example")
@@ -275,7 +275,7 @@ Partial Public Class GetData
 
 
                     MailMessage.Headers.Add("X-APIHEADER", "Ktrackgo_Accountstatement" & Acno & "_" & Fund & "_123456_" & Acno)
-                    CSBSMTPC.Send(MailMessage)
+                    client.Send(MailMessage)
                     End Using
 
                 End Using

@@ -48,7 +48,7 @@ Partial Public Class SmartService
         Dim refno, refnot As String
         Dim refs As String = ""
         Dim ds4 As New DataSet
-        Dim ase As New CapitalGainsByFolio1
+        Dim capitalGains As New CapitalGainsByFolio1
         Dim c As New Capitalgain.AccountStatementService.AccountStatementService
         c.Timeout = -1
         Dim UTCDateTime As DateTime = System.DateTime.Now
@@ -67,7 +67,7 @@ Partial Public Class SmartService
         Dim rtnvalue As String = ""
 
         Try
-            ds = ase.GetMailID(fundCode, folioNo)
+            ds = capitalGains.GetMailID(fundCode, folioNo)
             If ds.Tables(0).Rows.Count > 0 Then
                 email = ds.Tables(0).Rows(0).Item("email")
                 If ds.Tables(0).Rows(0).Item("email") = "" Then
@@ -91,13 +91,13 @@ Partial Public Class SmartService
                 End If
             End If
 
-            ds1 = ase.refno(fundCode)
+            ds1 = capitalGains.refno(fundCode)
 
             If ds1.Tables(0).Rows.Count > 0 Then
                 refno = ds1.Tables(0).Rows(0).Item("Refno")
             End If
 
-            ds2 = ase.retrieveschme(fundCode, Folio)
+            ds2 = capitalGains.retrieveschme(fundCode, Folio)
             If ds2.Tables(0).Rows.Count > 0 Then
                 Dim counte As Integer = 0
                 Dim schno As String
@@ -111,7 +111,7 @@ Partial Public Class SmartService
                     Else
                         opn = ""
                     End If
-                    ds3 = ase.insertacst(fundCode, Folio, schno, plnn, opn, refno, fdate, tdate)
+                    ds3 = capitalGains.insertacst(fundCode, Folio, schno, plnn, opn, refno, fdate, tdate)
                 Next
             End If
 
@@ -122,26 +122,26 @@ Partial Public Class SmartService
                 Dim startnum As Integer
                 startnum = Rnd(1) * 10000
                 Dim pdfpath As String = ""
-                Dim pdfname As String = ConfigurationManager.AppSettings("pdfCapitalgainpath").ToString()
-                If Not Directory.Exists(pdfname + "Capitalgains") Then
-                    Directory.CreateDirectory(pdfname + "Capitalgains")
+                Dim pdfFolder As String = ConfigurationManager.AppSettings("pdfCapitalgainpath").ToString()
+                If Not Directory.Exists(pdfFolder + "Capitalgains") Then
+                    Directory.CreateDirectory(pdfFolder + "Capitalgains")
                 End If
-                pdfpath = pdfname + "Capitalgains\" & "Capitalgains" & Format(Now, "ddMMyyyyHHmmssffffff") & ".pdf"
+                pdfpath = pdfFolder + "Capitalgains\" & "Capitalgains" & Format(Now, "ddMMyyyyHHmmssffffff") & ".pdf"
                 If File.Exists(pdfpath) Then
                     File.Delete(pdfpath)
                 End If
                 Dim fs As New FileStream(pdfpath, FileMode.Create)
                 fs.Write(k, 0, k.Length)
                 fs.Close()
-                Dim magAssetURL As String()
-                magAssetURL = Split(pdfpath, "\")
+                Dim pathParts As String()
+                pathParts = Split(pdfpath, "\")
                 Dim aa As Integer
                 Dim link1, link As String
-                aa = UBound(magAssetURL)
-                link = "Capitalgains" + "/" + magAssetURL(aa)
+                aa = UBound(pathParts)
+                link = "Capitalgains" + "/" + pathParts(aa)
 
-                dt = ase.SendMail(pdfpath, Fund, Folio, error1, email, rtnid)
-                ds4 = ase.insertdata("CAPITAL GAINS", fundCode, Folio, fdate, tdate, pswd, strdatetime, rtnid, "C")
+                dt = capitalGains.SendMail(pdfpath, Fund, Folio, error1, email, rtnid)
+                ds4 = capitalGains.insertdata("CAPITAL GAINS", fundCode, Folio, fdate, tdate, pswd, strdatetime, rtnid, "C")
                 dt = ds4
                 serialize = New JavaScriptSerializer()
                 response = serialize.Serialize(ToDictionary(dt))

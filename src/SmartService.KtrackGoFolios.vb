@@ -39,11 +39,11 @@ Partial Public Class SmartService
             If Not responsestring = "" Then
                 Dim dts As System.Data.DataSet
                 dts = Checkvalidadmin_imei(req, fields)
-                Dim cc = dts.Tables(0).Rows(0)("Error_Code").ToString
+                Dim errorCode = dts.Tables(0).Rows(0)("Error_Code").ToString
                 Dim Message = dts.Tables(0).Rows(0)("Error_Message").ToString
                 ' Both values must match exactly, including the spelling "Sucess". Changing the
                 ' literal here alone would send every caller down the rejection branch.
-                If cc = "500" And Message = "Sucess" Then
+                If errorCode = "500" And Message = "Sucess" Then
                     ' Only the business fields are decoded and passed on. The login and device
                     ' fields are used only for validation and logging.
                     encDataset = obj.GetProfileDataViaPan(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, obj1.Decode(Fund), obj1.Decode(Pan), obj1.Decode(Acno), obj1.Decode(Userid), obj1.Decode(Customfund))
@@ -127,9 +127,9 @@ Partial Public Class SmartService
             If Not responsestring = "" Then
                 Dim dts As System.Data.DataSet
                 dts = Checkvalidadmin_imei(req, fields)
-                Dim cc = dts.Tables(0).Rows(0)("Error_Code").ToString
+                Dim errorCode = dts.Tables(0).Rows(0)("Error_Code").ToString
                 Dim Message = dts.Tables(0).Rows(0)("Error_Message").ToString
-                If cc = "500" And Message = "Sucess" Then
+                If errorCode = "500" And Message = "Sucess" Then
                     ' The lookup receives the request-log serial first, followed by the decoded
                     ' fund, account and PAN.
                     encDataset = obj.GetSchemes_Ktrackgo(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, obj1.Decode(Fund), obj1.Decode(Acno), obj1.Decode(Pan))
@@ -200,9 +200,9 @@ Partial Public Class SmartService
             If Not responsestring = "" Then
                 Dim dts As System.Data.DataSet
                 dts = Checkvalidadmin_imei(req, fields)
-                Dim cc = dts.Tables(0).Rows(0)("Error_Code").ToString
+                Dim errorCode = dts.Tables(0).Rows(0)("Error_Code").ToString
                 Dim Message = dts.Tables(0).Rows(0)("Error_Message").ToString
-                If cc = "500" And Message = "Sucess" Then
+                If errorCode = "500" And Message = "Sucess" Then
                     ' Only the fund and folio are decoded and passed, together with the
                     ' request-log serial.
                     encDataset = obj.GetFolioDetailsByFund(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, obj1.Decode(Fund), obj1.Decode(Folio))
@@ -270,9 +270,9 @@ Partial Public Class SmartService
             If Not responsestring = "" Then
                 Dim dts As System.Data.DataSet
                 dts = Checkvalidadmin_imei(req, fields)
-                Dim cc = dts.Tables(0).Rows(0)("Error_Code").ToString
+                Dim errorCode = dts.Tables(0).Rows(0)("Error_Code").ToString
                 Dim Message = dts.Tables(0).Rows(0)("Error_Message").ToString
-                If cc = "500" And Message = "Sucess" Then
+                If errorCode = "500" And Message = "Sucess" Then
                     ' The call uses the same arguments as the folio lookup: the request-log
                     ' serial, the decoded fund and the decoded folio.
                     encDataset = obj.Visualimpaire_Save(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, obj1.Decode(Fund), obj1.Decode(Folio))

@@ -142,9 +142,9 @@ Partial Public Class SmartService
 #Region "GetBankdetailsByIFSC"
     Public Function GetBankdetailsByIFSC(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal IFSC As String, ByVal BankName As String, ByVal BankCity As String, ByVal BankBranch As String) As String Implements ISmartService.GetBankdetailsByIFSC
         ' Here obj1 is a local GetData that hides the EncodingDecoding field of the same name.
-        ' Decoding in this method goes through Datatosend.
+        ' Decoding in this method goes through encoder.
         Dim obj1 As New GetData
-        Dim Datatosend As New EncodingDecoding
+        Dim encoder As New EncodingDecoding
         Dim ds_error As New DataSet
         Dim response As String = String.Empty
         Dim reqdataset As New DataSet()
@@ -159,14 +159,14 @@ Partial Public Class SmartService
             ' The configured password is decoded here before it is compared with the decoded admin
             ' password.
             Dim p As String = TamperProofStringDecode(pass, "KBCONSTR")
-            Dim dadminpass As String = Datatosend.Decode(Adminpassword)
-            Dim dadminusername As String = Datatosend.Decode(Adminusername)
+            Dim dadminpass As String = encoder.Decode(Adminpassword)
+            Dim dadminusername As String = encoder.Decode(Adminusername)
             '---------*****for ADMIN Validation*****----------
             If dadminusername <> "" And dadminpass <> "" Then
                 ' The username comparison ignores case: "admin" matches a configured "ADMIN". The
                 ' password must match exactly.
                 If dadminusername.ToUpper = Userdata.ToUpper And dadminpass = p Then
-                    ds_error = obj1.GetBankdetByIFSC(Datatosend.Decode(IFSC), Datatosend.Decode(BankName), Datatosend.Decode(BankCity), Datatosend.Decode(BankBranch))
+                    ds_error = obj1.GetBankdetByIFSC(encoder.Decode(IFSC), encoder.Decode(BankName), encoder.Decode(BankCity), encoder.Decode(BankBranch))
                     ' A result with fewer than two tables is returned without a response log row
                     ' and without WriteLog.
                     If ds_error.Tables.Count > 1 Then
@@ -181,7 +181,7 @@ Partial Public Class SmartService
                             respDataset = obj1.SmartService_InserLogRequest(Fundparam, "", "getBankdetailsByIFSC," & finalresponse & "," + Adminusername + ",****" + " iOS : " & OS & " APKVer : " & APKVer & " IFSC : " & IFSC, reqdataset.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
                             ' Unlike the request log, the error log receives the decoded OS,
                             ' APKVer and IFSC.
-                            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, finalresponse, DateTime.Now.ToString, "getBankdetailsByIFSC", " iOS : " & Datatosend.Decode(OS) & " APKVer : " & Datatosend.Decode(APKVer) & " IFSC : " & Datatosend.Decode(IFSC))
+                            WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, finalresponse, DateTime.Now.ToString, "getBankdetailsByIFSC", " iOS : " & encoder.Decode(OS) & " APKVer : " & encoder.Decode(APKVer) & " IFSC : " & encoder.Decode(IFSC))
                             Return finalresponse
                         End If
                     Else

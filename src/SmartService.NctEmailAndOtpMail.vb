@@ -105,27 +105,27 @@ Partial Public Class SmartService
                 If validate.Tables(0).Rows(0)("Error_Code").ToString() = "500" And validate.Tables(0).Rows(0)("Error_Message").ToString() = "Sucess" Then
 
                     Dim ws As New ValneTia.CheckKRA.CheckKRA
-                    Dim ucre As New ValneTia.CheckKRA.UserCredential
-                    Dim asd As New DataSet
+                    Dim credential As New ValneTia.CheckKRA.UserCredential
+                    Dim kraResult As New DataSet
                     Dim status As String = ""
                     Dim kra As String = ""
                     Dim kraXml As String = ""
                     Dim KRAstatus As String = ""
                     Dim mystring As String = ""
-                    ucre.Username = "<KRA_USERNAME>"
-                    ucre.Password = "<KRA_PASSWORD>"
-                    ws.UserCredentialValue = ucre
+                    credential.Username = "<KRA_USERNAME>"
+                    credential.Password = "<KRA_PASSWORD>"
+                    ws.UserCredentialValue = credential
                     mystring = ws.SinglePanSearch(obj1.Decode(i_pan), "<KRA_SEARCH_USER>", "<KRA_SEARCH_CODE>")
 
                     If mystring <> "Pan Number Not Registered With Any KRA" Then
                         KRAstatus = mystring.ToString()
                         Dim xmld As New XmlDocument
                         xmld.LoadXml(mystring)
-                        Dim xnr As New XmlNodeReader(xmld)
-                        asd.ReadXml(xnr)
-                        If asd.Tables(0).Rows.Count > 0 Then
-                            kra = asd.Tables(0).Rows(0)("KRA").ToString()
-                            status = asd.Tables(0).Rows(0)("Status").ToString()
+                        Dim xmlReader As New XmlNodeReader(xmld)
+                        kraResult.ReadXml(xmlReader)
+                        If kraResult.Tables(0).Rows.Count > 0 Then
+                            kra = kraResult.Tables(0).Rows(0)("KRA").ToString()
+                            status = kraResult.Tables(0).Rows(0)("Status").ToString()
                             obj.KRAstatusSave(kra, status, obj1.Decode(i_pan))
                         End If
                     ElseIf encDataset.Tables(0).Rows(0)("Error_Code").ToString() <> "0" Then

@@ -139,8 +139,8 @@ Partial Public Class SmartService
                     Dim code As Integer = Convert.ToInt32(obj1.Decode(AgencyCode))
                     Dim chk As ValneTia.checkekycNEW1.Clientsnew
                     chk = New ValneTia.checkekycNEW1.Clientsnew()
-                    Dim klogn As String = chk.RequestToken(obj1.Decode(Refno), "<TOKEN_PASSWORD>")
-                    value = chk.GenerateDataRequest("2703", obj1.Decode(AgencyCode), obj1.Decode(Refno), obj1.Decode(Adhaarno), obj1.Decode(Pan), obj1.Decode(PanName), obj1.Decode(Mobile), obj1.Decode(EmailID), "1", "", "", "", "", klogn, "", "", "")
+                    Dim requestToken As String = chk.RequestToken(obj1.Decode(Refno), "<TOKEN_PASSWORD>")
+                    value = chk.GenerateDataRequest("2703", obj1.Decode(AgencyCode), obj1.Decode(Refno), obj1.Decode(Adhaarno), obj1.Decode(Pan), obj1.Decode(PanName), obj1.Decode(Mobile), obj1.Decode(EmailID), "1", "", "", "", "", requestToken, "", "", "")
                     If value = "" Then
                         value = "FAILED"
                     Else

@@ -191,26 +191,26 @@ Partial Public Class SmartService
                             Dim r As New Random
                             CustomOrderID = r.Next(1000, 99999)
 
-                            Dim ID, pan, Xnb, folio As String
+                            Dim ID, pan, txnType, folio As String
 
                             If encDataset.Tables(1).Rows(0).Item("ID") Then
                                 ID = encDataset.Tables(1).Rows(0).Item("ID")
                             End If
                             If encDataset.Tables(1).Rows(0).Item("trtype").ToString <> "" Then
-                                Xnb = encDataset.Tables(1).Rows(0).Item("trtype")
+                                txnType = encDataset.Tables(1).Rows(0).Item("trtype")
                             End If
                             If encDataset.Tables(1).Rows(0).Item("pan").ToString <> "" Then
                                 pan = encDataset.Tables(1).Rows(0).Item("pan")
                             End If
                             Dim PruchaseConfirmationurl As String
                             If obj1.Decode(i_InvDistFlag).ToUpper = "M" And obj1.Decode(CustomFund) = "117" Then
-                                PruchaseConfirmationurl = System.Configuration.ConfigurationManager.AppSettings("ProceedUrl_taltevia") + "?Mob=" + obj1.Encode(Xnb) + "&qparam=" + obj1.Encode(ID) + "&InvDistFlag=" + i_InvDistFlag
+                                PruchaseConfirmationurl = System.Configuration.ConfigurationManager.AppSettings("ProceedUrl_taltevia") + "?Mob=" + obj1.Encode(txnType) + "&qparam=" + obj1.Encode(ID) + "&InvDistFlag=" + i_InvDistFlag
                             Else
-                                PruchaseConfirmationurl = System.Configuration.ConfigurationManager.AppSettings("proceedurl") + "MobilePurchaseConfirmation1.aspx?Mob=" + obj1.Encode(Xnb) + "&qparam=" + obj1.Encode(ID)
+                                PruchaseConfirmationurl = System.Configuration.ConfigurationManager.AppSettings("proceedurl") + "MobilePurchaseConfirmation1.aspx?Mob=" + obj1.Encode(txnType) + "&qparam=" + obj1.Encode(ID)
                             End If
                             folio = obj1.Decode(i_InvDistFlag)
                             If folio.ToUpper = "A" Or folio.ToUpper = "W" Or folio.ToUpper = "G" Or folio.ToUpper = "M" Then
-                                Dim dtspurchase As DataSet = obj.SentpurchasemailRed_distributor(encDataset, obj1.Decode(i_fund), obj1.Decode(i_folio), PruchaseConfirmationurl, CustomOrderID, Xnb, folio, ID, pan, obj1.Decode(i_EntBy), obj1.Decode(CustomFund), obj1.Decode(OS))
+                                Dim dtspurchase As DataSet = obj.SentpurchasemailRed_distributor(encDataset, obj1.Decode(i_fund), obj1.Decode(i_folio), PruchaseConfirmationurl, CustomOrderID, txnType, folio, ID, pan, obj1.Decode(i_EntBy), obj1.Decode(CustomFund), obj1.Decode(OS))
                             End If
                         End If
                     End If

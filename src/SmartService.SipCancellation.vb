@@ -102,14 +102,14 @@ Partial Public Class SmartService
                     If encDataset.Tables.Count > 1 Then
 
                         If encDataset.Tables(1).Columns.Contains("email") = True Then
-                            Dim msgboby1 As String = ""
+                            Dim investorEmail As String = ""
 
                             If encDataset.Tables(1).Columns.Contains("email") = True Then
-                                msgboby1 = encDataset.Tables(1).Rows(0).Item("email").ToString
+                                investorEmail = encDataset.Tables(1).Rows(0).Item("email").ToString
 
                             End If
 
-                            Dim Remarks1 As String = "Trtype : " + obj1.Decode(trtype) + "|Email : " + msgboby1 + "|" + "Method: SIPCancelSaveMethod"
+                            Dim Remarks1 As String = "Trtype : " + obj1.Decode(trtype) + "|Email : " + investorEmail + "|" + "Method: SIPCancelSaveMethod"
                             obj.SmartService_InserLogRequest_New(Fundparam, responsestring, "", dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "P", encDataset.Tables(1).Rows(0).Item("appno").ToString(), obj1.Decode(refno), Remarks1)
 
                         End If

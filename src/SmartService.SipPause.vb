@@ -36,12 +36,12 @@ Partial Public Class SmartService
         Try
             ' slno is not in this list, so it is neither logged nor checked, but it is still
             ' decoded and passed on to Fn_SIPPause.
-            Dim str123() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, oldscheme, oldplan, newscheme, newplan, oldoption, newoption,
+            Dim requestValues() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, oldscheme, oldplan, newscheme, newplan, oldoption, newoption,
                                       acno, trdate, branch, trtype, lname, entby, ihno, refno, batchno, rcpno, appldt, termdt,
                                       cycledtpart, cycleihno, amt, remarks, barcode, mobile, subTrType, allotmentFlag,
                                       dpid, clientid, cmlflag, distributorid, subBrokerCode, sipstdt, sipenddt, sipamt, sipfreq, chqtype, chqbank,
                                       noofinst, invdistflag, customfund}
-            ' The names are kept in the same order as the values in str123.
+            ' The names are kept in the same order as the values in requestValues.
             validate = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, oldscheme, oldplan, newscheme, newplan, oldoption, newoption," &
                        "acno, trdate, branch, trtype, lname, entby, ihno, refno, batchno, rcpno, appldt, termdt," &
                        "cycledtpart, cycleihno, amt, remarks, barcode, mobile, subTrType, allotmentFlag," &
@@ -49,7 +49,7 @@ Partial Public Class SmartService
                        "sipamt,sipfreq,chqtype,chqbank,noofinst,invdistflag,customfund"
             Dim checkstatus As DataSet
             methodname = "SIPPause"
-            responsestring = Preparereqrespstring(methodname, str123, validate)
+            responsestring = Preparereqrespstring(methodname, requestValues, validate)
             ' The request is logged before any check, because its KMR_Slno is passed to the data
             ' call and to every response log entry, including the one in the catch block.
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
@@ -57,7 +57,7 @@ Partial Public Class SmartService
             ' function returns Nothing.
             If responsestring <> "" Then
                 'Checking admin Details
-                checkstatus = Checkvalidadmin_imei(str123, validate)
+                checkstatus = Checkvalidadmin_imei(requestValues, validate)
                 ' The admin check passes only when Error_Code is "500" and Error_Message is
                 ' exactly "Sucess", spelled as shown. Any other pair is sent back to the caller
                 ' unchanged.
@@ -176,25 +176,25 @@ Partial Public Class SmartService
     ''' </summary>
     Public Function GetTranslationData(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal Fund As String, ByVal Userid As String, ByVal Type As String, ByVal Lang As String, ByVal CustomFund As String) As String Implements ISmartService.GetTranslationData
         Dim validate As String
-        Dim tempds As New DataSet
+        Dim requestLog As New DataSet
         Try
-            Dim str123() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Userid, Type, Lang, CustomFund}
+            Dim requestValues() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Userid, Type, Lang, CustomFund}
             validate = "Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, Userid, Type, Lang, CustomFund"
             methodname = "GetTranslationData"
             Dim checkstatus As DataSet
-            responsestring = Preparereqrespstring(methodname, str123, validate)
-            tempds = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
+            responsestring = Preparereqrespstring(methodname, requestValues, validate)
+            requestLog = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             If responsestring <> "" Then
                 'Checking admin Details
-                checkstatus = Checkvalidadmin_imei(str123, validate)
+                checkstatus = Checkvalidadmin_imei(requestValues, validate)
                 If checkstatus.Tables(0).Rows(0).Item("Error_Code").ToString = "500" And checkstatus.Tables(0).Rows(0).Item("Error_Message").ToString = "Sucess" Then
                     ' Fund and CustomFund are only checked and logged. The lookup receives just
                     ' Userid, Type and Lang, all decoded.
-                    encDataset = obj.Fn_GetGoogleTransalation(tempds.Tables(0).Rows(0).Item("KMR_Slno").ToString, obj1.Decode(Userid), obj1.Decode(Type), obj1.Decode(Lang))
+                    encDataset = obj.Fn_GetGoogleTransalation(requestLog.Tables(0).Rows(0).Item("KMR_Slno").ToString, obj1.Decode(Userid), obj1.Decode(Type), obj1.Decode(Lang))
                 Else
                     serialize = New JavaScriptSerializer()
                     response = serialize.Serialize(Me.ToDictionary(checkstatus))
-                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, tempds.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, requestLog.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
                     Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
                     Return response
                 End If
@@ -202,19 +202,19 @@ Partial Public Class SmartService
                     If encDataset.Tables(0).Rows(0).Item("Error_Code").ToString = "0" Then
                         serialize = New JavaScriptSerializer()
                         response = serialize.Serialize(Me.ToDictionary(encDataset))
-                        respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, tempds.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "Y")
+                        respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, requestLog.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "Y")
                         Return response
                     ElseIf encDataset.Tables(0).Rows(0).Item("Error_Code").ToString <> "0" Then
                         serialize = New JavaScriptSerializer()
                         response = serialize.Serialize(Me.ToDictionary(encDataset))
-                        respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, tempds.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                        respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, requestLog.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
                         Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
                         Return response
                     End If
                 Else
                     serialize = New JavaScriptSerializer()
                     response = serialize.Serialize(Me.ToDictionary(encDataset))
-                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, tempds.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                    respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, requestLog.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
                     Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
                     Return response
                 End If
@@ -223,7 +223,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(Me.ToDictionary(obj.GetErrorcode(115, ex.Message)))
             Try
-                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, tempds.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
+                respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, requestLog.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
                 Me.WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
             Catch
                 ' The error response is still returned when it cannot be logged.
@@ -244,16 +244,16 @@ Partial Public Class SmartService
         Try
             ' uid is not in this list, so it is neither logged nor checked, and the lookup below
             ' does not use it.
-            Dim str123() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, ihno, customfund}
+            Dim requestValues() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, Fund, ihno, customfund}
             validate = "Adminusername, Adminpassword, IMEI, OS, APKVer,Fund,ihno,customfund"
             Dim checkstatus As DataSet
             methodname = "GetSIPPauseDate"
-            responsestring = Preparereqrespstring(methodname, str123, validate)
+            responsestring = Preparereqrespstring(methodname, requestValues, validate)
             dsreq = obj.SmartService_InserLogRequest(Fundparam, responsestring, "", "", "REQ", "Y")
             tr_string = TamperProofStringDecode(pass, "KBCONSTR")
             If responsestring <> "" Then
                 'Checking admin Details
-                checkstatus = Checkvalidadmin_imei(str123, validate)
+                checkstatus = Checkvalidadmin_imei(requestValues, validate)
                 If checkstatus.Tables(0).Rows(0).Item("Error_Code").ToString = "500" And checkstatus.Tables(0).Rows(0).Item("Error_Message").ToString = "Sucess" Then
                     ' The request log KMR_Slno is passed first so that the lookup can be tied to
                     ' the logged request.

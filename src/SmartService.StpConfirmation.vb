@@ -87,18 +87,18 @@ Partial Public Class SmartService
                             If encDataset.Tables(1).Columns.Contains("RefNo") Then
                                 stpRefno = encDataset.Tables(1).Rows(0)("RefNo").ToString
                             End If
-                            Dim InvName As String, Trtypes As Object, encAmount As String
+                            Dim confirmationUrl As String, Trtypes As Object, encAmount As String
                             Trtypes = obj1.Decode(Trtype)
-                            InvName = ""
+                            confirmationUrl = ""
                             encAmount = randm.Next(9999, 99999)
                             Dim emailwelcomekit As String = ""
                             Dim dswelcomelink As DataSet
                             If (obj1.Decode(InvDistFlag).ToUpper = "M" And obj1.Decode(CustomFund) = "117") Then
-                                InvName = ConfigurationManager.AppSettings("ProceedUrl_taltevia") + "?Mob=" + obj1.Encode(Trtypes) + "&qparam=" + obj1.Encode(stpRefno) + "&InvDistFlag=" + InvDistFlag + "&Fund=" + Fund
+                                confirmationUrl = ConfigurationManager.AppSettings("ProceedUrl_taltevia") + "?Mob=" + obj1.Encode(Trtypes) + "&qparam=" + obj1.Encode(stpRefno) + "&InvDistFlag=" + InvDistFlag + "&Fund=" + Fund
                             Else
-                                InvName = ConfigurationManager.AppSettings("proceedurl") + "MobilePurchaseConfirmation1.aspx?Mob=" + obj1.Encode(Trtypes) + "&qparam=" + obj1.Encode(stpRefno) + "&InvDistFlag=QQ" + "&Fund=" + Fund
+                                confirmationUrl = ConfigurationManager.AppSettings("proceedurl") + "MobilePurchaseConfirmation1.aspx?Mob=" + obj1.Encode(Trtypes) + "&qparam=" + obj1.Encode(stpRefno) + "&InvDistFlag=QQ" + "&Fund=" + Fund
                             End If
-                            dswelcomelink = obj.SentpurchasemailRed_distributor(encDataset, obj1.Decode(Fund), obj1.Decode(Acno), Trim(InvName), encAmount, obj1.Decode(Trtype), InvDistFlagnew, stpRefno, obj1.Decode(emailwelcomekit), obj1.Decode(Entby), obj1.Decode(CustomFund), obj1.Decode(OS))
+                            dswelcomelink = obj.SentpurchasemailRed_distributor(encDataset, obj1.Decode(Fund), obj1.Decode(Acno), Trim(confirmationUrl), encAmount, obj1.Decode(Trtype), InvDistFlagnew, stpRefno, obj1.Decode(emailwelcomekit), obj1.Decode(Entby), obj1.Decode(CustomFund), obj1.Decode(OS))
                         End If
                     End If
                     If encDataset.Tables.Count > 1 Then

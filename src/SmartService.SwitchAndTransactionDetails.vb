@@ -47,7 +47,7 @@ Partial Public Class SmartService
                 Dim trantype As Object
                 Dim refno As String
                 Dim Link As String
-                Dim Memnonid As String
+                Dim investorName As String
 
                 o = Checkvalidadmin_imei(reqstatus, respStatus)
 
@@ -70,7 +70,7 @@ Partial Public Class SmartService
                         refno = encDataset.Tables(1).Rows(0)("REFNO").ToString()
 
                     ElseIf trantype = "P" Then
-                        encDataset = obj.KTrack_Mob_PurSaveTempTran(obj1.Decode(i_Fund), obj1.Decode(i_Scheme), obj1.Decode(i_Plan), obj1.Decode(i_Option), obj1.Decode(i_Acno), obj1.Decode(i_RedFlg), obj1.Decode(i_UntAmtFlg), obj1.Decode(i_UntAmtValue), obj1.Decode(i_Userid), obj1.Decode(i_InvDistFlag), obj1.Decode(i_Tfund), obj1.Decode(i_Tscheme), obj1.Decode(i_Tplan), obj1.Decode(i_Toption), obj1.Decode(i_Tacno), obj1.Decode(i_Agent), obj1.Decode(i_Mapinid), obj1.Decode(ARNCode), obj1.Decode(EUINFlag), obj1.Decode(Subbroker), obj1.Decode(SubbrokerArn), obj1.Decode(EuinCode), obj1.Decode(EuinValid), obj1.Decode(Otp), obj1.Decode(trtype), obj1.Decode(PanNo), "DCB", obj1.Decode(ARNCode), obj1.Decode(Desci), obj1.Decode(Bankid), obj1.Decode(Memnonid), obj1.Decode(PanNo), obj1.Decode(IMEINO))
+                        encDataset = obj.KTrack_Mob_PurSaveTempTran(obj1.Decode(i_Fund), obj1.Decode(i_Scheme), obj1.Decode(i_Plan), obj1.Decode(i_Option), obj1.Decode(i_Acno), obj1.Decode(i_RedFlg), obj1.Decode(i_UntAmtFlg), obj1.Decode(i_UntAmtValue), obj1.Decode(i_Userid), obj1.Decode(i_InvDistFlag), obj1.Decode(i_Tfund), obj1.Decode(i_Tscheme), obj1.Decode(i_Tplan), obj1.Decode(i_Toption), obj1.Decode(i_Tacno), obj1.Decode(i_Agent), obj1.Decode(i_Mapinid), obj1.Decode(ARNCode), obj1.Decode(EUINFlag), obj1.Decode(Subbroker), obj1.Decode(SubbrokerArn), obj1.Decode(EuinCode), obj1.Decode(EuinValid), obj1.Decode(Otp), obj1.Decode(trtype), obj1.Decode(PanNo), "DCB", obj1.Decode(ARNCode), obj1.Decode(Desci), obj1.Decode(Bankid), obj1.Decode(investorName), obj1.Decode(PanNo), obj1.Decode(IMEINO))
                         refno = encDataset.Tables(1).Rows(0)("ID").ToString()
 
                     End If

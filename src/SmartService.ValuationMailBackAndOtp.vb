@@ -79,28 +79,28 @@ Partial Public Class SmartService
             Dim pwd1 As String = obj1.Decode(pwd)
             Dim ip1 As String = obj1.Decode(ip)
             Dim strkarvy As String
-            Dim iguassocon As SqlConnection
-            Dim igucmmd As SqlCommand
-            Dim iguradapt As SqlDataAdapter
+            Dim connection As SqlConnection
+            Dim command As SqlCommand
+            Dim adapter As SqlDataAdapter
 
             arr = New ArrayList
             dsNav = New DataSet
 
             strkarvy = ConfigurationSettings.AppSettings.Item("MFDWEB").ToString
             strkarvy = TamperProofStringDecode(strkarvy, "KBCONSTR")
-            iguassocon = New SqlConnection(strkarvy)
-            igucmmd = New SqlCommand
-            igucmmd.Connection = iguassocon
-            igucmmd.CommandText = "kmfs_Grandfathered_Navstmt"
-            igucmmd.CommandType = CommandType.StoredProcedure
-            igucmmd.Parameters.AddWithValue("@PAN", pannum)
-            igucmmd.Parameters.AddWithValue("@EmailId", emlid)
-            igucmmd.Parameters.AddWithValue("@PWD", pwd1)
-            igucmmd.Parameters.AddWithValue("@ip", ip1)
-            igucmmd.CommandTimeout = 1000
-            iguradapt = New SqlDataAdapter
-            iguradapt.SelectCommand = igucmmd
-            iguradapt.Fill(dsNav)
+            connection = New SqlConnection(strkarvy)
+            command = New SqlCommand
+            command.Connection = connection
+            command.CommandText = "kmfs_Grandfathered_Navstmt"
+            command.CommandType = CommandType.StoredProcedure
+            command.Parameters.AddWithValue("@PAN", pannum)
+            command.Parameters.AddWithValue("@EmailId", emlid)
+            command.Parameters.AddWithValue("@PWD", pwd1)
+            command.Parameters.AddWithValue("@ip", ip1)
+            command.CommandTimeout = 1000
+            adapter = New SqlDataAdapter
+            adapter.SelectCommand = command
+            adapter.Fill(dsNav)
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(dsNav))
             Return response
@@ -117,29 +117,29 @@ Partial Public Class SmartService
         Dim dsret As New DataSet
         Try
             Dim strkarvy As String
-            Dim igbnaassocon As SqlConnection
-            Dim igbnacmmd As SqlCommand
-            Dim igbnaradapt As SqlDataAdapter
+            Dim connection As SqlConnection
+            Dim command As SqlCommand
+            Dim adapter As SqlDataAdapter
 
             strkarvy = ConfigurationSettings.AppSettings.Item("mfdweb").ToString
             strkarvy = TamperProofStringDecode(strkarvy, "KBCONSTR")
-            igbnaassocon = New SqlConnection(strkarvy)
-            igbnacmmd = New SqlCommand
-            igbnacmmd.Connection = igbnaassocon
-            igbnacmmd.CommandText = "SET_Mailback_PortfolioDetails"
-            igbnacmmd.CommandType = CommandType.StoredProcedure
+            connection = New SqlConnection(strkarvy)
+            command = New SqlCommand
+            command.Connection = connection
+            command.CommandText = "SET_Mailback_PortfolioDetails"
+            command.CommandType = CommandType.StoredProcedure
 
-            igbnacmmd.Parameters.AddWithValue("@Fund", "")
-            igbnacmmd.Parameters.AddWithValue("@PAN", "")
-            igbnacmmd.Parameters.AddWithValue("@Emailid", emailid)
-            igbnacmmd.Parameters.AddWithValue("@Password", Password)
-            igbnacmmd.Parameters.AddWithValue("@IPAddress", "")
-            igbnacmmd.Parameters.AddWithValue("@PageType", "")
-            igbnacmmd.CommandTimeout = 1000
+            command.Parameters.AddWithValue("@Fund", "")
+            command.Parameters.AddWithValue("@PAN", "")
+            command.Parameters.AddWithValue("@Emailid", emailid)
+            command.Parameters.AddWithValue("@Password", Password)
+            command.Parameters.AddWithValue("@IPAddress", "")
+            command.Parameters.AddWithValue("@PageType", "")
+            command.CommandTimeout = 1000
 
-            igbnaradapt = New SqlDataAdapter
-            igbnaradapt.SelectCommand = igbnacmmd
-            igbnaradapt.Fill(dsret)
+            adapter = New SqlDataAdapter
+            adapter.SelectCommand = command
+            adapter.Fill(dsret)
             Return dsret
         Catch ex As Exception
             Dim col1, col As DataColumn
@@ -177,31 +177,31 @@ Partial Public Class SmartService
             ip = obj1.Decode(myIp)
             Pageref = obj1.Decode(pagetype)
             Dim strkarvy As String
-            Dim igbnaassocon As SqlConnection
-            Dim igbnacmmd As SqlCommand
-            Dim igbnaradapt As SqlDataAdapter
+            Dim connection As SqlConnection
+            Dim command As SqlCommand
+            Dim adapter As SqlDataAdapter
 
             strkarvy = ConfigurationSettings.AppSettings.Item("mfdweb").ToString
 
             strkarvy = TamperProofStringDecode(strkarvy, "KBCONSTR")
-            igbnaassocon = New SqlConnection(strkarvy)
-            igbnacmmd = New SqlCommand
-            igbnacmmd.Connection = igbnaassocon
-            igbnacmmd.CommandText = "SET_Mailback_PortfolioDetails"
-            igbnacmmd.CommandType = CommandType.StoredProcedure
+            connection = New SqlConnection(strkarvy)
+            command = New SqlCommand
+            command.Connection = connection
+            command.CommandText = "SET_Mailback_PortfolioDetails"
+            command.CommandType = CommandType.StoredProcedure
 
-            igbnacmmd.Parameters.AddWithValue("@Fund", fund1)
-            igbnacmmd.Parameters.AddWithValue("@PAN", PAN1)
-            igbnacmmd.Parameters.AddWithValue("@Emailid", email)
-            igbnacmmd.Parameters.AddWithValue("@Password", passwd)
-            igbnacmmd.Parameters.AddWithValue("@IPAddress", ip)
-            igbnacmmd.Parameters.AddWithValue("@PageType", Pageref)
-            igbnacmmd.CommandTimeout = 1000
+            command.Parameters.AddWithValue("@Fund", fund1)
+            command.Parameters.AddWithValue("@PAN", PAN1)
+            command.Parameters.AddWithValue("@Emailid", email)
+            command.Parameters.AddWithValue("@Password", passwd)
+            command.Parameters.AddWithValue("@IPAddress", ip)
+            command.Parameters.AddWithValue("@PageType", Pageref)
+            command.CommandTimeout = 1000
 
-            igbnaradapt = New SqlDataAdapter
+            adapter = New SqlDataAdapter
 
-            igbnaradapt.SelectCommand = igbnacmmd
-            igbnaradapt.Fill(dsret)
+            adapter.SelectCommand = command
+            adapter.Fill(dsret)
             serialize = New JavaScriptSerializer()
             response = serialize.Serialize(ToDictionary(dsret))
             Return response

@@ -76,12 +76,12 @@ Partial Public Class SmartService
         Dim dsok As New DataSet
         Dim dstable As New DataSet
 
-        Dim osd As New CapitalGainsByFolio1
+        Dim capitalGains As New CapitalGainsByFolio1
         Dim Pwd As String
-        Dim osh As New Capitalgain.AccountStatementService.AccountStatementService
-        osh.Timeout = -1
-        Dim mailidid As String = ""
-        mailidid = DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss")
+        Dim statementService As New Capitalgain.AccountStatementService.AccountStatementService
+        statementService.Timeout = -1
+        Dim requestTime As String = ""
+        requestTime = DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss")
 
         Dim FromDateop As String = FromDate.Split("/")(1) + "-" + FromDate.Split("/")(0) + "-" + FromDate.Split("/")(2)
         Dim toDateop As String = ToDate.Split("/")(1) + "-" + ToDate.Split("/")(0) + "-" + ToDate.Split("/")(2)
@@ -97,9 +97,9 @@ Partial Public Class SmartService
 
         Dim refno As String
         Dim dsref As New DataSet
-        Dim sig As Boolean = False
+        Dim hasError As Boolean = False
         Try
-            dss = osd.GetMailID(Fund1, Folio1)
+            dss = capitalGains.GetMailID(Fund1, Folio1)
             If dss.Tables(0).Rows.Count > 0 Then
                 Toemail = dss.Tables(0).Rows(0).Item("email")
                 If dss.Tables(0).Rows(0).Item("email") = "" Then
@@ -119,11 +119,11 @@ Partial Public Class SmartService
                     Return response
                 End If
             End If
-            dsref = osd.refno(Fund1)
+            dsref = capitalGains.refno(Fund1)
             If dsref.Tables(0).Rows.Count > 0 Then
                 refno = dsref.Tables(0).Rows(0).Item("Refno")
             End If
-            dsref = osd.retrieveschme(Fund1, Folio)
+            dsref = capitalGains.retrieveschme(Fund1, Folio)
             If dsref.Tables(0).Rows.Count > 0 Then
                 For k As Integer = 0 To dsref.Tables(0).Rows.Count - 1
                     Schme = dsref.Tables(0).Rows(k).Item("Scheme")
@@ -134,10 +134,10 @@ Partial Public Class SmartService
                         Option1 = ""
                     End If
 
-                    dsok = osd.insertacst(Fund1, Folio, Schme, Plan, Option1, refno, FromDateop, toDateop)
+                    dsok = capitalGains.insertacst(Fund1, Folio, Schme, Plan, Option1, refno, FromDateop, toDateop)
                 Next
             End If
-            Dim bytes() As Byte = osh.Print_CapitalGainStatement_SOAformat(Fund1, refno, 1, True, "PDF", Pwd)
+            Dim bytes() As Byte = statementService.Print_CapitalGainStatement_SOAformat(Fund1, refno, 1, True, "PDF", Pwd)
             If bytes IsNot Nothing Then
                 Dim coc As Integer = CInt(Rnd(1) * 10000)
                 Dim pdfPath As String = ""
@@ -155,8 +155,8 @@ Partial Public Class SmartService
                 Dim splitfilename() = Split(pdfPath, "\")
                 Dim filepath As String = "Capitalgains" + "/" + splitfilename(UBound(splitfilename))
 
-                dstable = osd.SendMail(pdfPath, Fund, Folio, sig, Toemail, panname)
-                dsref = osd.insertdata("CAPITAL GAINS", Fund1, Folio, FromDateop, toDateop, Pwd, mailidid, panname, "C")
+                dstable = capitalGains.SendMail(pdfPath, Fund, Folio, hasError, Toemail, panname)
+                dsref = capitalGains.insertdata("CAPITAL GAINS", Fund1, Folio, FromDateop, toDateop, Pwd, requestTime, panname, "C")
                 dstable = dsref
                 serialize = New JavaScriptSerializer()
                 response = serialize.Serialize(ToDictionary(dstable))
@@ -181,11 +181,11 @@ Partial Public Class SmartService
             End If
 
         Catch ex As Exception
-            sig = True
+            hasError = True
         End Try
 
 
-        If sig = True Then
+        If hasError = True Then
             Dim dt As DataTable = dstable.Tables.Add("Table")
             Dim dc1 As New DataColumn("ErrorCode")
             dc1.DataType = System.Type.GetType("System.String")

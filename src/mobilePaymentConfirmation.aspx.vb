@@ -228,9 +228,9 @@ Public Class mobilePaymentConfirmation
         Try
             dsgetdata = New System.Data.DataSet()
             Dim cmddet As New SqlClient.SqlCommand
-            Dim kt_blankstr As String = ConfigurationManager.AppSettings("KARVYMFS").ToString()
-            Dim kt_connstr As New SqlConnection(TamperProofStringDecode(kt_blankstr, "KBCONSTR"))
-            Dim adpdet As New SqlClient.SqlDataAdapter("KTRACK_TechprocessTransactions_logsave", kt_connstr)
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KARVYMFS").ToString()
+            Dim connection As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
+            Dim adpdet As New SqlClient.SqlDataAdapter("KTRACK_TechprocessTransactions_logsave", connection)
             adpdet.SelectCommand.CommandType = CommandType.StoredProcedure
             adpdet.SelectCommand.Parameters.Add("@Fund", SqlDbType.VarChar, 5).Value = Fund
             adpdet.SelectCommand.Parameters.Add("@AppRefNo", SqlDbType.VarChar, 25).Value = tpsl_bank_cd
@@ -354,9 +354,9 @@ Public Class mobilePaymentConfirmation
         Try
             dsgetdata = New System.Data.DataSet()
             Dim cmddet As New SqlClient.SqlCommand
-            Dim kt_blankstr As String = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Dim kt_connstr As New SqlConnection(TamperProofStringDecode(kt_blankstr, "KBCONSTR"))
-            Dim adpdet As New SqlClient.SqlDataAdapter("KTrack_AddPurConfirm_166", kt_connstr)
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim connection As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
+            Dim adpdet As New SqlClient.SqlDataAdapter("KTrack_AddPurConfirm_166", connection)
 
             adpdet.SelectCommand.CommandType = CommandType.StoredProcedure
             adpdet.SelectCommand.Parameters.Add("@i_Fundcode", SqlDbType.VarChar, 20).Value = "166"
@@ -401,9 +401,9 @@ Public Class mobilePaymentConfirmation
         Try
             dsgetdata = New System.Data.DataSet()
             Dim cmddet As New SqlClient.SqlCommand
-            Dim kt_blankstr As String = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Dim kt_connstr As New SqlConnection(TamperProofStringDecode(kt_blankstr, "KBCONSTR"))
-            Dim adpdet As New SqlClient.SqlDataAdapter("WB99_KMFS_AddPurFail", kt_connstr)
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim connection As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
+            Dim adpdet As New SqlClient.SqlDataAdapter("WB99_KMFS_AddPurFail", connection)
 
             adpdet.SelectCommand.CommandType = CommandType.StoredProcedure
             adpdet.SelectCommand.Parameters.Add("@i_Acno", SqlDbType.VarChar, 20).Value = "0"
@@ -509,12 +509,12 @@ Public Class mobilePaymentConfirmation
             Dim Views As New System.Data.DataSet()
             Dim adppur As SqlClient.SqlDataAdapter
             Dim cmdpur As New SqlClient.SqlCommand
-            Dim kt_connstr As SqlConnection
-            Dim kt_blankstr As String = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim connection As SqlConnection
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString()
 
-            kt_connstr = New SqlConnection(TamperProofStringDecode(kt_blankstr, "KBCONSTR"))
+            connection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
 
-            adppur = New SqlClient.SqlDataAdapter("Ktrack_GetPurPending", kt_connstr)
+            adppur = New SqlClient.SqlDataAdapter("Ktrack_GetPurPending", connection)
             adppur.SelectCommand.CommandType = CommandType.StoredProcedure
             adppur.SelectCommand.Parameters.Add("@i_fund", SqlDbType.VarChar, 150).Value = "166"
             adppur.SelectCommand.Parameters.Add("@i_refno", SqlDbType.VarChar, 150).Value = TrnxRefNo
