@@ -178,8 +178,6 @@ Partial Class EnachResponse_Common
         Dim fldaccno As String
         Dim msgbody As New System.Text.StringBuilder
         Dim max_draw As String
-        Dim deburrno As String
-        Dim debseqno As String
         Dim bseurl As String
         Dim hdnotp As String
         Dim mphno As String
@@ -407,8 +405,6 @@ Partial Class EnachResponse_Common
         Dim fldaccno As String
         Dim msgbody As New System.Text.StringBuilder
         Dim max_draw As String
-        Dim deburrno As String
-        Dim debseqno As String
         Dim bseurl As String
         Dim hdnotp As String
         Dim mphno As String

@@ -23,7 +23,6 @@ Partial Public Class GetData
     ''' </summary>
     Public Function SaveKtrackcomplaint(ByVal Reqno As String, ByVal Fund As String, ByVal Name As String, ByVal Folio As String, ByVal Email As String, ByVal Mobile As String, ByVal Content As String, ByVal pan As String, ByVal qrytype As String) As DataSet
         Try
-            Dim ofed As New EncodingDecoding
             Dim dt As New DataSet
             Dim cmd As New SqlClient.SqlCommand
             Dim strconn As String
@@ -79,7 +78,6 @@ Partial Public Class GetData
     Public Function Trigger_EmailKtrackComplaint(ByVal Email As String, ByVal name As String, ByVal Mobile As String, ByVal mailcontent As String)
         Try
             Dim Ds As New DataSet
-            Dim ofed As New EncodingDecoding
             Dim msgMail As New MailMessage
             ' Using disposes the message once the send has returned or thrown.
             Using (msgMail)

@@ -110,11 +110,9 @@ Partial Public Class GetData
         Dim arncode As String
         Dim transdate As String
         Dim buyslno As String
-        Dim tbsl As String
         Dim paydate As String
         Dim paytime As String
         Dim ihno As String
-        Dim traorsw As String
         Dim swmod As String
         Dim DecisionBitssRefNo As String
         Dim OTP_ As String

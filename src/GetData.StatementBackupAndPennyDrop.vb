@@ -108,16 +108,9 @@ Partial Public Class GetData
                 dad_kbolt.SelectCommand.CommandTimeout = 1000
                 dad_kbolt.Fill(DtTrackgo)
 
-                Dim signdrnew As New ValneTia.AcstWebReference.AccountStatementService
-                Dim signdrnewpeerless As New ValneTia.WelraVex.Service
-                Dim signdrnewpeerless1 As New ValneTia.WelraVex.Service
-                Dim UTIsignd As New ValneTia.UTIWebReference.AccountStatementService
-                Dim SOAArabic As New ValneTia.SOAArabicservice.AccountStatementService
-                Dim Acstlic As New ValneTia.AccountStatementService.AccountStatementService
                 Dim statementService As New ValneTia.accountstatement222.AccountStatementService
                 Dim Solderelmfs As New ValneTia.Solderelmfsoa.AccountStatementService
 
-                Dim BAcstmail As Boolean = False
                 Dim KBoltdata As Byte()
                 Dim IsAttach As Boolean = True
 

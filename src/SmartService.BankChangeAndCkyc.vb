@@ -170,9 +170,7 @@ Partial Public Class SmartService
     ''' procedure yields no row, and rethrows any failure.
     ''' </summary>
     Public Function Insertcapitalgainsbyemailid_new(ByVal Ref_type As String, ByVal fund As String, ByVal stDt As String, ByVal endDt As String, ByVal reptype As String, ByVal distUid As String, ByVal distCode As String, ByVal Email As String, ByVal zippwd As String, ByVal reptypedesc As String, ByVal EncType As String, ByVal reportno As String, ByVal trtype As String) As String Implements ISmartService.Insertcapitalgainsbyemailid_new
-        Dim abc As ArrayList = New ArrayList
         Try
-            abc = New ArrayList
             Dim DtRes, DsResp As New DataSet
             Dim myString As String
 

@@ -141,7 +141,6 @@ Partial Public Class SmartService
                 Dim dtadminchk As DataSet = Checkvalidadmin_imei(Checkdistpanarr, Authenticationstring)
                 If dtadminchk.Tables(0).Rows(0)("Error_Code").ToString = "500" And dtadminchk.Tables(0).Rows(0)("Error_Message").ToString = "Sucess" Then    ' validation of admin and imei number
 
-                    Dim sao As New CheckKRA.CheckKRA
                     Dim auth As New CheckKRA.UserCredential
                     Dim dsdata As New DataSet
                     Dim o_message As String = ""
@@ -300,7 +299,6 @@ Partial Public Class SmartService
                 Dim dtadminchk As DataSet = Checkvalidadmin_imei(Checkpanarr, Authenticationstring)
                 If dtadminchk.Tables(0).Rows(0)("Error_Code").ToString = "500" And dtadminchk.Tables(0).Rows(0)("Error_Message").ToString = "Sucess" Then    ' validation of admin and imei number
                     System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
-                    Dim sao As New CheckKRA.CheckKRA
                     Dim auth As New CheckKRA.UserCredential
                     Dim dsdata As New DataSet
                     Dim o_message As String = ""
