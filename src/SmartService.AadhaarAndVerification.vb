@@ -82,7 +82,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer
             ' 115 is the catch-all code here and in the other methods, and it carries the
             ' exception text to the caller.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
@@ -230,7 +230,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 obj.getUpdatelogrequest(dataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response)
             Catch
@@ -301,7 +301,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Return response
         End Try
     End Function
@@ -377,7 +377,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            rowcount = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            rowcount = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Return rowcount
         End Try
     End Function

@@ -246,7 +246,7 @@ Partial Public Class SmartService
             ' was logged before the failure. The exception message goes back to the caller
             ' under code 115.
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dataset.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -316,7 +316,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dataset.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)

@@ -181,7 +181,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             ' The log key uses intRefno, which is still encoded if the failure happened before it
             ' was decoded.
             obj.WriteLog_WithRef("WhatsappPrintStmt" & intRefno, ex.Message, ex.Source, Date.Now, "Whatsapp_PrintAccountStatement", "Whatsapp_PrintAccountStatement")
@@ -280,7 +280,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)

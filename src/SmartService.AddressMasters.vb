@@ -75,7 +75,7 @@ Partial Public Class SmartService
             ' serialized the same way as a normal reply, so the client always receives JSON.
             ' Logging here reads dsreq, so it happens only when the request was already logged.
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -133,7 +133,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -188,7 +188,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -242,7 +242,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -305,7 +305,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer
             ' This path also covers decode failures on the selectors, since the decoding happens
             ' inside the Try.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)

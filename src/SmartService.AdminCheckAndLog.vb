@@ -107,7 +107,7 @@ Partial Public Class SmartService
             Dim jsSerialize As JavaScriptSerializer
             jsSerialize = New JavaScriptSerializer()
             Dim jsonString1 As String
-            jsonString1 = jsSerialize.Serialize(ToDictionary(objtest.GetErrorcode(115, ex.Message)))
+            jsonString1 = jsSerialize.Serialize(ToDictionary(objtest.GetErrorcode(Errorcode.Code0115, ex.Message)))
             ' Only id, name and salary are recorded with the error.
             Dim paramtest As String = "i_id=" + id + "/Name=" + name + "/i_sal=" + sal
             WriteLog(300, ex.Message, DateTime.Now.ToString(), "TestSave", paramtest)
@@ -456,7 +456,7 @@ Partial Public Class SmartService
         Catch ex As Exception
             ''Responce in Catch condition
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             'InserLog_Response / InserLog_Response with Failure
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")

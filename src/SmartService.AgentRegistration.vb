@@ -99,7 +99,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' The exception message goes back to the caller inside the JSON, under the error
             ' shape built by GetErrorcode.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             ' This reads the KMR_Slno from the request logged at the start of the call.
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
@@ -177,7 +177,7 @@ Partial Public Class SmartService
 
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -232,7 +232,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' All three operations report exceptions through the same error shape built by
             ' GetErrorcode, so callers parse one format.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString(), dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)

@@ -84,10 +84,10 @@ Partial Public Class SmartService
                 End If
             End If
         Catch ex As Exception
-            ' Exceptions are turned into a normal JSON string from GetErrorcode(115, ex.Message)
+            ' Exceptions are turned into a normal JSON string from GetErrorcode(Errorcode.Code0115, ex.Message)
             ' instead of being rethrown.
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             ' This reads the serial from dsreq, so it logs only when the request row was
             ' inserted before the exception.
             Try
@@ -149,7 +149,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
@@ -208,7 +208,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString(), response, Date.Now.ToString, methodname, responsestring)
@@ -271,7 +271,7 @@ Partial Public Class SmartService
             ' As in the other methods, a response row is inserted on an exception and WriteLog is
             ' called.
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             ' WriteLog gets the new response row's serial and methodname.
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString(), "RES", "N")

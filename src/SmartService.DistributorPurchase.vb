@@ -166,7 +166,7 @@ Partial Public Class SmartService
            ' caller still gets a JSON body instead of a service fault.
            serialize = New JavaScriptSerializer()
 
-           response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+           response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
            Try
                respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
            Catch

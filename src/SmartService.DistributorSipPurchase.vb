@@ -209,7 +209,7 @@ Partial Public Class SmartService
             serialize = New Web.Script.Serialization.JavaScriptSerializer()
             ' Every exception in the block becomes error 115 carrying the exception's message
             ' text. This covers validation, save, mail and serialization failures.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             ' This reuses dsreq from the request log, so it logs only when that call returned a
             ' row.
             Try

@@ -92,7 +92,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer
             ' Any exception becomes error code 115, and the exception message is returned to the
             ' caller in the JSON.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             ' This reads dsreq, so it is logged only when the request log call at the top returned
             ' a row.
             Try
@@ -162,7 +162,7 @@ Partial Public Class SmartService
 
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, Date.Now.ToString, methodname, responsestring)

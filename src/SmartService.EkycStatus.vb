@@ -70,7 +70,7 @@ Partial Public Class SmartService
             ' KMR_Slno, so it is logged only when the REQ row was written.
             serialize = New JavaScriptSerializer()
             ' Exceptions go back to the caller as error code 115 with the exception message.
-            response = serialize.Serialize((ToDictionary(obj.GetErrorcode(115, ex.Message))))
+            response = serialize.Serialize((ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -129,7 +129,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize((ToDictionary(obj.GetErrorcode(115, ex.Message))))
+            response = serialize.Serialize((ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -191,7 +191,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize((ToDictionary(obj.GetErrorcode(115, ex.Message))))
+            response = serialize.Serialize((ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -261,7 +261,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize((ToDictionary(obj.GetErrorcode(115, ex.Message))))
+            response = serialize.Serialize((ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)

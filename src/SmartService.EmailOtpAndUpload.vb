@@ -151,7 +151,7 @@ Partial Public Class SmartService
         Catch ex As Exception
             'Return error message
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(data.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(data.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Return response
         End Try
 
@@ -354,7 +354,7 @@ Partial Public Class SmartService
 
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", _
                                responsestring, dataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")

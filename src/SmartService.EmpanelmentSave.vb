@@ -118,7 +118,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' Any exception becomes error code 115, with the exception message placed in the
             ' response sent to the client.
-            response = serialize.Serialize(ToDictionary(CType(obj.GetErrorcode(115, ex.Message), DataSet)))
+            response = serialize.Serialize(ToDictionary(CType(obj.GetErrorcode(Errorcode.Code0115, ex.Message), DataSet)))
             ' This reads dsreq, so it logs only when the request log call returned a row.
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
@@ -190,7 +190,7 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             ' Exceptions map to error code 115, and ex.Message is returned to the client.
-            response = serialize.Serialize(ToDictionary(CType(obj.GetErrorcode(115, ex.Message), DataSet)))
+            response = serialize.Serialize(ToDictionary(CType(obj.GetErrorcode(Errorcode.Code0115, ex.Message), DataSet)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, CDate(Date.Now.ToString), methodname, responsestring)

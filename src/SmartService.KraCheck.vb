@@ -106,7 +106,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' Every exception is reported as error code 115, and the exception message goes back
             ' to the client.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", response.ToString, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")      ' inserting response with encrypted string with error
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)                 ' exception
@@ -265,7 +265,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' Any exception, including a failed KRA call or a reply that cannot be parsed, is
             ' reported as code 115 with its message.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")      ' inserting response with encrypted string with error
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)                 ' exception
@@ -421,7 +421,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' Any exception, including a failed KRA call or an unparseable reply, is reported as
             ' code 115 with its message.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")      ' inserting response with encrypted string with error
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now().ToString, methodname, responsestring)                 ' exception

@@ -115,7 +115,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer
             ' Any exception is turned into error code 115 carrying the exception message, so the
             ' client always gets JSON instead of a fault.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
 
             Try
                 Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
@@ -200,7 +200,7 @@ Partial Public Class SmartService
 
             serialize = New JavaScriptSerializer
             ' Exceptions come back as error code 115 with the exception message.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
 
             Try
                 Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
@@ -284,7 +284,7 @@ Partial Public Class SmartService
 
             serialize = New JavaScriptSerializer
             ' Exceptions come back as error code 115 with the exception message.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
 
             Try
                 Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
@@ -370,7 +370,7 @@ Partial Public Class SmartService
 
             serialize = New JavaScriptSerializer
             ' Exceptions come back as error code 115 with the exception message.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
 
             Try
                 Me.respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")

@@ -39,11 +39,11 @@ Partial Public Class SmartService
             If Not responsestring = "" Then
                 Dim dts As System.Data.DataSet
                 dts = Checkvalidadmin_imei(req, fields)
-                Dim errorCode = dts.Tables(0).Rows(0)("Error_Code").ToString
+                Dim checkCode = dts.Tables(0).Rows(0)("Error_Code").ToString
                 Dim Message = dts.Tables(0).Rows(0)("Error_Message").ToString
                 ' Both values must match exactly, including the spelling "Sucess". Changing the
                 ' literal here alone would send every caller down the rejection branch.
-                If errorCode = "500" And Message = "Sucess" Then
+                If checkCode = "500" And Message = "Sucess" Then
                     ' Only the business fields are decoded and passed on. The login and device
                     ' fields are used only for validation and logging.
                     encDataset = obj.GetProfileDataViaPan(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, obj1.Decode(Fund), obj1.Decode(Pan), obj1.Decode(Acno), obj1.Decode(Userid), obj1.Decode(Customfund))
@@ -92,7 +92,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' Any exception is turned into error code 115 carrying the exception message, so the
             ' caller always gets a JSON body rather than a fault.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             ' The response entry links back to the request serial held in dsreq.
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
@@ -127,9 +127,9 @@ Partial Public Class SmartService
             If Not responsestring = "" Then
                 Dim dts As System.Data.DataSet
                 dts = Checkvalidadmin_imei(req, fields)
-                Dim errorCode = dts.Tables(0).Rows(0)("Error_Code").ToString
+                Dim checkCode = dts.Tables(0).Rows(0)("Error_Code").ToString
                 Dim Message = dts.Tables(0).Rows(0)("Error_Message").ToString
-                If errorCode = "500" And Message = "Sucess" Then
+                If checkCode = "500" And Message = "Sucess" Then
                     ' The lookup receives the request-log serial first, followed by the decoded
                     ' fund, account and PAN.
                     encDataset = obj.GetSchemes_Ktrackgo(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, obj1.Decode(Fund), obj1.Decode(Acno), obj1.Decode(Pan))
@@ -167,7 +167,7 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             ' Error code 115 is shared by all four methods for unexpected exceptions.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now.ToString(), methodname, responsestring)
@@ -200,9 +200,9 @@ Partial Public Class SmartService
             If Not responsestring = "" Then
                 Dim dts As System.Data.DataSet
                 dts = Checkvalidadmin_imei(req, fields)
-                Dim errorCode = dts.Tables(0).Rows(0)("Error_Code").ToString
+                Dim checkCode = dts.Tables(0).Rows(0)("Error_Code").ToString
                 Dim Message = dts.Tables(0).Rows(0)("Error_Message").ToString
-                If errorCode = "500" And Message = "Sucess" Then
+                If checkCode = "500" And Message = "Sucess" Then
                     ' Only the fund and folio are decoded and passed, together with the
                     ' request-log serial.
                     encDataset = obj.GetFolioDetailsByFund(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, obj1.Decode(Fund), obj1.Decode(Folio))
@@ -237,7 +237,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now.ToString(), methodname, responsestring)
@@ -270,9 +270,9 @@ Partial Public Class SmartService
             If Not responsestring = "" Then
                 Dim dts As System.Data.DataSet
                 dts = Checkvalidadmin_imei(req, fields)
-                Dim errorCode = dts.Tables(0).Rows(0)("Error_Code").ToString
+                Dim checkCode = dts.Tables(0).Rows(0)("Error_Code").ToString
                 Dim Message = dts.Tables(0).Rows(0)("Error_Message").ToString
-                If errorCode = "500" And Message = "Sucess" Then
+                If checkCode = "500" And Message = "Sucess" Then
                     ' The call uses the same arguments as the folio lookup: the request-log
                     ' serial, the decoded fund and the decoded folio.
                     encDataset = obj.Visualimpaire_Save(dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, obj1.Decode(Fund), obj1.Decode(Folio))
@@ -312,7 +312,7 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             ' An exception is reported as code 115 and logged as "N", like the other methods.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now.ToString(), methodname, responsestring)

@@ -72,7 +72,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' Any exception, including a missing table or row, is answered with code 115 and the
             ' exception message.
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             WriteLog("1111", response, DateTime.Now.ToString, methodname, responsestring)
             Return response
         End Try
@@ -126,7 +126,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             ' The catch block reads dsreq as well, so it logs only when the request row was written above.
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
@@ -203,7 +203,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             Dim serialize As New JavaScriptSerializer()
-            Dim finalresponse As String = serialize.Serialize(ToDictionary(obj1.GetErrorcode(115, ex.Message)))
+            Dim finalresponse As String = serialize.Serialize(ToDictionary(obj1.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Return finalresponse
         End Try
     End Function
@@ -259,7 +259,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString, "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)

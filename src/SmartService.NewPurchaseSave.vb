@@ -78,7 +78,7 @@ Partial Public Class SmartService
 
         Catch ex As Exception
             Dim serializer As New JavaScriptSerializer
-            strJson = serializer.Serialize(ToDictionary(getdata.GetErrorcode(115, ex.Message)))
+            strJson = serializer.Serialize(ToDictionary(getdata.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Try
                 getdata.getUpdatelogrequest(ds1.Tables(0).Rows(0).Item("KMR_Slno").ToString(), strJson)
             Catch
@@ -143,7 +143,7 @@ Partial Public Class SmartService
 
         Catch ex As Exception
             Dim serializer As New JavaScriptSerializer
-            strJson = serializer.Serialize(ToDictionary(getdata.GetErrorcode(115, ex.Message)))
+            strJson = serializer.Serialize(ToDictionary(getdata.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Return strJson
 
         End Try

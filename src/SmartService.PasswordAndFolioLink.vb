@@ -97,7 +97,7 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
             ' Any exception is returned to the caller as error 115 carrying the exception message.
-            response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message))))
+            response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             respDataset = (obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N"))
             WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
             Return response
@@ -151,7 +151,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message))))
+            response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             respDataset = (obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N"))
             WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
             Return response
@@ -212,7 +212,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             Dim serialize As New JavaScriptSerializer()
-            Dim response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message))))
+            Dim response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
@@ -284,7 +284,7 @@ Partial Public Class SmartService
 
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message))))
+            response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             respDataset = (obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N"))
             WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
             Return response
@@ -341,7 +341,7 @@ Partial Public Class SmartService
 
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message))))
+            response = (serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             respDataset = (obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N"))
             WriteLog(respDataset.Tables(0).Rows(0).Item("KMR_Slno").ToString, response, DateTime.Now.ToString, methodname, responsestring)
             Return response

@@ -76,7 +76,7 @@ Partial Public Class SmartService
             ' Any exception is answered as error 115 carrying the exception message, so the caller
             ' still gets JSON. This includes exceptions from a logging call or from a result
             ' without rows.
-            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(115, ex.Message))))
+            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -149,7 +149,7 @@ Partial Public Class SmartService
         Catch ex As Exception
             serialize = New System.Web.Script.Serialization.JavaScriptSerializer()
             ' Error 115 is the same code the other methods return for an exception.
-            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(115, ex.Message))))
+            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -214,7 +214,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New System.Web.Script.Serialization.JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(115, ex.Message))))
+            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)
@@ -281,7 +281,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New System.Web.Script.Serialization.JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(115, ex.Message))))
+            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), methodname, responsestring)

@@ -96,7 +96,7 @@ Partial Public Class SmartService
             serialize = New JavaScriptSerializer()
             ' Any exception is returned as error code 115 carrying the exception message. This
             ' path still reads dsreq, so it is logged only when the request log row was written.
-            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(115, ex.Message))))
+            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), (methodname), (responsestring))
@@ -196,7 +196,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer()
-            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(115, ex.Message))))
+            response = serialize.Serialize(ToDictionary((obj.GetErrorcode(Errorcode.Code0115, ex.Message))))
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
                 WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), response, DateTime.Now.ToString(), (methodname), (responsestring))

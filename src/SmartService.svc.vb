@@ -85,7 +85,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             serialize = New JavaScriptSerializer
-            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(115, ex.Message)))
+            response = serialize.Serialize(ToDictionary(obj.GetErrorcode(Errorcode.Code0115, ex.Message)))
             'Insert response into SmartService_InserLogRequest
             Try
                 respDataset = obj.SmartService_InserLogRequest(Fundparam, "", responsestring, dsreq.Tables(0).Rows(0).Item("KMR_Slno").ToString, "RES", "N")
@@ -160,7 +160,7 @@ Partial Public Class SmartService
             End If
         Catch ex As Exception
             objSerializer = New JavaScriptSerializer
-            strResponse = objSerializer.Serialize(ToDictionary(objData.GetErrorcode(115, ex.Message)))
+            strResponse = objSerializer.Serialize(ToDictionary(objData.GetErrorcode(Errorcode.Code0115, ex.Message)))
             Return strResponse
         End Try
     End Function
