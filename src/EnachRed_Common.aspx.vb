@@ -37,8 +37,7 @@ Partial Public Class EnachRed_Common
                 hdnrefno.Value = Request.QueryString("refno").ToString()
             End If
             Dim dsbillppost As DataSet = New DataSet()
-            Dim refno As String = hdnrefno.Value
-            dsbillppost = Emandate_GetBilldeskValues(refno)
+            dsbillppost = Emandate_GetBilldeskValues(hdnrefno.Value)
             Dim str1 As String = ""
 
             Dim en_ihno As String

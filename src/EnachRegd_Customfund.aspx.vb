@@ -31,8 +31,7 @@ Public Class EnachRegd_Customfund
                 hdnrefno.Value = Request.QueryString("refno").ToString
             End If
             Dim DS As New DataSet
-            Dim refno As String = hdnrefno.Value
-            DS = Emandate_GetBilldeskValues(refno)
+            DS = Emandate_GetBilldeskValues(hdnrefno.Value)
             Dim Strdata As String = ""
             Dim EncriptStrdata As String
             Dim mandateData As String

@@ -27,8 +27,7 @@ Public Class EnachRegd_Trust
                 hdnrefno.Value = Request.QueryString("refno").ToString()
             End If
             Dim ds As New DataSet
-            Dim refNo As String = hdnrefno.Value.ToString
-            ds = Emandate_GetBilldeskValues(refNo)
+            ds = Emandate_GetBilldeskValues(hdnrefno.Value.ToString)
             Dim BDeskval As String = ""
             If ds.Tables.Count > 1 Then
                 If ds.Tables(1).Columns.Contains("en_ihno") Then

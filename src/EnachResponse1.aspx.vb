@@ -20,14 +20,14 @@ Public Class EnachResponse1
             divFailure.Style.Add("display", "none")
             Trnmsg = Request("msg").ToString
             WriteLog_WithRef_webhook("11", Trnmsg, Trnmsg, Now.Date.ToString, "", "")
-            If Trnmsg.Split("|")(14).ToString <> "" Then
-                strMsg = Trnmsg.Split("|")(14).ToString
+            If Trnmsg.Split("|")(14) <> "" Then
+                strMsg = Trnmsg.Split("|")(14)
             End If
-            If Trnmsg.Split("|")(1).ToString <> "" Then
-                trnno = Trnmsg.Split("|")(1).ToString
+            If Trnmsg.Split("|")(1) <> "" Then
+                trnno = Trnmsg.Split("|")(1)
             End If
-            If Trnmsg.Split("|")(1).ToString <> "" Then
-                umrnno = Trnmsg.Split("|")(15).ToString
+            If Trnmsg.Split("|")(1) <> "" Then
+                umrnno = Trnmsg.Split("|")(15)
             End If
 
             Dim ds As New DataSet
@@ -36,8 +36,8 @@ Public Class EnachResponse1
                 divFailure.Style.Add("display", "none")
                 divDetails.Style.Add("display", "none")
                 lblReferNo.InnerText = trnno & "(UMRN NO : " & umrnno & ")"
-                obj1.fun_UpdateuEnachUMRNno(trnno.ToString, umrnno.ToString, "")
-                ds = obj1.fun_getEmandatedata("", trnno.ToString)
+                obj1.fun_UpdateuEnachUMRNno(trnno, umrnno, "")
+                ds = obj1.fun_getEmandatedata("", trnno)
                 Dim dtInfo As New DataSet
                 dtInfo = getInvdistflagDetails(trnno)
                 If dtInfo.Tables.Count > 1 AndAlso dtInfo.Tables(1).Rows.Count > 0 Then
@@ -51,7 +51,7 @@ Public Class EnachResponse1
                 divSucess.Style.Add("display", "none")
                 divFailure.Style.Add("display", "true")
                 divDetails.Style.Add("display", "none")
-                lblError.InnerText = Trnmsg.Split("|")(24).ToString
+                lblError.InnerText = Trnmsg.Split("|")(24)
                 lblRefNo.InnerText = trnno
             End If
             obj1.Emandate_BilldeskLog("", "", Trnmsg, "", "", trnno, strMsg)
@@ -222,7 +222,7 @@ Public Class EnachResponse1
             With objectBody
                 .From = stremailFrmdistributor
                 .To = email
-                .bcc = strBcc.ToString()
+                .bcc = strBcc
                 If dsgetdata.Tables(1).Columns.Contains("en_ihno") Then
                     ih = dsgetdata.Tables(1).Rows(0).Item("en_ihno").ToString
                 End If
@@ -376,7 +376,7 @@ Public Class EnachResponse1
             With objectBody
                 .From = stremailFrmdistributor
                 .To = distributor_email
-                .bcc = strBcc.ToString()
+                .bcc = strBcc
                 If dsgetdata.Tables(1).Columns.Contains("en_ihno") Then
                     ih = dsgetdata.Tables(1).Rows(0).Item("en_ihno").ToString
                 End If

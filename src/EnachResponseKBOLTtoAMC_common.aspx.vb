@@ -32,15 +32,15 @@ Partial Class EnachResponse_Common
 
             Dim invdistflag As String = ""
 
-            If Not msg.Split("|")(14).ToString = "" Then
-                ihno = msg.Split("|")(14).ToString
+            If Not msg.Split("|")(14) = "" Then
+                ihno = msg.Split("|")(14)
             End If
-            If Not msg.Split("|")(1).ToString = "" Then
-                customerID = msg.Split("|")(1).ToString
+            If Not msg.Split("|")(1) = "" Then
+                customerID = msg.Split("|")(1)
             End If
 
-            If Not msg.Split("|")(1).ToString = "" Then
-                urn = msg.Split("|")(15).ToString
+            If Not msg.Split("|")(1) = "" Then
+                urn = msg.Split("|")(15)
             End If
 
             Dim getdata As New DataSet
@@ -57,10 +57,10 @@ Partial Class EnachResponse_Common
 
                 lblReferNo.InnerText = customerID + "(UMRN NO : " + urn + ")"
                 lblumrn.InnerText = urn
-                obj1.fun_UpdateuEnachUMRNno(customerID.ToString, urn.ToString, "")
+                obj1.fun_UpdateuEnachUMRNno(customerID, urn, "")
 
 
-                getdata = obj1.fun_getEmandatedata("", customerID.ToString)
+                getdata = obj1.fun_getEmandatedata("", customerID)
                 If getdata.Tables(1).Columns.Contains("branch") Then
                     Dim branch As String = getdata.Tables(1).Rows(0)("branch").ToString()
                     If branch.Trim() = "KW99" Then
@@ -92,7 +92,7 @@ Partial Class EnachResponse_Common
                 divFailure.Style.Add("display", "true")
                 divDetails.Style.Add("display", "none")
 
-                lblError.InnerText = msg.Split("|")(24).ToString
+                lblError.InnerText = msg.Split("|")(24)
 
                 If ds.Tables.Count > 1 AndAlso ds.Tables(1).Rows.Count > 0 Then
                     If ds.Tables(1).Columns.Contains("en_initiated_ihno") Then
@@ -190,7 +190,6 @@ Partial Class EnachResponse_Common
         Dim [Declare] As String
         Dim hdnIssuCode, hdnIssuAMCID, hdnTrxnNo, hdnEmailId, hdnMailSentFlag As String
         Dim mandateid As String
-        Dim initiatedDt As String
         Dim entdt As DateTime
         Dim DeliveryNotificationOptions As String
 
@@ -288,8 +287,7 @@ Partial Class EnachResponse_Common
 
             ihno = dsgetdata.Tables(1).Rows(0)("en_ihno").ToString
             entdt = DateTime.Parse(dsgetdata.Tables(1).Rows(0)("en_entdt").ToString.Trim())
-            initiatedDt = entdt.ToString("dd-MM-yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
-            hdntranxdate = initiatedDt
+            hdntranxdate = entdt.ToString("dd-MM-yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
             hdnEmailInv = dsgetdata.Tables(1).Rows(0)("en_email").ToString
             Dim hdnphone As String = dsgetdata.Tables(1).Rows(0)("en_contact").ToString
             distname = dsgetdata.Tables(1).Rows(0)("agent_name").ToString
@@ -364,7 +362,7 @@ Partial Class EnachResponse_Common
 
             cdoMessage.From = frmEmailid
             cdoMessage.To = hdnEmailInv
-            cdoMessage.bcc = bccemailid.ToString()
+            cdoMessage.bcc = bccemailid
             If dsgetdata.Tables(1).Columns.Contains("en_ihno") Then
                 refno = dsgetdata.Tables(1).Rows(0)("en_ihno").ToString
             End If
@@ -417,7 +415,6 @@ Partial Class EnachResponse_Common
         Dim [Declare] As String
         Dim hdnIssuCode, hdnIssuAMCID, hdnTrxnNo, hdnEmailId, hdnMailSentFlag As String
         Dim mandateid As String
-        Dim initiatedDt As String
         Dim entdt As DateTime
         Dim DeliveryNotificationOptions As String
 
@@ -517,8 +514,7 @@ Partial Class EnachResponse_Common
             distportalname = dsgetdata.Tables(1).Rows(0)("agentemail").ToString
             ihno = dsgetdata.Tables(1).Rows(0)("en_ihno").ToString
             entdt = DateTime.Parse(dsgetdata.Tables(1).Rows(0)("en_entdt").ToString.Trim())
-            initiatedDt = entdt.ToString("dd-MM-yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
-            hdntranxdate = initiatedDt
+            hdntranxdate = entdt.ToString("dd-MM-yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
             hdnEmailInv = dsgetdata.Tables(1).Rows(0)("en_email").ToString
             Dim hdnphone As String = dsgetdata.Tables(1).Rows(0)("en_contact").ToString
 
@@ -582,7 +578,7 @@ Partial Class EnachResponse_Common
 
             cdoMessage.From = frmEmailid
             cdoMessage.To = distportalname
-            cdoMessage.bcc = bccemailid.ToString()
+            cdoMessage.bcc = bccemailid
             If dsgetdata.Tables(1).Columns.Contains("en_ihno") Then
                 refno = dsgetdata.Tables(1).Rows(0)("en_ihno").ToString
             End If

@@ -27,18 +27,18 @@ Public Class EnachResponse_Customfund
             ResponceComonBit = Request("msg").ToString()
             WriteLog_WithRef_webhook("11", ResponceComonBit, ResponceComonBit, Now.Date.ToString(), "", "")
 
-            If ResponceComonBit.Split("|")(0).ToString() = "ELVONEXB" Then
+            If ResponceComonBit.Split("|")(0) = "ELVONEXB" Then
                 TrCode = "176"
             End If
-            If ResponceComonBit.Split("|")(14).ToString() <> "" Then
-                TrProceCode = ResponceComonBit.Split("|")(14).ToString() 'Response Message Code
+            If ResponceComonBit.Split("|")(14) <> "" Then
+                TrProceCode = ResponceComonBit.Split("|")(14) 'Response Message Code
             End If
             '------------Success/Failure valu get start-----------
-            If ResponceComonBit.Split("|")(1).ToString() <> "" Then
-                TrnxRefno = ResponceComonBit.Split("|")(1).ToString() 'Transactionrefno
+            If ResponceComonBit.Split("|")(1) <> "" Then
+                TrnxRefno = ResponceComonBit.Split("|")(1) 'Transactionrefno
             End If
-            If ResponceComonBit.Split("|")(1).ToString() <> "" Then
-                Umrnno = ResponceComonBit.Split("|")(15).ToString()
+            If ResponceComonBit.Split("|")(1) <> "" Then
+                Umrnno = ResponceComonBit.Split("|")(15)
             End If
             Dim ds As New DataSet()
             If TrProceCode = "0300" Then
@@ -48,8 +48,8 @@ Public Class EnachResponse_Customfund
                 divFailure.Style.Add("display", "none")
                 divDetails.Style.Add("display", "none")
                 lblReferNo.InnerText = TrnxRefno & "(UMRN NO : " & Umrnno & ")"
-                obj1.fun_UpdateuEnachUMRNno(TrnxRefno.ToString(), Umrnno.ToString(), TrCode)
-                ds = obj1.fun_getEmandatedata("", TrnxRefno.ToString())
+                obj1.fun_UpdateuEnachUMRNno(TrnxRefno, Umrnno, TrCode)
+                ds = obj1.fun_getEmandatedata("", TrnxRefno)
                 eNachRegistrationConfirmationMailToInvestor(ds, "")
 
 
@@ -58,7 +58,7 @@ Public Class EnachResponse_Customfund
                 divSucess.Style.Add("display", "none")
                 divFailure.Style.Add("display", "true")
                 divDetails.Style.Add("display", "none")
-                lblError.InnerText = ResponceComonBit.Split("|")(24).ToString()
+                lblError.InnerText = ResponceComonBit.Split("|")(24)
                 lblRefNo.InnerText = TrnxRefno
             End If
             obj1.Emandate_BilldeskLog("", "", ResponceComonBit, "", "", TrnxRefno, TrProceCode)
@@ -169,7 +169,7 @@ Public Class EnachResponse_Customfund
             PMSrefno = dsgetdata.Tables(1).Rows(0)("en_TxnAmount").ToString()
             umrnnno = dsgetdata.Tables(1).Rows(0)("en_umrn").ToString()
             InvRefNo = dsgetdata.Tables(1).Rows(0)("en_ihno").ToString()
-            TrLimitAmt = Date.Parse(CType(dsgetdata.Tables(1).Rows(0)("en_entdt").ToString().Trim(), String)).ToString("dd-MM-yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
+            TrLimitAmt = Date.Parse(dsgetdata.Tables(1).Rows(0)("en_entdt").ToString().Trim()).ToString("dd-MM-yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
             responsedecodedstr = dsgetdata.Tables(1).Rows(0)("en_email").ToString()
             trxcode = dsgetdata.Tables(1).Rows(0)("en_contact").ToString()
             RecurAmount = dsgetdata.Tables(1).Rows(0)("en_SIAmount").ToString()
@@ -226,7 +226,7 @@ Public Class EnachResponse_Customfund
             End With
             eMail.From = strfrommail
             eMail.To = responsedecodedstr
-            eMail.bcc = LinkMailBCC.ToString()
+            eMail.bcc = LinkMailBCC
 
             If dsgetdata.Tables(1).Columns.Contains("en_ihno") Then
                 InvRefNo = dsgetdata.Tables(1).Rows(0)("en_ihno").ToString()

@@ -29,19 +29,19 @@ Public Class EnachResponse_Trust
 
             WriteLog_WithRef_webhook("11", rspval, rspval, Now.Date.ToString, "", "")
 
-            If rspval.Split("|"c)(0).ToString = "TRUSTMFB" Then
+            If rspval.Split("|"c)(0) = "TRUSTMFB" Then
                 trtype = "185"
             End If
 
-            If rspval.Split("|"c)(14).ToString <> "" Then
-                str = rspval.Split("|"c)(14).ToString
+            If rspval.Split("|"c)(14) <> "" Then
+                str = rspval.Split("|"c)(14)
             End If
 
-            If rspval.Split("|"c)(1).ToString <> "" Then
-                batchref = rspval.Split("|"c)(1).ToString
+            If rspval.Split("|"c)(1) <> "" Then
+                batchref = rspval.Split("|"c)(1)
             End If
-            If rspval.Split("|"c)(1).ToString <> "" Then
-                inumber = rspval.Split("|"c)(15).ToString
+            If rspval.Split("|"c)(1) <> "" Then
+                inumber = rspval.Split("|"c)(15)
             End If
             Dim dtListbywaybill = New DataSet
             If str = "0300" Then
@@ -49,15 +49,15 @@ Public Class EnachResponse_Trust
                 divFailure.Style.Add("display", "none")
                 divDetails.Style.Add("display", "none")
                 lblReferNo.InnerText = batchref & "(UMRN NO : " & inumber & ")"
-                obj1.fun_UpdateuEnachUMRNno(batchref.ToString, inumber.ToString, trtype)
-                dtListbywaybill = obj1.fun_getEmandatedata("", batchref.ToString)
+                obj1.fun_UpdateuEnachUMRNno(batchref, inumber, trtype)
+                dtListbywaybill = obj1.fun_getEmandatedata("", batchref)
                 eNachRegistrationConfirmationMailToInvestor(dtListbywaybill, "")
 
             Else
                 divSucess.Style.Add("display", "none")
                 divFailure.Style.Add("display", "true")
                 divDetails.Style.Add("display", "none")
-                lblError.InnerText = rspval.Split("|"c)(24).ToString
+                lblError.InnerText = rspval.Split("|"c)(24)
                 lblRefNo.InnerText = batchref
             End If
             obj1.Emandate_BilldeskLog("", "", rspval, "", "", batchref, str)
@@ -208,7 +208,7 @@ Public Class EnachResponse_Trust
                 'Set the message properties
                 .From = FromEmailId
                 .[To] = invemail
-                .bcc = enachmailbccid.ToString()
+                .bcc = enachmailbccid
                 '-----------Add bcc
                 If dsgetdata.Tables(1).Columns.Contains("en_ihno") Then
                     emailfrominvhoroscope = dsgetdata.Tables(1).Rows(0)("en_ihno").ToString()

@@ -25,15 +25,15 @@ Public Class EnachResponse_new
             divFailure.Style.Add("display", "none")
             msg_Req = Request("msg").ToString
             WriteLog_WithRef_webhook("11", msg_Req, msg_Req, Now.Date.ToString, "", "")
-            If msg_Req.Split("|")(14).ToString <> "" Then
-                UniqueRefNo = msg_Req.Split("|")(14).ToString
+            If msg_Req.Split("|")(14) <> "" Then
+                UniqueRefNo = msg_Req.Split("|")(14)
             End If
 
-            If msg_Req.Split("|")(1).ToString <> "" Then
-                Ref_ID = msg_Req.Split("|")(1).ToString
+            If msg_Req.Split("|")(1) <> "" Then
+                Ref_ID = msg_Req.Split("|")(1)
             End If
-            If msg_Req.Split("|")(1).ToString <> "" Then
-                UmrnRefNo = msg_Req.Split("|")(15).ToString
+            If msg_Req.Split("|")(1) <> "" Then
+                UmrnRefNo = msg_Req.Split("|")(15)
             End If
 
             dtset = New Data.DataSet
@@ -44,12 +44,12 @@ Public Class EnachResponse_new
                 divDetails.Style.Add("display", "none")
                 lblReferNo.InnerText = Ref_ID + "(UMRN NO : " + UmrnRefNo + ")"
 
-                dtset = obj1.fun_getEmandatedata("", Ref_ID.ToString)
+                dtset = obj1.fun_getEmandatedata("", Ref_ID)
             Else
                 divSucess.Style.Add("display", "none")
                 divFailure.Style.Add("display", "true")
                 divDetails.Style.Add("display", "none")
-                lblError.InnerText = msg_Req.Split("|")(24).ToString
+                lblError.InnerText = msg_Req.Split("|")(24)
                 lblRefNo.InnerText = Ref_ID
             End If
             obj1.Emandate_BilldeskLog("", "", msg_Req, "", "", Ref_ID, UniqueRefNo)
@@ -180,7 +180,7 @@ Public Class EnachResponse_new
             End With
             obj.From = Switch_from_email
             obj.To = Cust_email_send_primary
-            obj.bcc = bccmail.ToString()
+            obj.bcc = bccmail
             If dsgetdata.Tables(1).Columns.Contains("en_ihno") Then
                 IHNOSubject1 = dsgetdata.Tables(1).Rows(0).Item("en_ihno").ToString
             End If

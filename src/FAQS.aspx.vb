@@ -76,9 +76,7 @@ Public Class FAQS
             cm.ExecuteNonQuery()
             da.SelectCommand = cm
             da.Fill(ds)
-            Dim answer As String
-            answer = ds.Tables(0).Rows(0).Item("answer").ToString
-            Return answer
+            Return ds.Tables(0).Rows(0).Item("answer").ToString
             End Using
         Catch ex As Exception
             Throw ex

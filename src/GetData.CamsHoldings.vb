@@ -210,14 +210,12 @@ Partial Public Class GetData
                 ' This swaps the first two slash-separated parts, so "a/b/c" goes to the procedure
                 ' as "b/a/c" and anything after a third slash is dropped. Input with fewer than
                 ' three parts throws, and the caller gets error 100.
-                Dim fromdatetime() As String = {iFromDate.Split("/")(1).ToString() + "/" + iFromDate.Split("/")(0).ToString() + "/" + iFromDate.Split("/")(2).ToString()}
-                iFromDate = fromdatetime(0)
+                iFromDate = iFromDate.Split("/")(1) + "/" + iFromDate.Split("/")(0) + "/" + iFromDate.Split("/")(2)
 
             End If
             If iToDate <> "" Then
 
-                Dim todatetime() As String = {iToDate.Split("/")(1).ToString() + "/" + iToDate.Split("/")(0).ToString() + "/" + iToDate.Split("/")(2).ToString()}
-                iToDate = todatetime(0)
+                iToDate = iToDate.Split("/")(1) + "/" + iToDate.Split("/")(0) + "/" + iToDate.Split("/")(2)
 
             End If
             Dim utility As New EncodingDecoding()

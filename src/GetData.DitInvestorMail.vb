@@ -521,7 +521,7 @@ Partial Public Class GetData
             End If
             ''Ref Order number
             If Not ihno = "" Then
-                WriteLog_WithRef("200100", "pk11" + Sysdate.ToString, "pk11" + ifaarn.ToString, DateTime.Now.ToString(), "ktrack_dist_signup ", "pk11")
+                WriteLog_WithRef("200100", "pk11" + Sysdate, "pk11" + ifaarn, DateTime.Now.ToString(), "ktrack_dist_signup ", "pk11")
                 ' Distflag "G" selects the RM wording, and any other value selects the distributor
                 ' wording. Distflag must not be Nothing, or ToUpper throws. The RM text has a
                 ' hyphen before "Ref" and the distributor text an en dash.
@@ -533,7 +533,7 @@ Partial Public Class GetData
                 End If
             ElseIf Not Trxnref = "" Then
 
-                WriteLog_WithRef("200200", "pk22" + Sysdate.ToString, "pk22" + ifaarn.ToString, DateTime.Now.ToString(), "ktrack_dist_signup ", "pk22")
+                WriteLog_WithRef("200200", "pk22" + Sysdate, "pk22" + ifaarn, DateTime.Now.ToString(), "ktrack_dist_signup ", "pk22")
                 Dim ttypev As String = ""
                 If Dstraninfo.Tables(1).Columns.Contains("trtype") Then
                     ttypev = Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("trtype")).ToUpper()

@@ -228,7 +228,7 @@ Partial Public Class GetData
             ' The notification is saved before the mail is built and sent, so a later send failure
             ' still leaves the notification recorded with no mail delivered.
             If ihno <> "" Then
-                WriteLog_WithRef("200100", "pk11" & todayMmDdYyyy.ToString(), "pk11" & Trdate.ToString(), Date.Now.ToString(), "ktrack_dist_signup ", "pk11")
+                WriteLog_WithRef("200100", "pk11" & todayMmDdYyyy, "pk11" & Trdate, Date.Now.ToString(), "ktrack_dist_signup ", "pk11")
 
                 ' With flag G the notification uses RM wording and is filed under userid and
                 ' fname. Otherwise it uses distributor wording and is filed under the investor
@@ -250,7 +250,7 @@ Partial Public Class GetData
 
             ElseIf appno <> "" Then
 
-                WriteLog_WithRef("200200", "pk22" & todayMmDdYyyy.ToString(), "pk22" & Trdate.ToString(), Date.Now.ToString(), "ktrack_dist_signup ", "pk22")
+                WriteLog_WithRef("200200", "pk22" & todayMmDdYyyy, "pk22" & Trdate, Date.Now.ToString(), "ktrack_dist_signup ", "pk22")
             End If
 
             ' CDO is created late-bound, so the COM component must be registered on the server and

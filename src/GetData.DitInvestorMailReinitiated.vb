@@ -467,16 +467,16 @@ Partial Public Class GetData
             ' A folio number takes precedence over the reference branch, and each branch writes a
             ' trace entry before saving.
             If (folionumber <> "") Then
-                Call WriteLog_WithRef("200100", "pk11" & todayMmDdYyyy.ToString(), "pk11" & txndatetimenew.ToString(), Date.Now.ToString(), "ktrack_dist_signup ", "pk11")
+                Call WriteLog_WithRef("200100", "pk11" & todayMmDdYyyy, "pk11" & txndatetimenew, Date.Now.ToString(), "ktrack_dist_signup ", "pk11")
                 ' G selects the RM wording and any other Distflag value gets the distributor
                 ' wording. Distflag must not be Nothing, or ToUpper throws.
                 If (Distflag.ToUpper() = "G") Then
-                    Save_distnotofications(srcfolio, todayMmDdYyyy.ToString(), TransType, TransType, "Authorisation required for RM Initiated   " & TransType & " Transaction - Ref " & PayRefNo, txndatetimenew, userid, accno, PayRefNo, logstring, pangno, url, Os)
+                    Save_distnotofications(srcfolio, todayMmDdYyyy, TransType, TransType, "Authorisation required for RM Initiated   " & TransType & " Transaction - Ref " & PayRefNo, txndatetimenew, userid, accno, PayRefNo, logstring, pangno, url, Os)
                 Else
-                    Save_distnotofications(srcfolio, todayMmDdYyyy.ToString(), TransType, TransType, "Authorisation required for Distributor Initiated " & TransType & " Transaction – Ref " & PayRefNo, txndatetimenew, userid, accno, PayRefNo, logstring, pangno, url, Os)
+                    Save_distnotofications(srcfolio, todayMmDdYyyy, TransType, TransType, "Authorisation required for Distributor Initiated " & TransType & " Transaction – Ref " & PayRefNo, txndatetimenew, userid, accno, PayRefNo, logstring, pangno, url, Os)
                 End If
             ElseIf (PayRefNo <> "") Then
-                Call WriteLog_WithRef("200200", "pk22" & todayMmDdYyyy.ToString(), "pk22" & txndatetimenew.ToString(), Date.Now.ToString(), "ktrack_dist_signup ", "pk22")
+                Call WriteLog_WithRef("200200", "pk22" & todayMmDdYyyy, "pk22" & txndatetimenew, Date.Now.ToString(), "ktrack_dist_signup ", "pk22")
                 Dim reinitiate1 As String = ""
                 If (Dstraninfo.Tables(1).Columns.Contains("trtype") = True) Then
                     reinitiate1 = Convert.ToString(Dstraninfo.Tables(1).Rows(0)("trtype")).ToUpper()
@@ -486,9 +486,9 @@ Partial Public Class GetData
                 ' while the folio branch above records one for every type.
                 If (reinitiate1.ToUpper() <> "PAUS") Then
                     If (Distflag.ToUpper() = "G") Then
-                        Save_distnotofications(srcfolio, todayMmDdYyyy.ToString(), TransType, TransType, "Authorisation required for RM Initiated   " & TransType & " Transaction - Ref " & PayRefNo, txndatetimenew, userid, accno, PayRefNo, logstring, pangno, url, Os)
+                        Save_distnotofications(srcfolio, todayMmDdYyyy, TransType, TransType, "Authorisation required for RM Initiated   " & TransType & " Transaction - Ref " & PayRefNo, txndatetimenew, userid, accno, PayRefNo, logstring, pangno, url, Os)
                     Else
-                        Save_distnotofications(srcfolio, todayMmDdYyyy.ToString(), TransType, TransType, "Authorisation required for Distributor Initiated " & TransType & " Transaction – Ref " & PayRefNo, txndatetimenew, userid, accno, PayRefNo, logstring, pangno, url, Os)
+                        Save_distnotofications(srcfolio, todayMmDdYyyy, TransType, TransType, "Authorisation required for Distributor Initiated " & TransType & " Transaction – Ref " & PayRefNo, txndatetimenew, userid, accno, PayRefNo, logstring, pangno, url, Os)
                     End If
                 End If
             End If

@@ -32,7 +32,6 @@ Partial Public Class GetData
             Dim debtAUM_ As Integer = If(debtAUM = "", 0, debtAUM)
             Dim totalAUM_ As Integer = If(totalAUM = "", 0, totalAUM)
 
-            Dim dsResult As DataSet
             Dim Ds As New DataSet()
 
             Dim cmdSQL As New SqlCommand
@@ -175,9 +174,7 @@ Partial Public Class GetData
             End If
 
 
-            dsResult = Ds
-
-            Return dsResult
+            Return Ds
         Catch ex As Exception
             Dim Result As String = Reqno
             WriteLog_WithRef(Reqno, ex.Message, ex.Source, CDate(Date.Now.ToString), "miraeonline_distributorlinks_generate", Result)
@@ -193,7 +190,6 @@ Partial Public Class GetData
     ''' </summary>
     Public Function GetBankByIFSCorMICR(ByVal Reqno As String, ByVal ifsc As String, ByVal micr As String) As DataSet
         Try
-            Dim dsResult As DataSet
             Dim Ds As New DataSet()
 
             Dim kbfconnstring As String = ConfigurationManager.AppSettings("kbolt").ToString
@@ -214,9 +210,7 @@ Partial Public Class GetData
             Else
                 Ds.Tables(0).TableName = "Dtinformation"
             End If
-            dsResult = Ds
-
-            Return dsResult
+            Return Ds
         Catch ex As Exception
             Dim Result As String = Reqno
             WriteLog_WithRef(Reqno, ex.Message, ex.Source, CDate(Date.Now.ToString), "wb99_Taltevia_getBankByIFSCorMICR", Result)

@@ -299,7 +299,7 @@ Partial Public Class GetData
             iMsg.To = strmailid
             ' BCC comes from the TalteviaBccMailids setting. A missing setting throws a
             ' NullReferenceException on ToString before anything is sent.
-            iMsg.bcc = TalteVia_footer.ToString()
+            iMsg.bcc = TalteVia_footer
 
             ' Both values repeat en_ihno, which was already read without a guard above. The column
             ' is therefore present whenever this point is reached.

@@ -252,10 +252,10 @@ Partial Public Class GetData
                 client.Port = Convert.ToInt32(ConfigurationManager.AppSettings("smtpserverport").ToString)
                 If credential = "" Then
                     client.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserName").ToString, ConfigurationManager.AppSettings("smtpPassword").ToString)
-                    Content = Content + "|Port =" & client.Port.ToString + "|Username =" & CType(client.Credentials, NetworkCredential).UserName.ToString.ToString + "|Password =" & "****"
+                    Content = Content + "|Port =" & client.Port.ToString + "|Username =" & CType(client.Credentials, NetworkCredential).UserName.ToString + "|Password =" & "****"
                 ElseIf credential = "89" Then
                     client.Credentials = New NetworkCredential(ConfigurationManager.AppSettings("smtpUserNamecomfal89").ToString, ConfigurationManager.AppSettings("smtpPasswordcomfal89").ToString)
-                    Content = Content + "|Port =" & client.Port.ToString + "|Username =" & CType(client.Credentials, NetworkCredential).UserName.ToString.ToString + "|Password =" & "****"
+                    Content = Content + "|Port =" & client.Port.ToString + "|Username =" & CType(client.Credentials, NetworkCredential).UserName.ToString + "|Password =" & "****"
                 End If
                 client.EnableSsl = True
                 msg.From = New MailAddress(ConfigurationManager.AppSettings("ElvonexEmailId_New1").ToString)

@@ -232,7 +232,7 @@ Partial Public Class GetData
                     SmtpObj.Send(sendMailMsg)
                     End Using
                 Finally
-                    If sendMailMsg IsNot Nothing Then DirectCast(sendMailMsg, IDisposable).Dispose()
+                    If sendMailMsg IsNot Nothing Then sendMailMsg.Dispose()
                 End Try
             End If
             Return ds3

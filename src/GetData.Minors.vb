@@ -58,10 +58,10 @@ Partial Public Class GetData
             If dob <> "" Then
                 ' Rejoins the first three slash-separated parts in their original order, so
                 ' "05/11/2010/x" becomes "05/11/2010". Fewer than three parts throws.
-                dob = dob.Split("/")(0).ToString + "/" + dob.Split("/")(1).ToString + "/" + dob.Split("/")(2).ToString
+                dob = dob.Split("/")(0) + "/" + dob.Split("/")(1) + "/" + dob.Split("/")(2)
             End If
             If foliocreatdt <> "" Then
-                foliocreatdt = foliocreatdt.Split("/")(0).ToString + "/" + foliocreatdt.Split("/")(1).ToString + "/" + foliocreatdt.Split("/")(2).ToString
+                foliocreatdt = foliocreatdt.Split("/")(0) + "/" + foliocreatdt.Split("/")(1) + "/" + foliocreatdt.Split("/")(2)
             End If
 
             con = New SqlConnection(TamperProofStringDecode(ConfigurationManager.AppSettings("KBOLT").ToString(), "KBCONSTR"))
@@ -141,10 +141,10 @@ Partial Public Class GetData
                 ' Swaps the first two slash-separated parts, so "25/03/2023" is sent as
                 ' "03/25/2023". Input needs at least three parts. With fewer, the indexing throws,
                 ' the catch logs it and returns error code 100. Parts after the third are dropped.
-                frmdt = frmdt.Split("/")(1).ToString + "/" + frmdt.Split("/")(0).ToString + "/" + frmdt.Split("/")(2).ToString
+                frmdt = frmdt.Split("/")(1) + "/" + frmdt.Split("/")(0) + "/" + frmdt.Split("/")(2)
             End If
             If todt <> "" Then
-                todt = todt.Split("/")(1).ToString + "/" + todt.Split("/")(0).ToString + "/" + todt.Split("/")(2).ToString
+                todt = todt.Split("/")(1) + "/" + todt.Split("/")(0) + "/" + todt.Split("/")(2)
             End If
 
             Using Cursql_ins As New SqlConnection(TamperProofStringDecode(constr1, "KBCONSTR"))

@@ -225,9 +225,9 @@ Partial Public Class GetData
             adpt1.SelectCommand.Parameters.Add("@i_Fund", SqlDbType.VarChar).Value = Fund
             ' The reordered text is converted to DateTime only when the command runs; text that
             ' does not parse as a date throws inside Fill and ends in the error result.
-            adpt1.SelectCommand.Parameters.Add("@i_Fromdt", SqlDbType.DateTime).Value = System.Convert.ToString(i_frmDt)
-            adpt1.SelectCommand.Parameters.Add("@i_Todt", SqlDbType.DateTime).Value = System.Convert.ToString(i_toDt)
-            adpt1.SelectCommand.Parameters.Add("@i_Remarks", SqlDbType.VarChar).Value = System.Convert.ToString(i_remarks)
+            adpt1.SelectCommand.Parameters.Add("@i_Fromdt", SqlDbType.DateTime).Value = i_frmDt
+            adpt1.SelectCommand.Parameters.Add("@i_Todt", SqlDbType.DateTime).Value = i_toDt
+            adpt1.SelectCommand.Parameters.Add("@i_Remarks", SqlDbType.VarChar).Value = i_remarks
             ' The log row always records "N", "Mobile App" and "Normal SOA" here, whatever the
             ' caller passes in i_Detail, i_Source or i_soatype.
             adpt1.SelectCommand.Parameters.Add("@i_Detailed", SqlDbType.VarChar).Value = "N"
@@ -238,7 +238,7 @@ Partial Public Class GetData
             adpt1.SelectCommand.Parameters.Add("@i_branch", SqlDbType.VarChar).Value = i_branch
             adpt1.SelectCommand.Parameters.Add("@i_language", SqlDbType.VarChar).Value = i_language
             adpt1.SelectCommand.Parameters.Add("@i_soatype", SqlDbType.VarChar).Value = "Normal SOA"
-            adpt1.SelectCommand.Parameters.Add("@i_Acno", SqlDbType.VarChar).Value = Convert.ToString(i_acno)
+            adpt1.SelectCommand.Parameters.Add("@i_Acno", SqlDbType.VarChar).Value = i_acno
             adpt1.SelectCommand.Parameters.Add("@i_Sch", SqlDbType.VarChar).Value = i_scheme
             adpt1.SelectCommand.Parameters.Add("@i_Pln", SqlDbType.VarChar).Value = i_plan
             adpt1.SelectCommand.Parameters.Add("@i_Opt", SqlDbType.VarChar).Value = i_option

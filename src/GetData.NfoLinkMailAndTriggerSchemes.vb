@@ -107,7 +107,7 @@ Partial Public Class GetData
                     objCDO.From = strSmailid
                 End If
                 objCDO.To = agentemail
-                objCDO.bcc = bccmailid.ToString()
+                objCDO.bcc = bccmailid
 
                 If invdistflag.ToUpper = "G" Then
                     objCDO.subject = "NorvaNix KboltGo NFO link"

@@ -126,7 +126,7 @@ Partial Public Class GetData
                 .Parameters.Add("@euinDeclaration", SqlDbType.VarChar, 150).Value = euinDeclaration
                 ' Only spaces are trimmed here. A Nothing frequency throws before the command
                 ' runs.
-                .Parameters.Add("@frequency", SqlDbType.VarChar, 150).Value = frequency.Trim(" ").ToString()
+                .Parameters.Add("@frequency", SqlDbType.VarChar, 150).Value = frequency.Trim(" ")
 
                 .Parameters.Add("@SIPday", SqlDbType.VarChar, 150).Value = SIPday
                 .Parameters.Add("@NoofInstalment", SqlDbType.VarChar, 150).Value = NoofInstalment
@@ -138,11 +138,11 @@ Partial Public Class GetData
                 ' parts throws, which ends in error code 100.
                 If SIPStartDate <> "" Then
                     Dim StrArr() As String = New String(4) {}
-                    StrArr(0) = SIPStartDate.Split("/")(1).ToString()
+                    StrArr(0) = SIPStartDate.Split("/")(1)
                     StrArr(1) = "/"
-                    StrArr(2) = SIPStartDate.Split("/")(0).ToString()
+                    StrArr(2) = SIPStartDate.Split("/")(0)
                     StrArr(3) = "/"
-                    StrArr(4) = SIPStartDate.Split("/")(2).ToString()
+                    StrArr(4) = SIPStartDate.Split("/")(2)
 
                     SIPStartDate = String.Concat(StrArr)
 
@@ -154,11 +154,11 @@ Partial Public Class GetData
                 ' out when blank.
                 If SIPEndDate <> "" Then
                     Dim StrArr() As String = New String(4) {}
-                    StrArr(0) = SIPEndDate.Split("/")(1).ToString()
+                    StrArr(0) = SIPEndDate.Split("/")(1)
                     StrArr(1) = "/"
-                    StrArr(2) = SIPEndDate.Split("/")(0).ToString()
+                    StrArr(2) = SIPEndDate.Split("/")(0)
                     StrArr(3) = "/"
-                    StrArr(4) = SIPEndDate.Split("/")(2).ToString()
+                    StrArr(4) = SIPEndDate.Split("/")(2)
 
                     SIPEndDate = String.Concat(StrArr)
                     .Parameters.Add("@SIPEndDate", SqlDbType.DateTime, 150).Value = SIPEndDate

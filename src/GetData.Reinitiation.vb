@@ -193,12 +193,12 @@ Partial Public Class GetData
             PrepareMail_TalteviaDIT_Inv_Reinitiate(Dstraninfo, Ds, "", "pk12354", Url, PAn, Os, UserType, Otp)
             If (Dstraninfo.Tables(1).Columns.Contains("dd_Distributor")) Then
 
-                arncode = Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_Distributor")).ToUpper.ToString()
+                arncode = Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_Distributor")).ToUpper()
             End If
 
             If (Dstraninfo.Tables(1).Columns.Contains("arncode")) Then
 
-                arncode = Convert.ToString(Dstraninfo.Tables(1).Rows(0)("arncode")).ToUpper.ToString()
+                arncode = Convert.ToString(Dstraninfo.Tables(1).Rows(0)("arncode")).ToUpper()
             End If
 
             If (Dstraninfo.Tables(1).Columns.Contains("dd_entby")) Then

@@ -211,15 +211,13 @@ Partial Public Class GetData
             ' swapped, so "x/y/z" is sent as "y/x/z". With fewer than three parts, Split indexing
             ' throws and the caller gets error code 100.
             If os.ToUpper = "ANDROID" And indistflag.ToUpper = "A" Then
-                Dim termdt_input As String
                 Dim strings As String() = New String(4) {}
-                strings(0) = termdt.Split(New Char() {"/"c})(1).ToString()
+                strings(0) = termdt.Split(New Char() {"/"c})(1)
                 strings(1) = "/"
-                strings(2) = termdt.Split(New Char() {"/"c})(0).ToString()
+                strings(2) = termdt.Split(New Char() {"/"c})(0)
                 strings(3) = "/"
-                strings(4) = termdt.Split(New Char() {"/"c})(2).ToString()
-                termdt_input = String.Concat(strings)
-                termdt = termdt_input
+                strings(4) = termdt.Split(New Char() {"/"c})(2)
+                termdt = String.Concat(strings)
                 Sqladapater.SelectCommand.Parameters.Add("@i_termdt", SqlDbType.VarChar, 25).Value = termdt
             Else
                 Sqladapater.SelectCommand.Parameters.Add("@i_termdt", SqlDbType.VarChar, 25).Value = termdt

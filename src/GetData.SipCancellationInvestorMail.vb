@@ -85,7 +85,7 @@ Partial Public Class GetData
 
             ' A blank lname makes the greeting fall back to "Investor".
             taxpayerName = If(dsgetdata.Tables(1).Rows(0)("lname").ToString() <> "", dsgetdata.Tables(1).Rows(0)("lname").ToString(), "")
-            ihno = CType(dsgetdata.Tables(1).Rows(0)("ihno").ToString(), String)
+            ihno = dsgetdata.Tables(1).Rows(0)("ihno").ToString()
             ' entdate is parsed in the server's current culture and printed in a fixed 12-hour
             ' invariant format. For example, 14:05:09 becomes "02:05:09 PM". A value that fails to
             ' parse throws, and no mail is sent.
@@ -316,7 +316,7 @@ Partial Public Class GetData
                 ' throwing.
                 iMsg.bcc = ConfigurationManager.AppSettings("TalteviaBccMailids")
             Else
-                iMsg.bcc = frmEmailBcc.ToString()
+                iMsg.bcc = frmEmailBcc
             End If
             ' appno and ihno feed the subject and every log entry. If a column is absent, the
             ' value stays "".

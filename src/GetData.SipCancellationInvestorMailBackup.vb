@@ -282,7 +282,7 @@ Partial Public Class GetData
             ' the same address.
             cdoMessage.From = frmEmailid_distributor
             cdoMessage.To = email
-            cdoMessage.bcc = LinkMailBCC.ToString()
+            cdoMessage.bcc = LinkMailBCC
 
             ' appno and hno are read only if their columns exist and otherwise stay empty. appno
             ' is used as the reference in the subject.

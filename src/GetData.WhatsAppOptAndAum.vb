@@ -224,7 +224,7 @@ Partial Public Class GetData
         Try
 
             System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Ssl3
-            System.Net.ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType)
+            System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
             Dim URL As String = System.Configuration.ConfigurationManager.AppSettings("WhatsappURL") & "consent/manage/"
             Dim request As HttpWebRequest = HttpWebRequest.Create(URL)
@@ -324,7 +324,7 @@ Partial Public Class GetData
         Try
 
             System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Ssl3
-            System.Net.ServicePointManager.SecurityProtocol = CType(3072, SecurityProtocolType)
+            System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
             Dim URL As String = System.Configuration.ConfigurationManager.AppSettings("WhatsappURL") & "consent/"
 

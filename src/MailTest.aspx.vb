@@ -42,9 +42,9 @@ Partial Public Class MailTest
                     SmtpClients.Send(MailMessage)
 					End Using
 					emailstatus = CStr(MailMessage.DeliveryNotificationOptions)
-					Response.Write("emailstatus" + emailstatus.ToString())
+					Response.Write("emailstatus" + emailstatus)
 					If emailstatus = "0" Then
-						Response.Write("emailstatus" + emailstatus.ToString())
+						Response.Write("emailstatus" + emailstatus)
 						Dim dt As New DataTable
 						dt.Columns.Add("Error_Code")
 						dt.Columns.Add("Error_Message")
@@ -107,9 +107,9 @@ Partial Public Class MailTest
 
                     SmtpClients.Send(MailMessage)
                     emailstatus = CStr(MailMessage.DeliveryNotificationOptions)
-                    Response.Write("emailstatus" + emailstatus.ToString())
+                    Response.Write("emailstatus" + emailstatus)
                     If emailstatus = "0" Then
-                        Response.Write("emailstatus" + emailstatus.ToString())
+                        Response.Write("emailstatus" + emailstatus)
                         Dim dt As New DataTable
                         dt.Columns.Add("Error_Code")
                         dt.Columns.Add("Error_Message")

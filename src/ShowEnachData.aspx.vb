@@ -221,7 +221,7 @@ Public Class ShowEnachData
             Dim Pan As String = txtpan.Text
             Dim Contact As String = txtcontact.Text
             Dim Mail As String = txtmail.Text
-            Dim Bankname As String = ddlBankNames.SelectedValue.Split("|")(0).ToString
+            Dim Bankname As String = ddlBankNames.SelectedValue.Split("|")(0)
             Dim IFSc As String = txtifsc.Text
             If Not txtmaxamount.Text = "" Then Maxamount = txtmaxamount.Text
             Dim Stdt As String = txtstdt.Text
@@ -260,8 +260,8 @@ Public Class ShowEnachData
             If keyvals(0) <> "" Then bankname = keyvals(0)
             If keyvals(1) <> "" Then ifsc = keyvals(3)
             If keyvals(2) <> "" Then acno = keyvals(2)
-            txtbankacno.Text = acno.ToString
-            txtifsc.Text = ifsc.ToString
+            txtbankacno.Text = acno
+            txtifsc.Text = ifsc
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "BILLDESKenach__BINDFIELDS", "")
         End Try

@@ -93,8 +93,8 @@ Public Class ShowEnachData_New
                 ddlBankNames.DataTextField = "bankname"
                 ddlBankNames.DataValueField = "KeyVal"
                 ddlBankNames.DataBind()
-                txtifsc.Text = fundcode.Split("|")(3).ToString()
-                txtbankacno.Text = fundcode.Split("|")(2).ToString()
+                txtifsc.Text = fundcode.Split("|")(3)
+                txtbankacno.Text = fundcode.Split("|")(2)
 
             End If
         Catch ex As Exception
@@ -237,7 +237,7 @@ Public Class ShowEnachData_New
             Dim fundpan As String = txtpan.Text
             Dim fundcontact As String = txtcontact.Text
             Dim fundmail As String = txtmail.Text
-            Dim fundbankname As String = ddlBankNames.SelectedValue.Split("|")(0).ToString
+            Dim fundbankname As String = ddlBankNames.SelectedValue.Split("|")(0)
             Dim fundifsc As String = txtifsc.Text
             If Not txtmaxamount.Text = "" Then Maxamount = txtmaxamount.Text
             Dim fundstartdate As String = txtstdt.Text
@@ -283,8 +283,8 @@ Public Class ShowEnachData_New
             If Not arrBankname(0) = "" Then bankname = arrBankname(0)
             If Not arrBankname(1) = "" Then fundcode = arrBankname(3)
             If Not arrBankname(2) = "" Then accno = arrBankname(2)
-            txtbankacno.Text = accno.ToString
-            txtifsc.Text = fundcode.ToString
+            txtbankacno.Text = accno
+            txtifsc.Text = fundcode
         Catch ex As Exception
             objGetdata.WriteLog(ex.Message, ex.Source, Date.Now.ToString, "BILLDESKenach__BINDFIELDS", "")
         End Try

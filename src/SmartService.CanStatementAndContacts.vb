@@ -69,10 +69,10 @@ Partial Public Class SmartService
             Dim Tomnth As String
             Dim checkstring As String
 
-            checkstring = (Convert.ToString(Split(fromdt.ToString(), "/")(1)))
+            checkstring = Split(fromdt, "/")(1)
             Frommnth = ""
 
-            Select Case CStr(checkstring)
+            Select Case checkstring
                 Case "01", "1"
                     Frommnth = "Jan"
                 Case "02", "2"
@@ -100,10 +100,10 @@ Partial Public Class SmartService
             End Select
 
 
-            Dim Secondstring As String = (Convert.ToString(Split(tod, "/")(1)))
+            Dim Secondstring As String = Split(tod, "/")(1)
             Tomnth = ""
 
-            Select Case CStr(Secondstring)
+            Select Case Secondstring
                 Case "01", "1"
                     Tomnth = "Jan"
                 Case "02", "2"
@@ -129,9 +129,9 @@ Partial Public Class SmartService
                 Case "12"
                     Tomnth = "Dec"
             End Select
-            Dim resultfrmdt As String = (Convert.ToString(Split(fromdt, "/")(0)) & "-" & Frommnth & "-" + Convert.ToString(Split(fromdt, "/")(2)))
+            Dim resultfrmdt As String = Split(fromdt, "/")(0) & "-" & Frommnth & "-" + Split(fromdt, "/")(2)
 
-            Dim resulttodt As String = (Convert.ToString(Split(tod, "/")(0)) & "-" & Tomnth & "-" + Convert.ToString(Split(tod, "/")(2)))
+            Dim resulttodt As String = Split(tod, "/")(0) & "-" & Tomnth & "-" + Split(tod, "/")(2)
             Timeperiod = i_TimePeriod
             stramccode = i_StatementType
 

@@ -186,25 +186,21 @@ Partial Public Class SmartService
                         End If
                     Else
                         Dim serialize As New JavaScriptSerializer()
-                        Dim finalresponse As String = serialize.Serialize(ToDictionary(ds_error))
-                        Return finalresponse
+                        Return serialize.Serialize(ToDictionary(ds_error))
                     End If
                 Else
                     Dim serialize As New JavaScriptSerializer()
                     ' Admin rejection (101), the empty-credential case (103) and exceptions (115)
                     ' in this method write no response log row.
-                    Dim finalresponse As String = serialize.Serialize(ToDictionary(obj1.GetErrorcode(101, "Invalid Admin Login UserName/Password")))
-                    Return finalresponse
+                    Return serialize.Serialize(ToDictionary(obj1.GetErrorcode(101, "Invalid Admin Login UserName/Password")))
                 End If
             Else
                 Dim serialize As New JavaScriptSerializer()
-                Dim finalresponse As String = serialize.Serialize(ToDictionary(obj1.GetErrorcode(103, "The Login UserName/Password is Empty")))
-                Return finalresponse
+                Return serialize.Serialize(ToDictionary(obj1.GetErrorcode(103, "The Login UserName/Password is Empty")))
             End If
         Catch ex As Exception
             Dim serialize As New JavaScriptSerializer()
-            Dim finalresponse As String = serialize.Serialize(ToDictionary(obj1.GetErrorcode(Errorcode.Code0115, ex.Message)))
-            Return finalresponse
+            Return serialize.Serialize(ToDictionary(obj1.GetErrorcode(Errorcode.Code0115, ex.Message)))
         End Try
     End Function
 #End Region

@@ -144,7 +144,7 @@ Partial Public Class SmartService
                     If value = "" Then
                         value = "FAILED"
                     Else
-                        value = "https://ekyc.example/Partner_withckyc_fp_otp.aspx?requestid=" + value.ToString
+                        value = "https://ekyc.example/Partner_withckyc_fp_otp.aspx?requestid=" + value
                     End If
                     Return value.Trim
                 Else

@@ -203,8 +203,7 @@ Partial Public Class SmartService
             responsestring = Preparereqrespstring(methodname, arrstr, arrstr1)
             dsreq = obj.SmartService_InserLogRequest(obj1.Decode(testFund), responsestring, "", "", "REQ", "Y")
             Dim dschk As DataSet = Checkvalidadmin_imei(arrstr, arrstr1)
-            Dim res As String = obj.TestMail(email, content, credential)
-            Return res
+            Return obj.TestMail(email, content, credential)
         Catch ex As Exception
             Dim testFund As String = "test"
             serialize = New JavaScriptSerializer

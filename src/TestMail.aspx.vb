@@ -41,9 +41,9 @@ Partial Public Class TestMail
                     SmtpClients.Send(MailMessage)
                     End Using
                     emailstatus = CStr(MailMessage.DeliveryNotificationOptions)
-                    Response.Write("emailstatus" + emailstatus.ToString())
+                    Response.Write("emailstatus" + emailstatus)
                     If emailstatus = "0" Then
-                        Response.Write("emailstatus" + emailstatus.ToString())
+                        Response.Write("emailstatus" + emailstatus)
                         Dim dt As New DataTable
                         dt.Columns.Add("Error_Code")
                         dt.Columns.Add("Error_Message")

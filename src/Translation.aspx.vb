@@ -36,8 +36,7 @@ Public Class Translation
 
             Dim JsonParser As New JavaScriptSerializer()
             Dim JsonParsedResult As JsonData = JsonParser.Deserialize(Of JsonData)(JsonResponse)
-            Dim TranslatedString As String = JsonParsedResult.Data.Translations(0).TranslatedText
-            Return TranslatedString
+            Return JsonParsedResult.Data.Translations(0).TranslatedText
 
         Catch ex As Exception
             Response.Write("<script>alert('translation failed')</script>")

@@ -12,7 +12,6 @@ Public Class VersionUpdate
     <WebMethod(EnableSession:=True)>
     Public Shared Function Version_Update(ByVal version As String) As String
         Dim objGetData = New GetData
-        Dim Message = objGetData.VersionUpdate(version)
-        Return Message
+        Return objGetData.VersionUpdate(version)
     End Function
 End Class

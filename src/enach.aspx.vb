@@ -24,7 +24,7 @@ Partial Public Class enach
             Randomize()
             Dim rand As Integer = Rnd(1) * 10000
             Dim MilliSec As String = TimeOfDay.Minute.ToString + TimeOfDay.Second.ToString
-            Dim requestORDid = rand.ToString + MilliSec.ToString
+            Dim requestORDid = rand.ToString + MilliSec
             str = "YOUR_MERCHANT_ID|" & requestORDid.ToString & "|0000000000000001:SB:1000.00:Max:20200801:20230901:ADHO:NA:100000001:Test Customer:NA:YESB0000943:NA:9000000001:customer@mail.example:N|1.00|YOUR_PRODUCT_ID|NA|NA|INR|DIRECT|R|YOUR_SECURITY_ID|NA|NA|F|100000001|NA|NA|NA|NA|NA|YESB|" & ConfigurationManager.AppSettings("EnachTestRU")
             Dim ConcatString As String = str & "|" & ChecksumValue
             ChecksumValue = objChecksum.GenerateCheckSum(str, ChecksumKey)

@@ -14,7 +14,7 @@ Public Class enachresponse
         End If
         sw = File.AppendText(AppDomain.CurrentDomain.BaseDirectory + "\\LogFileBilldesk\\" + "ErrorFile" + System.DateTime.Now.ToString("ddMMMyyyyhhmmss") + "_" + System.Guid.NewGuid().ToString("N") + ".log")
         Dim str As New Text.StringBuilder("")
-        str.Append("Error Date      :" + Chr(9) + Now & vbNewLine)
+        str.Append("Error Date      :" + vbTab + Now & vbNewLine)
         str.Append("Module          :DATALAYER" & vbNewLine)
         str.Append("User Reqrefno   :" + Reqrefno & vbNewLine)
         str.Append("User Info       :" + ErrDesc & vbNewLine)

@@ -29,10 +29,10 @@ Public Class HostTests
         CallService("ValidatePennyDrop", PennyDrop())
         Dim served = Task.Run(Function() CallService("ValidatePennyDrop", PennyDrop()))   ' a call that reads the settings again after its outside calls
         Threading.Thread.Sleep(150)
-        Assert.Equal(404, StatusOf("http://127.0.0.1:8080/"))
+        Assert.Equal(404, StatusOf(PageClient.SiteUrl))
         served.Wait()
         For i As Integer = 1 To 120   ' other pages: the settings already read for each page give way to a fresh read
-            StatusOf("http://127.0.0.1:8080/NoSuchPage" & i & ".aspx")
+            StatusOf(PageClient.SiteUrl & "NoSuchPage" & i & ".aspx")
         Next
         Assert.Equal("0", Login())
     End Sub

@@ -40,7 +40,7 @@ Public Module ServiceClient
 
     ''' <summary>A column of a row of a table in an answer, as text.</summary>
     Public Function Cell(ByVal answer As Dictionary(Of String, Object), ByVal table As String, ByVal column As String, Optional ByVal row As Integer = 0) As String
-        Return CStr(answer(table)(row)(column).ToString())
+        Return answer(table)(row)(column).ToString()
     End Function
 
     ''' <summary>The messages the SMTP stand-in received since the program started.</summary>

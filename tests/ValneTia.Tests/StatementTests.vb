@@ -39,7 +39,7 @@ Public Class StatementTests
         Dim ok = CallService("InsertAcst_Ktrackgo_New", Admin().Concat({"Fund", "117", "Acno", "1170001002", "Sch", "TS", "Pln", "RG", "Opt", "GR", "Userid", "meena.iyer", "Fromdate", "04/01/2026", "Todate", "11/30/2026", "Remarks", "", "Detailed", "N", "Refno", "", "Requestedby", "I", "IdProof", "", "IdproofSubmitted", "", "Source", "KTRACKGO", "Macid", "", "Macip", "", "Branch", "WEB", "Language", "EN", "SoaType", "N", "MailBack", "Y", "MailId", "meena.iyer@example.com"}).ToArray())
         Assert.Equal("0", Cell(ok, "Dtinformation", "Error_Code"))
         Dim link As String = Cell(ok, "Dtinformation", "FilePath")
-        Assert.StartsWith("http://127.0.0.1:8080/KtrackGo_Statements/1171170001002", link)
+        Assert.StartsWith(PageClient.SiteUrl & "KtrackGo_Statements/1171170001002", link)
         Dim pdf As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "src", "KtrackGo_Statements", link.Substring(link.LastIndexOf("/") + 1))
         Dim text As String = PdfText(pdf)
         Assert.Contains("Folio 1170001002 - Meena Iyer", text)
