@@ -424,7 +424,7 @@ Public Class CapitalGainsByFolio1
         Return ds
     End Function
     Public Function insertdata(ByVal reqid As String, ByVal fundcode As String, ByVal folio As String, ByVal stdt As String, ByVal tdt As String, ByVal pswd As String, ByVal sttime As String, ByVal enddt As String, ByVal reqtype As String) As DataSet
-        Dim ds122 As New DataSet
+        Dim result As New DataSet
         Dim logdate As String = System.DateTime.Now.ToString
         Dim conStr As String
         Dim decodecon As String
@@ -462,10 +462,10 @@ Public Class CapitalGainsByFolio1
             con1.Open()
 
             dataadp1.SelectCommand = com1
-            dataadp1.Fill(ds122)
+            dataadp1.Fill(result)
 
 
-            Return ds122
+            Return result
         Catch ex As Exception
             Throw ex
         End Try

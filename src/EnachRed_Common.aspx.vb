@@ -110,13 +110,13 @@ Partial Public Class EnachRed_Common
 
             ConStr1 = en_ihno
             btnConfirmpay.Attributes.Add("Onclick", "javascript:sebi();")
-            Dim Fnres_Table As String
+            Dim environmentFlag As String
             Constr = ""
 
-            Fnres_Table = ConfigurationManager.AppSettings("EnviUATFlag_Enach")
+            environmentFlag = ConfigurationManager.AppSettings("EnviUATFlag_Enach")
             ' In UAT the account, IFSC and bank id are replaced before signing, so the signed
             ' request carries these fixed values.
-            If Fnres_Table = "UAT" Then
+            If environmentFlag = "UAT" Then
 
                 accno = "025199000004061"
                 ifsc = "YESB0000410"
@@ -154,9 +154,9 @@ Partial Public Class EnachRed_Common
             Dim obj1 As New EncodingDecoding
             Dim ds As New DataSet
             Dim sqlcmd As New SqlClient.SqlCommand
-            Dim Fnres_Table As String
-            Fnres_Table = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Dim objcon As New SqlConnection(obj1.TamperProofStringDecode(Fnres_Table, "KBCONSTR"))
+            Dim encodedConnection As String
+            encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim objcon As New SqlConnection(obj1.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim da As New SqlDataAdapter("ktrack_get_enachbilldeskvalues", objcon)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             ' The reference number is decoded before it reaches the procedure and is sent as a

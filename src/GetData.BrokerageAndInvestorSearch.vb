@@ -23,10 +23,10 @@ Partial Public Class GetData
             Dim Da As SqlDataAdapter
             Dim obj_encoder As New EncodingDecoding
             Ds = New DataSet
-            strsql = ConfigurationManager.AppSettings("mfdwebSecondary").ToString()
+            encodedConnection = ConfigurationManager.AppSettings("mfdwebSecondary").ToString()
             ' Connection strings are kept encoded in app settings and decoded with the "KBCONSTR"
             ' key before use.
-            Con = New SqlClient.SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            Con = New SqlClient.SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Da = New SqlClient.SqlDataAdapter("KTrack_Smartservice_BROKDetailsV14", Con)
             Da.SelectCommand.CommandType = CommandType.StoredProcedure
             Da.SelectCommand.Parameters.Add("@i_Fund", SqlDbType.VarChar, 150).Value = Fund
@@ -78,8 +78,8 @@ Partial Public Class GetData
             Dim Da As SqlDataAdapter
             Dim obj_encoder As New EncodingDecoding
             Ds = New DataSet
-            strsql = ConfigurationManager.AppSettings("mfdweb").ToString()
-            Con = New SqlClient.SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            encodedConnection = ConfigurationManager.AppSettings("mfdweb").ToString()
+            Con = New SqlClient.SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Da = New SqlClient.SqlDataAdapter("ValneTia__MobileRepLogVer13", Con)
             Da.SelectCommand.CommandType = CommandType.StoredProcedure
             Da.SelectCommand.Parameters.Add("@Uid", SqlDbType.VarChar, 150).Value = iUserId

@@ -156,10 +156,10 @@ Partial Public Class GetData
 
             Dim Ds As New DataSet
             Dim cmdReq As New SqlCommand
-            strsql = System.Configuration.ConfigurationManager.AppSettings("RMF").ToString()
+            encodedConnection = System.Configuration.ConfigurationManager.AppSettings("RMF").ToString()
             ' The app setting holds an encoded connection string that is decoded with the
             ' "KBCONSTR" key before use. Fill opens and closes the connection itself.
-            Dim ReqConn = New SqlConnection(utility.TamperProofStringDecode(strsql, "KBCONSTR"))
+            Dim ReqConn = New SqlConnection(utility.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
 
             Dim ReqAdp As New SqlDataAdapter("ktrack_LoadCaptionMaster", ReqConn)
 
@@ -222,8 +222,8 @@ Partial Public Class GetData
 
             Dim Ds As DataSet
             Dim cmdReq As New SqlCommand
-            strsql = System.Configuration.ConfigurationManager.AppSettings("mfdweb").ToString()
-            Dim ReqConn = New SqlConnection(utility.TamperProofStringDecode(strsql, "KBCONSTR"))
+            encodedConnection = System.Configuration.ConfigurationManager.AppSettings("mfdweb").ToString()
+            Dim ReqConn = New SqlConnection(utility.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim ReqAdp As New SqlDataAdapter("ValneTia_MobileRequestsVer13", ReqConn)
 
             ReqAdp.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -305,8 +305,8 @@ Partial Public Class GetData
 
             Dim Ds As New DataSet
             Dim cmdReq As New SqlCommand
-            strsql = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString()
-            Dim ReqConn = New SqlConnection(utility.TamperProofStringDecode(strsql, "KBCONSTR"))
+            encodedConnection = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString()
+            Dim ReqConn = New SqlConnection(utility.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
 
             Dim ReqAdp As New SqlDataAdapter("ktrack_get_email_bypan", ReqConn)
 
@@ -348,10 +348,10 @@ Partial Public Class GetData
 
             Dim Ds As New DataSet
             Dim cmdReq As New SqlCommand
-            strsql = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString()
+            encodedConnection = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString()
 
 
-            Dim ReqConn = New SqlConnection(utility.TamperProofStringDecode(strsql, "KBCONSTR"))
+            Dim ReqConn = New SqlConnection(utility.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
 
             Dim ReqAdp As New SqlDataAdapter("ktrack_cams_data", ReqConn)
 
@@ -403,7 +403,7 @@ Partial Public Class GetData
             Dim Ds As New DataSet
 
             Dim cmdReq As New SqlCommand
-            Dim ReqConn = New SqlConnection(utility.TamperProofStringDecode(strsql, "KBCONSTR"))
+            Dim ReqConn = New SqlConnection(utility.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
 
             Dim ReqAdp As New SqlDataAdapter("ktrack_consolidated_portfolio", ReqConn)
 

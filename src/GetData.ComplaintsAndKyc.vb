@@ -22,8 +22,8 @@ Partial Public Class GetData
             Dim objEncode As New EncodingDecoding
             Dim ds As New DataSet
             Dim cmd As New SqlCommand
-            Dim val1 As String = ConfigurationManager.AppSettings("mfdweb").ToString()
-            Dim con As New SqlConnection(TamperProofStringDecode(val1, objEncode.KEY128))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("mfdweb").ToString()
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, objEncode.KEY128))
             Dim Da As New SqlDataAdapter("ValneTia_QryComplaintsV13", con)
             Da.SelectCommand.CommandType = CommandType.StoredProcedure
             ' Each value is sent as VarChar of size 150, so longer strings are cut to 150
@@ -279,8 +279,8 @@ Partial Public Class GetData
             Dim objEncode As New EncodingDecoding
             Dim ds As New DataSet
             Dim cmd As New SqlCommand
-            Dim val1 As String = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Dim con As New SqlConnection(TamperProofStringDecode(val1, objEncode.KEY128))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, objEncode.KEY128))
             Dim Da As New SqlDataAdapter("ktrack_kyc_fundcode_V17", con)
 
 
@@ -318,9 +318,9 @@ Partial Public Class GetData
             Dim ds As New DataSet
             Dim cmd As New SqlCommand
             Dim k_kraFund As String = ""
-            Dim val1 As String = ""
-            val1 = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Dim con As New SqlConnection(TamperProofStringDecode(val1, objEncode.KEY128))
+            Dim encodedConnection As String = ""
+            encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, objEncode.KEY128))
             Dim Da As New SqlDataAdapter("KTRACK_getkrastatus_V17", con)
             Da.SelectCommand.CommandType = CommandType.StoredProcedure
             Da.SelectCommand.Parameters.Add("@Status", SqlDbType.VarChar, 150).Value = Krastatus

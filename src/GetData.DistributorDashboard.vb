@@ -26,8 +26,8 @@ Partial Public Class GetData
             ' The setting holds an encoded string, which is passed through TamperProofStringDecode
             ' with the KBCONSTR key before it is used as a connection string. If the key is
             ' missing, ToString throws, and the catch returns the error reply.
-            Dim conn As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            con = New SqlConnection(GetData.TamperProofStringDecode(conn, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString
+            con = New SqlConnection(GetData.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             da = New SqlDataAdapter("ktrack_TransactionValidation", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             ' With a declared size of 50, longer string values are cut to 50 characters when sent
@@ -85,8 +85,8 @@ Partial Public Class GetData
             ' AppSettings key for its connection string, so each of these funds needs its own
             ' configuration entry.
             If fund = "128" Or fund = "176" Then
-                Dim conn As String = ConfigurationManager.AppSettings(fund).ToString
-                con = New SqlConnection(GetData.TamperProofStringDecode(conn, "KBCONSTR"))
+                Dim encodedConnection As String = ConfigurationManager.AppSettings(fund).ToString
+                con = New SqlConnection(GetData.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
                 da = New SqlDataAdapter("ktrack_SIP_cancel_notallowed", con)
                 da.SelectCommand.CommandType = CommandType.StoredProcedure
                 da.SelectCommand.Parameters.Add("@fund", SqlDbType.VarChar, 50).Value = fund
@@ -150,8 +150,8 @@ Partial Public Class GetData
         Try
 
             Dim cmd As New SqlCommand
-            Dim conn As String = ConfigurationManager.AppSettings("MFDWEB").ToString
-            con = New SqlConnection(GetData.TamperProofStringDecode(conn, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("MFDWEB").ToString
+            con = New SqlConnection(GetData.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             da = New SqlDataAdapter("ValneTia_GetDistMailbackListV13", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             ' Values longer than 10 characters are cut to 10 on the way to the procedure.
@@ -189,8 +189,8 @@ Partial Public Class GetData
         Try
 
             Dim cmd As New SqlCommand
-            Dim conn As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            con = New SqlConnection(GetData.TamperProofStringDecode(conn, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString
+            con = New SqlConnection(GetData.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             da = New SqlDataAdapter("Ktrack_Dist_Dashboard", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             ' No size is given here, so it is taken from the length of the value.
@@ -222,8 +222,8 @@ Partial Public Class GetData
         Try
 
             Dim cmd As New SqlCommand
-            Dim conn As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            con = New SqlConnection(GetData.TamperProofStringDecode(conn, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString
+            con = New SqlConnection(GetData.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             ' The flag is compared without regard to case. G selects the _KB procedure and
             ' anything else selects the standard one. A Nothing flag throws here and ends in the
             ' error reply.
@@ -266,8 +266,8 @@ Partial Public Class GetData
         Try
 
             Dim cmd As New SqlCommand
-            Dim conn As String = ConfigurationManager.AppSettings("KARVYMFS").ToString
-            con = New SqlConnection(GetData.TamperProofStringDecode(conn, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KARVYMFS").ToString
+            con = New SqlConnection(GetData.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             da = New SqlDataAdapter("Ktrack_Dis_Inv_Folios", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             da.SelectCommand.Parameters.Add("@fund", SqlDbType.VarChar, 25).Value = fund
@@ -302,8 +302,8 @@ Partial Public Class GetData
         Try
             ds = New DataSet
             Dim cmd As New SqlCommand
-            Dim conn As String = ConfigurationManager.AppSettings("mfdweb").ToString
-            con = New SqlConnection(GetData.TamperProofStringDecode(conn, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("mfdweb").ToString
+            con = New SqlConnection(GetData.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             da = New SqlDataAdapter("ktrack_mfsd248", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             da.SelectCommand.Parameters.Add("@uid", SqlDbType.VarChar).Value = userId
@@ -370,8 +370,8 @@ Partial Public Class GetData
         Try
 
             Dim cmd As New SqlCommand
-            Dim conn As String = ConfigurationManager.AppSettings("fundwatch").ToString
-            con = New SqlConnection(GetData.TamperProofStringDecode(conn, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("fundwatch").ToString
+            con = New SqlConnection(GetData.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             da = New SqlDataAdapter("KTRACK_DFW_LANDING_PAGE", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             da.SelectCommand.Parameters.Add("@agent", SqlDbType.VarChar).Value = agent
@@ -411,8 +411,8 @@ Partial Public Class GetData
         Dim ds As New DataSet
         Try
             Dim cmd As New SqlCommand
-            Dim conn As String = ConfigurationManager.AppSettings("mfdwebSecondary").ToString
-            con = New SqlConnection(GetData.TamperProofStringDecode(conn, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("mfdwebSecondary").ToString
+            con = New SqlConnection(GetData.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             da = New SqlDataAdapter("KTrack_agentmarkerVer14", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             da.SelectCommand.Parameters.Add("@agent", SqlDbType.VarChar).Value = agent

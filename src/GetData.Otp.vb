@@ -30,8 +30,8 @@ Partial Public Class GetData
             Dim cmdgetdata As New SqlCommand
             ' AppSettings keys are case-insensitive, so "KBOLT" here and "kbolt" below read the
             ' same setting. The stored value is decoded with the key "KBCONSTR" before use.
-            strsql = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Dim con As New SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim dagetdata As New SqlDataAdapter("ktrack_red_guide_load", con)
             dagetdata.SelectCommand.CommandType = CommandType.StoredProcedure
             dagetdata.SelectCommand.Parameters.Add("@text", SqlDbType.VarChar).Value = Text
@@ -88,9 +88,9 @@ Partial Public Class GetData
             Dim Encdec As New EncodingDecoding
             Dim dsgetdata As New DataSet
             Dim cmdgetdata As New SqlCommand
-            Dim strsql As String
-            strsql = ConfigurationManager.AppSettings("MFDWEB").ToString()
-            Dim con As New SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            Dim encodedConnection As String
+            encodedConnection = ConfigurationManager.AppSettings("MFDWEB").ToString()
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim dagetdata As New SqlDataAdapter("KTrack_Mob_InsertSMSLog_V17", con)
             dagetdata.SelectCommand.CommandType = CommandType.StoredProcedure
             dagetdata.SelectCommand.Parameters.Add("@i_Folio", SqlDbType.VarChar, 150).Value = Folio
@@ -163,9 +163,9 @@ Partial Public Class GetData
             ' Only custom fund 176 runs the pre-check procedure, with PAN validation, before
             ' sending. Every other fund goes straight to the common path.
             If customfund = "176" Then
-                Dim strsql As String
-                strsql = ConfigurationManager.AppSettings("MFDWEB").ToString()
-                Dim con2 As New SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+                Dim encodedConnection As String
+                encodedConnection = ConfigurationManager.AppSettings("MFDWEB").ToString()
+                Dim con2 As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
                 Dim dagetdata2 As New SqlDataAdapter("KTrack_Mob_InsertSMSLog_v17_elvonex", con2)
                 dagetdata2.SelectCommand.CommandType = CommandType.StoredProcedure
                 ' The mobile number is sized 12 for this procedure but 150 in the common SMS log.
@@ -237,11 +237,11 @@ Partial Public Class GetData
         End If
 
         If commMod.ToUpper = "M" Or commMod.ToUpper = "B" Then
-            Dim strsql As String
-            strsql = ConfigurationManager.AppSettings("MFDWEB").ToString()
+            Dim encodedConnection As String
+            encodedConnection = ConfigurationManager.AppSettings("MFDWEB").ToString()
             ' This path uses the class-level con, dagetdata and dsgetdata rather than locals.
             ' Calls on the same instance therefore share them.
-            con = New SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            con = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             dsgetdata = New DataSet
             dagetdata = New SqlDataAdapter("KTrack_Mob_InsertSMSLog_V17", con)
             dagetdata.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -303,9 +303,9 @@ Partial Public Class GetData
             Dim Encdec As New EncodingDecoding
             Dim dsgetdata As New DataSet
             Dim cmdgetdata As New SqlCommand
-            Dim strsql As String
-            strsql = ConfigurationManager.AppSettings("MFDWEB").ToString()
-            Dim con As New SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            Dim encodedConnection As String
+            encodedConnection = ConfigurationManager.AppSettings("MFDWEB").ToString()
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim dagetdata As New SqlDataAdapter("KTrack_Mob_InsertSMSLog_V17", con)
             dagetdata.SelectCommand.CommandType = CommandType.StoredProcedure
             dagetdata.SelectCommand.Parameters.Add("@i_Folio", SqlDbType.VarChar, 150).Value = ""
@@ -360,9 +360,9 @@ Partial Public Class GetData
             Dim Encdec As New EncodingDecoding
             Dim dsinvtransdata As New DataSet
             Dim cmdinvtransdata As New SqlCommand
-            Dim strsql As String
-            strsql = ConfigurationManager.AppSettings("kbolt").ToString()
-            Dim con As New SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            Dim encodedConnection As String
+            encodedConnection = ConfigurationManager.AppSettings("kbolt").ToString()
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim dainvtransdata As New SqlDataAdapter("KTRACK_getNotifications_Destributor", con)
             dainvtransdata.SelectCommand.CommandType = CommandType.StoredProcedure
             dainvtransdata.SelectCommand.Parameters.Add("@pan", SqlDbType.VarChar, 50).Value = Pan
@@ -406,11 +406,11 @@ Partial Public Class GetData
 
             Dim dsinvtransdata As New DataSet
             Dim cmdinvtransdata As New SqlCommand
-            Dim strsql As String
+            Dim encodedConnection As String
 
 
-            strsql = ConfigurationManager.AppSettings("karvymfs").ToString()
-            Dim con As New SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            encodedConnection = ConfigurationManager.AppSettings("karvymfs").ToString()
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
 
             Dim dainvtransdata As New SqlDataAdapter("KTRACK_Primarypancheck", con)
             dainvtransdata.SelectCommand.CommandType = CommandType.StoredProcedure

@@ -147,8 +147,8 @@ Partial Public Class GetData
         Try
             Dim dsUserDetail As New DataSet()
             Dim cmd As New SqlCommand()
-            Dim APPSETTINGNAME As String = ConfigurationManager.AppSettings("MFDWEB").ToString()
-            Dim connection As New SqlConnection(TamperProofStringDecode(APPSETTINGNAME, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("MFDWEB").ToString()
+            Dim connection As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim Sqladp = New SqlDataAdapter("KTrack_Smartservice_GetNav14_V17", connection)
             Sqladp.SelectCommand.CommandType = CommandType.StoredProcedure
             Sqladp.SelectCommand.Parameters.Add("@i_ReqBy", SqlDbType.VarChar, 150).Value = i_ReqBy
@@ -187,8 +187,8 @@ Partial Public Class GetData
         Try
             Dim dsUserDetail As New DataSet()
             Dim cmd As New SqlCommand()
-            Dim APPSETTINGNAME As String = ConfigurationManager.AppSettings("KARVYMFS").ToString()
-            Dim connection As New SqlConnection(TamperProofStringDecode(APPSETTINGNAME, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KARVYMFS").ToString()
+            Dim connection As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim Sqladp = New SqlDataAdapter("ValneTia_getChangepasswordVer13_V17", connection)
             Sqladp.SelectCommand.Parameters.Add("@i_Userid", SqlDbType.VarChar, 150).Value = userid
             Sqladp.SelectCommand.Parameters.Add("@i_newpassword", SqlDbType.VarChar, 150).Value = newpassword
@@ -213,8 +213,8 @@ Partial Public Class GetData
         End Try
     End Function
     Public Function GetIsDemat(ByVal Fund As String, ByVal Scheme As String, ByVal Plan As String, ByVal Acno As String) As String
-        Dim APPSETTINGNAME As String = ConfigurationManager.AppSettings(Trim(Fund)).ToString()
-        Dim con As New SqlConnection(TamperProofStringDecode(APPSETTINGNAME, "KBCONSTR"))
+        Dim encodedConnection As String = ConfigurationManager.AppSettings(Trim(Fund)).ToString()
+        Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
 
         Dim sqlAdp = New SqlDataAdapter("KBOLT_RetrieveSchemeDetails_V17", con)
         Dim ds As New DataSet()
@@ -246,8 +246,8 @@ Partial Public Class GetData
         Try
             Dim dsUserDetail As New DataSet()
             Dim cmd As New SqlCommand()
-            Dim APPSETTINGNAME As String = ConfigurationManager.AppSettings("KARVYMFS").ToString()
-            Dim connection As New SqlConnection(TamperProofStringDecode(APPSETTINGNAME, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KARVYMFS").ToString()
+            Dim connection As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim Sqladp = New SqlDataAdapter("ValneTia_GetInvpin_new_V17", connection)
             Dim oAttachmentFileName As String
             Sqladp.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -346,8 +346,8 @@ Partial Public Class GetData
         Try
             Dim dsUserDetail As New DataSet()
             Dim cmd As New SqlCommand()
-            Dim APPSETTINGNAME As String = ConfigurationManager.AppSettings("KARVYMFS").ToString()
-            Dim connection As New SqlConnection(TamperProofStringDecode(APPSETTINGNAME, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KARVYMFS").ToString()
+            Dim connection As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim Sqladp = New SqlDataAdapter("ValneTia_AssociateFolio_new_V17", connection)
             Sqladp.SelectCommand.CommandType = CommandType.StoredProcedure
             Sqladp.SelectCommand.Parameters.Add("@refno", SqlDbType.Int, 8).Value = Convert.ToInt32(refno)

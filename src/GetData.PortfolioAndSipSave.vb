@@ -109,8 +109,8 @@ Partial Public Class GetData
             objEncodingVal = New EncodingDecoding
             dsEncodedPayload = New System.Data.DataSet
             Dim cmd = New SqlCommand
-            Dim Server = ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim con = New SqlConnection(TamperProofStringDecode(Server, "KBCONSTR"))
+            Dim encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim con = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim adp = New SqlDataAdapter("ktrack_sip_registration_V17", con)
             With adp.SelectCommand
                 .CommandType = CommandType.StoredProcedure
@@ -224,8 +224,8 @@ Partial Public Class GetData
             objEncodingVal = New EncodingDecoding
             dsEncodedPayload = New System.Data.DataSet
             Dim cmd = New SqlCommand
-            Dim server = ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim con = New SqlConnection(TamperProofStringDecode(server, "KBCONSTR"))
+            Dim encodedConnection = ConfigurationManager.AppSettings("KARVYMFS").ToString
+            Dim con = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim adp = New SqlDataAdapter("ktrack_PrimaryPAN_V17", con)
             With adp.SelectCommand
                 .CommandType = CommandType.StoredProcedure
@@ -269,9 +269,9 @@ Partial Public Class GetData
             objEncodingVal = New EncodingDecoding
             dsEncodedPayload = New System.Data.DataSet
             Dim cmd = New SqlCommand
-            Dim Server = ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString
 
-            Dim con = New SqlConnection(TamperProofStringDecode(Server, "KBCONSTR"))
+            Dim con = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim adp As SqlDataAdapter
             ' Calling ToUpper on a Nothing modulename throws. This method has no default for it,
             ' unlike SaveDTR_WEB, where it defaults to "".
@@ -322,9 +322,9 @@ Partial Public Class GetData
             objEncodingVal = New EncodingDecoding
             dsEncodedPayload = New System.Data.DataSet
             Dim cmd = New SqlCommand
-            Dim Server = ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim encodedConnection = ConfigurationManager.AppSettings("KBOLT").ToString
 
-            Dim con = New SqlConnection(TamperProofStringDecode(Server, "KBCONSTR"))
+            Dim con = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim adp As SqlDataAdapter
             '--to restrict txn for debit bank list
             If modulename.ToUpper() = "WEBILE" Then

@@ -17,8 +17,8 @@ Partial Public Class GetData
             Dim cmd As New SqlCommand
             Dim Objdl As New EncodingDecoding
 
-            Dim Server As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim kbcon As SqlConnection = New SqlConnection(TamperProofStringDecode(Server, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim kbcon As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim kbda As New SqlDataAdapter("KTrack_RedSave_v1_V17", kbcon)
             kbda.SelectCommand.CommandType = CommandType.StoredProcedure
 
@@ -91,8 +91,8 @@ Partial Public Class GetData
             Dim cmd As New SqlCommand
             Dim Objdl As New EncodingDecoding
 
-            Dim Server As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim kbcon As SqlConnection = New SqlConnection(TamperProofStringDecode(Server, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim kbcon As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim kbda As New SqlDataAdapter("KTrack_RedSave_v1_V17", kbcon)
             kbda.SelectCommand.CommandType = CommandType.StoredProcedure
 
@@ -166,8 +166,8 @@ Partial Public Class GetData
             Dim ds As New DataSet
             Dim cmd As New SqlCommand
             Dim Objdl As New EncodingDecoding
-            Dim Server As String = ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim kbcon As SqlConnection = New SqlConnection(TamperProofStringDecode(Server, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KARVYMFS").ToString
+            Dim kbcon As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim kbda As New SqlDataAdapter("KTrack_GetProfile_V17", kbcon)
             kbda.SelectCommand.CommandType = CommandType.StoredProcedure
             kbda.SelectCommand.Parameters.Add("@Fund", SqlDbType.VarChar, 150).Value = fund

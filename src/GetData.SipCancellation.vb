@@ -42,8 +42,8 @@ Partial Public Class GetData
             Dim en As New EncodingDecoding
             Dim ds As New DataSet
             Dim cmd As New SqlCommand
-            Dim j_Key As String = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Sqlcon = New SqlConnection(TamperProofStringDecode(j_Key, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Sqlcon = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Sqladapater = New SqlDataAdapter("KTRACK_SysCancellation_NET", Sqlcon)
             Sqladapater.SelectCommand.CommandType = CommandType.StoredProcedure
             Sqladapater.SelectCommand.Parameters.Add("@i_fund", SqlDbType.VarChar, 10).Value = Fund
@@ -186,8 +186,8 @@ Partial Public Class GetData
             Dim en As New EncodingDecoding
             Dim ds As New DataSet
             Dim cmd As New SqlCommand
-            Dim j_Key As String = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Sqlcon = New SqlConnection(TamperProofStringDecode(j_Key, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Sqlcon = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Sqladapater = New SqlDataAdapter("KTRACK_SysCancellation_NET", Sqlcon)
             Sqladapater.SelectCommand.CommandType = CommandType.StoredProcedure
             Sqladapater.SelectCommand.Parameters.Add("@i_fund", SqlDbType.VarChar, 10).Value = Fund
@@ -337,8 +337,8 @@ Partial Public Class GetData
             Dim de As New EncodingDecoding
             Dim ds As New DataSet
             Dim cmd As New SqlCommand
-            Dim key As String = ConfigurationManager.AppSettings("KBOLT").ToString()
-            Sqlcon = New SqlConnection(TamperProofStringDecode(key, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString()
+            Sqlcon = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Sqladapater = New SqlDataAdapter("Ktrack_GetIhnoDetails", Sqlcon)
             Sqladapater.SelectCommand.CommandType = CommandType.StoredProcedure
             Sqladapater.SelectCommand.Parameters.Add("@ihno", SqlDbType.VarChar, 15).Value = Ihno
@@ -367,8 +367,8 @@ Partial Public Class GetData
             Dim cmd As New SqlCommand
             ' A fund with no matching app setting makes ToString throw here, and the caller
             ' receives the code 100 DataSet.
-            Dim key As String = ConfigurationManager.AppSettings(Trim(Fund)).ToString()
-            Sqlcon = New SqlConnection(TamperProofStringDecode(key, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings(Trim(Fund)).ToString()
+            Sqlcon = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Sqladapater = New SqlDataAdapter("ktrack_SIPCancellationReportingdet", Sqlcon)
             Sqladapater.SelectCommand.CommandType = CommandType.StoredProcedure
             Sqladapater.SelectCommand.Parameters.Add("@fund ", SqlDbType.VarChar, 25).Value = Fund

@@ -15,11 +15,11 @@ Partial Public Class GetData
         Dim kboltfilename As String
         Dim Refnumber As Integer = 0
         Dim Statementcount As Integer = 0
-        Dim CustomFund As String
-        Dim CustomFundstr() As String
-        Dim Strfile() As String
+        Dim schemeList As String
+        Dim planCodes() As String
+        Dim schemeCodes() As String
         Dim Strpath() As String
-        Dim MF As String
+        Dim statementLink As String
         Dim server, smtpUserName, smtpPassword, smtpserverport As String
         Dim DtFinal As DataTable
         Dim DsFinal As DataSet
@@ -51,10 +51,10 @@ Partial Public Class GetData
             DsFinal = New DataSet
             attachmentfile = ""
 
-            CustomFund = Sch
-            Statementcount = CustomFund.Split(",").Count()
-            Strfile = Sch.Split(",")
-            CustomFundstr = Pln.Split(",")
+            schemeList = Sch
+            Statementcount = schemeList.Split(",").Count()
+            schemeCodes = Sch.Split(",")
+            planCodes = Pln.Split(",")
             For i As Integer = 0 To Statementcount - 1
                 kboltfilename = ""
                 Dim enc = New EncodingDecoding()
@@ -85,8 +85,8 @@ Partial Public Class GetData
                 dad_kbolt.SelectCommand.CommandTimeout = 1000
                 dad_kbolt.SelectCommand.Parameters.Add("@i_Fund", SqlDbType.VarChar, 4).Value = Fund
                 dad_kbolt.SelectCommand.Parameters.Add("@i_Acno", SqlDbType.VarChar, 20).Value = Acno
-                dad_kbolt.SelectCommand.Parameters.Add("@i_Sch", SqlDbType.VarChar, 2).Value = Strfile(i)
-                dad_kbolt.SelectCommand.Parameters.Add("@i_Pln", SqlDbType.VarChar, 2).Value = CustomFundstr(i)
+                dad_kbolt.SelectCommand.Parameters.Add("@i_Sch", SqlDbType.VarChar, 2).Value = schemeCodes(i)
+                dad_kbolt.SelectCommand.Parameters.Add("@i_Pln", SqlDbType.VarChar, 2).Value = planCodes(i)
                 dad_kbolt.SelectCommand.Parameters.Add("@i_Opt", SqlDbType.VarChar, 2).Value = Opt
                 dad_kbolt.SelectCommand.Parameters.Add("@i_User", SqlDbType.VarChar, 50).Value = Userid
                 dad_kbolt.SelectCommand.Parameters.Add("@i_Fromdt", SqlDbType.VarChar).Value = Fromdate
@@ -169,17 +169,17 @@ Partial Public Class GetData
                         KBfile.Write(KBoltdata, 0, KBoltdata.Length)
                         KBfile.Close()
 
-                        MF = kboltfilename
+                        statementLink = kboltfilename
 
 
                         Strpath = Split(kboltfilename, "\")
-                        MF = ConfigurationManager.AppSettings("KrackGoAcStmtDwnldURL") & Strpath(UBound(Strpath))
+                        statementLink = ConfigurationManager.AppSettings("KrackGoAcStmtDwnldURL") & Strpath(UBound(Strpath))
 
                         dtrw = DtFinal.NewRow()
 
                         dtrw("Error_Code") = "0"
                         dtrw("Error_Message") = "Success"
-                        dtrw("FilePath") = MF
+                        dtrw("FilePath") = statementLink
                         DtFinal.Rows.Add(dtrw)
 
                     End If
@@ -242,8 +242,8 @@ Partial Public Class GetData
 
                     Dim bodyContents As StringBuilder = New StringBuilder()
                     If Fund = "128" Then
-                        Dim gg = ""
-                        bodyContents.Append("Dear " + gg + ",<br><br> Please find attached Account Statement as requested by you.<br>Account Number :" + Acno + " <br><br>In case you have any queries, kindly contact your financial advisor or feel free to call us on 1800 000 000 / 1800 0000 0000 anytime between 8 am & 7 pm on a working day. You may also write to us at customerservice@fundhouse.example.<br><br>Regards,<br><br>Contoso Investments")
+                        Dim investorName = ""
+                        bodyContents.Append("Dear " + investorName + ",<br><br> Please find attached Account Statement as requested by you.<br>Account Number :" + Acno + " <br><br>In case you have any queries, kindly contact your financial advisor or feel free to call us on 1800 000 000 / 1800 0000 0000 anytime between 8 am & 7 pm on a working day. You may also write to us at customerservice@fundhouse.example.<br><br>Regards,<br><br>Contoso Investments")
 
                     Else
                         bodyContents.Append("Dear Investor,<br><br>Please find attached Account Statement as requested by you.<br>Account Number :" + Acno + "<br>Enclosed is a .PDF file which contains your Account Statement.  This PDF file requires Adobe Acrobat Reader to be viewed and printed. Here is the URL <a href='http://www.adobe.com/products/acrobat/readstep2.html'>http://www.adobe.com/products/acrobat/readstep2.html</a> to download the Adobe Acrobat Reader, in case, this software is not available with you." + emailbody)

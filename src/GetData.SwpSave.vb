@@ -35,8 +35,8 @@ Partial Public Class GetData
             Dim cmd As New SqlCommand
             ' A missing KBOLT key makes ToString throw. The Catch block below turns that into the
             ' generic error result, the same as a database failure.
-            Dim keyString As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim Myconstr As SqlConnection = New SqlConnection(TamperProofStringDecode(keyString, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim Myconstr As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim da As New SqlDataAdapter("KTRACK_SWPDataInsert_NET_web", Myconstr)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             ' Each parameter has an explicit size, so ADO.NET cuts longer strings to that length
@@ -104,8 +104,8 @@ Partial Public Class GetData
             Dim ds As New DataSet
 
             Dim cmd As New SqlCommand
-            Dim keyString As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim Myconstr As SqlConnection = New SqlConnection(TamperProofStringDecode(keyString, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim Myconstr As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim da As New SqlDataAdapter("KTRACK_SWPDataInsert_NET", Myconstr)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             da.SelectCommand.Parameters.Add("@i_fund", SqlDbType.VarChar, 150).Value = Fund
@@ -152,8 +152,8 @@ Partial Public Class GetData
             Dim ds As New DataSet
 
             Dim cmd As New SqlCommand
-            Dim keyString As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim Myconstr As SqlConnection = New SqlConnection(TamperProofStringDecode(keyString, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim Myconstr As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim da As New SqlDataAdapter("ktrack_getstp_swp_web", Myconstr)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             ' Only Refno reaches the procedure, and it is cut to 20 characters. Fund is used only
@@ -189,8 +189,8 @@ Partial Public Class GetData
             Dim cmd As New SqlCommand
             ' This reads a different appSettings key from the other methods, so this procedure
             ' runs on whatever connection that key decodes to.
-            Dim keyString As String = ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim Myconstr As SqlConnection = New SqlConnection(TamperProofStringDecode(keyString, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KARVYMFS").ToString
+            Dim Myconstr As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim da As New SqlDataAdapter("ktrack_red_bankdetails", Myconstr)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             da.SelectCommand.Parameters.Add("@fund", SqlDbType.VarChar, 20).Value = Fund
@@ -229,8 +229,8 @@ Partial Public Class GetData
             Dim ds As New DataSet
 
             Dim cmd As New SqlCommand
-            Dim keyString As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim Myconstr As SqlConnection = New SqlConnection(TamperProofStringDecode(keyString, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim Myconstr As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim da As New SqlDataAdapter("Ktrack_TrxnData_funds_V17", Myconstr)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             ' The sizes here are smaller than in the save calls. The two flags are cut to 5

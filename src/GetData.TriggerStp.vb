@@ -167,8 +167,8 @@ Partial Public Class GetData
             ' The KBOLT app setting holds an encoded value that is decoded into the connection
             ' string. If the setting is absent, ToString fails on Nothing and the catch block
             ' replies with the error.
-            Dim ServerIP As String = ConfigurationManager.AppSettings("KBOLT").ToString
-            Dim Con As New SqlConnection(TamperProofStringDecode(ServerIP, "KBCONSTR"))
+            Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT").ToString
+            Dim Con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             ' Fill opens and closes this connection itself, so no explicit Open or Close is
             ' needed.
             Dim savekt1 As New SqlDataAdapter("ktrack_triggerdetails_save_powerstp", Con)
@@ -276,9 +276,9 @@ Partial Public Class GetData
             ' The fund code itself is the app-setting key, so each fund needs its own entry. An
             ' unknown fund makes ToString fail on Nothing, and the request ends in the error
             ' reply.
-            Dim ServerIP As String = System.Configuration.ConfigurationManager.AppSettings(fund).ToString
+            Dim encodedConnection As String = System.Configuration.ConfigurationManager.AppSettings(fund).ToString
 
-            Con = New SqlConnection(TamperProofStringDecode(ServerIP, "KBCONSTR"))
+            Con = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             savekt1 = New SqlDataAdapter("ktrack_GetSchemeDetailsByFolio", Con)
 
             savekt1.SelectCommand.CommandType = CommandType.StoredProcedure

@@ -8,7 +8,7 @@ Partial Public Class GetData
     ''' Holds the encoded connection string that fnGetEmailMobileData and fnGetEmailData decode
     ''' (KBOLT, where the other change-request procedures run).
     ''' </summary>
-    Dim strsql As String = ConfigurationManager.AppSettings("KBOLT")
+    Dim encodedConnection As String = ConfigurationManager.AppSettings("KBOLT")
 
 #Region "get person details migration"
     Public Function GetPersonDetails(ByVal Reqno As String, ByVal Fund As String, ByVal Userid As String) As DataSet
@@ -281,7 +281,7 @@ Partial Public Class GetData
             Dim objEncode As New EncodingDecoding
             Dim ds As New DataSet
             Dim cmd As New SqlCommand
-            Dim con As New SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim da As New SqlDataAdapter("ktrack_NCT_email_getmobile", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             da.SelectCommand.Parameters.Add("@Pan", SqlDbType.VarChar, 25).Value = Pan
@@ -326,7 +326,7 @@ Partial Public Class GetData
             Dim objEncode As New EncodingDecoding
             Dim ds As New DataSet
             Dim cmd As New SqlCommand
-            Dim con As New SqlConnection(TamperProofStringDecode(strsql, "KBCONSTR"))
+            Dim con As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim da As New SqlDataAdapter("ktrack_NCT_email", con)
             da.SelectCommand.CommandType = CommandType.StoredProcedure
             da.SelectCommand.Parameters.Add("@Pan ", SqlDbType.VarChar, 25).Value = Pan

@@ -37,9 +37,9 @@ Partial Public Class GetData
             Dim ENCD As New EncodingDecoding()
             mydataset = New DataSet()
             Dim myCom As New SqlCommand
-            Dim mySqlConnection As String
-            mySqlConnection = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
-            myConnection = New SqlConnection(TamperProofStringDecode(mySqlConnection, "KBCONSTR"))
+            Dim encodedConnection As String
+            encodedConnection = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
+            myConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             cmd = New SqlDataAdapter("ktrack_customfund_first_passwd", myConnection)
             cmd.SelectCommand.CommandType = CommandType.StoredProcedure
             cmd.SelectCommand.Parameters.Add("@fund", SqlDbType.VarChar, 10).Value = Fund
@@ -90,10 +90,10 @@ Partial Public Class GetData
             Dim ENCD As New EncodingDecoding()
             mydataset = New DataSet()
             Dim myCom As New SqlCommand
-            Dim mySqlConnection As String
+            Dim encodedConnection As String
 
-            mySqlConnection = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
-            myConnection = New SqlConnection(TamperProofStringDecode(mySqlConnection, "KBCONSTR"))
+            encodedConnection = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
+            myConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             cmd = New SqlDataAdapter("ktrack_whatsapp_optinout_save", myConnection)
             cmd.SelectCommand.CommandType = CommandType.StoredProcedure
             cmd.SelectCommand.Parameters.Add("@mobile", SqlDbType.VarChar, 25).Value = mobile
@@ -158,9 +158,9 @@ Partial Public Class GetData
             Dim ENCD As New EncodingDecoding()
             mydataset = New DataSet()
             Dim myCom As New SqlCommand
-            Dim mySqlConnection As String
-            mySqlConnection = System.Configuration.ConfigurationManager.AppSettings("mfdwebSecondary").ToString
-            myConnection = New SqlConnection(TamperProofStringDecode(mySqlConnection, "KBCONSTR"))
+            Dim encodedConnection As String
+            encodedConnection = System.Configuration.ConfigurationManager.AppSettings("mfdwebSecondary").ToString
+            myConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             cmd = New SqlDataAdapter("Ktrack_Dist_Aumsummery_V17", myConnection)
             cmd.SelectCommand.CommandType = CommandType.StoredProcedure
             cmd.SelectCommand.Parameters.Add("@date", SqlDbType.VarChar).Value = dateVal
@@ -194,9 +194,9 @@ Partial Public Class GetData
             Dim ENCD As New EncodingDecoding()
             mydataset = New DataSet()
             Dim myCom As New SqlCommand
-            Dim mySqlConnection As String
-            mySqlConnection = System.Configuration.ConfigurationManager.AppSettings("mfdwebSecondary").ToString
-            myConnection = New SqlConnection(TamperProofStringDecode(mySqlConnection, "KBCONSTR"))
+            Dim encodedConnection As String
+            encodedConnection = System.Configuration.ConfigurationManager.AppSettings("mfdwebSecondary").ToString
+            myConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             cmd = New SqlDataAdapter("ktrack_get_sipaum", myConnection)
             cmd.SelectCommand.CommandType = CommandType.StoredProcedure
             cmd.SelectCommand.Parameters.Add("@uid", SqlDbType.VarChar, 50).Value = uid
@@ -296,10 +296,10 @@ Partial Public Class GetData
             Dim mydataset As DataSet
             mydataset = New DataSet()
             Dim myCom As New SqlCommand
-            Dim mySqlConnection As String
+            Dim encodedConnection As String
 
-            mySqlConnection = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Dim myConnection As SqlConnection = New SqlConnection(TamperProofStringDecode(mySqlConnection, "KBCONSTR"))
+            encodedConnection = System.Configuration.ConfigurationManager.AppSettings("KARVYMFS").ToString
+            Dim myConnection As SqlConnection = New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
             Dim cmd As SqlDataAdapter = New SqlDataAdapter("ktrack_whatsapp_optinout_save", myConnection)
             cmd.SelectCommand.CommandType = CommandType.StoredProcedure
             cmd.SelectCommand.Parameters.Add("@mobile", SqlDbType.VarChar, 25).Value = recipient

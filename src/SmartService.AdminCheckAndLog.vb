@@ -37,7 +37,7 @@ Partial Public Class SmartService
     ''' Read when the instance is built. If KBOLT is missing, ToString throws and the instance
     ''' cannot be created.
     ''' </summary>
-    Dim strsql As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString()
+    Dim encodedConnection As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString()
     Public Sub am()
         ' ServicePointManager is static, so this sets TLS 1.2 for all outgoing connections in the
         ' process, and only once it has been called.

@@ -174,10 +174,10 @@ Partial Public Class SmartService
             Dim DtRes, DsResp As New DataSet
             Dim myString As String
 
-            Dim Fund1 As String = System.Configuration.ConfigurationSettings.AppSettings("mfdweb").ToString()
+            Dim encodedConnection As String = System.Configuration.ConfigurationSettings.AppSettings("mfdweb").ToString()
             ' The appSettings value is not a usable connection string until it is passed
             ' through TamperProofStringDecode.
-            myString = TamperProofStringDecode(Fund1, "KBCONSTR")
+            myString = TamperProofStringDecode(encodedConnection, "KBCONSTR")
             ' Both the reference-number procedure and the report insert run on this one
             ' connection.
             Using oConnection As New SqlClient.SqlConnection(myString)
@@ -272,10 +272,10 @@ Partial Public Class SmartService
     Public Function getemailbasedonpan(ByVal pan As String) As String
         Dim str As String = Nothing
         Try
-            Dim conn As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString()
+            Dim encodedConnection As String = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString()
             ' This reads from the database named by "KBOLT", not the "mfdweb" one used for the
             ' report insert.
-            Using conn1 As New SqlConnection(TamperProofStringDecode(conn, "KBCONSTR"))
+            Using conn1 As New SqlConnection(TamperProofStringDecode(encodedConnection, "KBCONSTR"))
                 ' The LIKE pattern needs at least one character before "@", two after it, then
                 ' a dot and two more. Ordering by lastupdt desc with top 1 picks the newest
                 ' address.

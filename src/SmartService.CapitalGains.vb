@@ -49,8 +49,8 @@ Partial Public Class SmartService
         Dim refs As String = ""
         Dim ds4 As New DataSet
         Dim capitalGains As New CapitalGainsByFolio1
-        Dim c As New Capitalgain.AccountStatementService.AccountStatementService
-        c.Timeout = -1
+        Dim statementService As New Capitalgain.AccountStatementService.AccountStatementService
+        statementService.Timeout = -1
         Dim UTCDateTime As DateTime = System.DateTime.Now
         Dim strdatetime As String = UTCDateTime.ToString("dd-MM-yyyy HH:mm:ss")
 
@@ -115,10 +115,10 @@ Partial Public Class SmartService
                 Next
             End If
 
-            Dim k As Byte()
-            k = c.Print_CapitalGainStatement_SOAformat(fundCode, refno, 1, True, "PDF", pswd)
+            Dim pdfBytes As Byte()
+            pdfBytes = statementService.Print_CapitalGainStatement_SOAformat(fundCode, refno, 1, True, "PDF", pswd)
 
-            If k IsNot Nothing Then
+            If pdfBytes IsNot Nothing Then
                 Dim startnum As Integer
                 startnum = Rnd(1) * 10000
                 Dim pdfpath As String = ""
@@ -131,14 +131,14 @@ Partial Public Class SmartService
                     File.Delete(pdfpath)
                 End If
                 Dim fs As New FileStream(pdfpath, FileMode.Create)
-                fs.Write(k, 0, k.Length)
+                fs.Write(pdfBytes, 0, pdfBytes.Length)
                 fs.Close()
                 Dim pathParts As String()
                 pathParts = Split(pdfpath, "\")
-                Dim aa As Integer
+                Dim lastIndex As Integer
                 Dim link1, link As String
-                aa = UBound(pathParts)
-                link = "Capitalgains" + "/" + pathParts(aa)
+                lastIndex = UBound(pathParts)
+                link = "Capitalgains" + "/" + pathParts(lastIndex)
 
                 dt = capitalGains.SendMail(pdfpath, Fund, Folio, error1, email, rtnid)
                 ds4 = capitalGains.insertdata("CAPITAL GAINS", fundCode, Folio, fdate, tdate, pswd, strdatetime, rtnid, "C")

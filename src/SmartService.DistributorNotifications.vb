@@ -25,8 +25,8 @@ Partial Public Class SmartService
         Try
             Dim fromdate As Date = Convert.ToDateTime(obj1.Decode(fdt))
             Dim todate As Date = Convert.ToDateTime(obj1.Decode(tdt))
-            Dim fileName As String = System.Configuration.ConfigurationSettings.AppSettings("KBOLT").ToString()
-            strcon = TamperProofStringDecode(fileName, "KBCONSTR")
+            Dim encodedConnection As String = System.Configuration.ConfigurationSettings.AppSettings("KBOLT").ToString()
+            strcon = TamperProofStringDecode(encodedConnection, "KBCONSTR")
             Using con As New SqlConnection(strcon)
             Dim sdp As New SqlDataAdapter()
             Dim cmd As New SqlCommand()
@@ -84,9 +84,9 @@ Partial Public Class SmartService
         Dim dtable As New DataSet()
         Dim strcon As String = ""
         Try
-            Dim fileName As String = System.Configuration.ConfigurationManager.AppSettings(Fund).ToString()
+            Dim encodedConnection As String = System.Configuration.ConfigurationManager.AppSettings(Fund).ToString()
 
-            strcon = TamperProofStringDecode(fileName, "KBCONSTR")
+            strcon = TamperProofStringDecode(encodedConnection, "KBCONSTR")
             Using con As New SqlConnection(strcon)
             Dim sdp As New SqlDataAdapter()
             Dim cmd As New SqlCommand()

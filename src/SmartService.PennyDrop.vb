@@ -171,11 +171,11 @@ Partial Public Class SmartService
     Private Function PennydropValidate(IFSCcode As String, bnkacno As String, custno As String, Mobileno As String, PAN As String) As DataSet Implements ISmartService.PennydropValidate
         Dim res As New DataSet()
         Try
-            strsql = ConfigurationManager.AppSettings("KARVYMFS").ToString
+            encodedConnection = ConfigurationManager.AppSettings("KARVYMFS").ToString
 
             ' The connection string setting is passed through TamperProofStringDecode with the key
             ' "KBCONSTR" before it is used.
-            Using con As New SqlConnection(objdata.TamperProofStringDecode(strsql, "KBCONSTR"))
+            Using con As New SqlConnection(objdata.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
                 Using da As New SqlDataAdapter("Ktrack_PennyDropValidate", con)
                     da.SelectCommand.CommandType = CommandType.StoredProcedure
                     da.SelectCommand.Parameters.Add("@IFSCCODE", SqlDbType.VarChar, 100).Value = IFSCcode
@@ -202,8 +202,8 @@ Partial Public Class SmartService
     Private Function Pennydropupdate(IFSCcode As String, bnkacno As String, beneeficaryname As String, status As String) As DataSet Implements ISmartService.Pennydropupdate
         Dim res As New DataSet()
         Try
-            strsql = ConfigurationManager.AppSettings("KARVYMFS").ToString
-            Using con As New SqlConnection(objdata.TamperProofStringDecode(strsql, "KBCONSTR"))
+            encodedConnection = ConfigurationManager.AppSettings("KARVYMFS").ToString
+            Using con As New SqlConnection(objdata.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
                 Using da As New SqlDataAdapter("Ktrack_PennyDropStatusUpdate", con)
                     da.SelectCommand.CommandType = CommandType.StoredProcedure
                     da.SelectCommand.Parameters.Add("@IFSCCODE", SqlDbType.VarChar, 100).Value = IFSCcode

@@ -34,7 +34,7 @@ Partial Public Class mobilePurchaseConfirmation_new
     Dim dsSub As New DataSet
     Dim params As New ArrayList
     Dim add_info7 As String
-    Dim strsql As String
+    Dim encodedConnection As String
     Dim pfund As String
     Dim pscheme As String
     Dim pplan As String
@@ -63,7 +63,7 @@ Partial Public Class mobilePurchaseConfirmation_new
 
 
     Sub New()
-        strsql = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
+        encodedConnection = System.Configuration.ConfigurationManager.AppSettings("KBOLT").ToString
     End Sub
     Protected Sub Page_Init(sender As Object, e As System.EventArgs) Handles Me.Init
 
@@ -90,7 +90,7 @@ Partial Public Class mobilePurchaseConfirmation_new
     Function fun_GetPurPending_ByIHNO(ByVal Fund As String, ByVal Tranref As String) As DataSet
         Dim ds As New DataSet
         Try
-            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(strsql, "KBCONSTR"))
+            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
                 Using da As New SqlClient.SqlDataAdapter("Ktrack_GetPurPending_byihno_V17", Sqlcon)
                     da.SelectCommand.CommandType = CommandType.StoredProcedure
                     da.SelectCommand.Parameters.Add("@i_fund", SqlDbType.VarChar, 150).Value = Fund
@@ -114,7 +114,7 @@ Partial Public Class mobilePurchaseConfirmation_new
     Function fun_GetPurPending(ByVal Fund As String, ByVal Tranref As String) As DataSet
         Dim ds As New DataSet
         Try
-            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(strsql, "KBCONSTR"))
+            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
                 Using da As New SqlClient.SqlDataAdapter("Ktrack_GetPurPending_V17", Sqlcon)
                     da.SelectCommand.CommandType = CommandType.StoredProcedure
                     da.SelectCommand.Parameters.Add("@i_fund", SqlDbType.VarChar, 150).Value = Fund
@@ -139,7 +139,7 @@ Partial Public Class mobilePurchaseConfirmation_new
 
     Public Function GetTransactiondetails(ByVal RefNo As String) As DataSet
         Try
-            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(strsql, "KBCONSTR"))
+            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
 
                 Using da As New SqlClient.SqlDataAdapter("Ktrack_Txndata_woIHNO_v17", Sqlcon)
 
@@ -460,7 +460,7 @@ Partial Public Class mobilePurchaseConfirmation_new
     End Sub
     Public Function Get_merchantlist(ByVal fund As String) As DataSet
         Try
-            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(strsql, "KBCONSTR"))
+            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
 
                 Using da As New SqlClient.SqlDataAdapter("Ktrack_getMerchantDet_V17", Sqlcon)
                     da.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -478,7 +478,7 @@ Partial Public Class mobilePurchaseConfirmation_new
     Function ConfirmRedemption(ByVal i_tranref As String) As DataSet
         Dim ds As New DataSet
         Try
-            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(strsql, "KBCONSTR"))
+            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
                 Using da As New SqlClient.SqlDataAdapter("KTrack_RedmptionPurConfirm_V17", Sqlcon)
                     da.SelectCommand.CommandType = CommandType.StoredProcedure
                     da.SelectCommand.Parameters.Add("@i_Tranid", SqlDbType.VarChar, 150).Value = i_tranref
@@ -501,7 +501,7 @@ Partial Public Class mobilePurchaseConfirmation_new
         Dim ds As DataSet
         Try
             ds = New DataSet
-            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(strsql, "KBCONSTR"))
+            Using Sqlcon As New Data.SqlClient.SqlConnection(objdata.TamperProofStringDecode(encodedConnection, "KBCONSTR"))
                 Using da As New SqlClient.SqlDataAdapter("Ktrack_billDesk_Transactions_Track_V17", Sqlcon)
                     da.SelectCommand.CommandType = CommandType.StoredProcedure
                     da.SelectCommand.Parameters.Add("@i_Flag", SqlDbType.VarChar, 10).Value = flag
