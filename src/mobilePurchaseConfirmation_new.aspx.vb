@@ -322,7 +322,6 @@ Partial Public Class mobilePurchaseConfirmation_new
                         Dim holderdob As String = "05/12/2015"
                         Dim holder2dob As String = "05/12/2015"
                         Dim holdergurdian As String = ""
-                        Dim euniding As String = euin
                         Dim euinvalid As String = ""
                         euinvalid = ""
                         Dim euindeclare As String
@@ -333,7 +332,7 @@ Partial Public Class mobilePurchaseConfirmation_new
                         Dim accountyype As String = ""
                         Dim minor1acccname As String = ""
                         Dim paymtdesc As String = ""
-                        Dim additional_info_final As String = fund + " ~ " + schemecode + " ~ " + plancode + " ~ " + optioncode + " ~ " + folio + " ~ " + amount + " ~ i_Agent ~ " + subbroker + " ~ " + bankacno + " ~ " + navDtStr + " ~  ~  ~ i_Bankacno ~ " + holdername + " ~ " + holder2name + " ~ " + pan1 + " ~ " + pan2 + " ~ " + pan3 + " ~ " + nom1name + " ~ " + nom1relation + " ~ " + nom2name + " ~ " + nom2relation + " ~ " + bankaccholdername + " ~ " + holderdob + " ~ " + holder2dob + " ~ " + holdergurdian + " ~ " + euniding + " ~ " + euinvalid + " ~ " + euindeclare + " ~ " + holder2gurdian + " ~ " + nom1gurdian + " ~ " + nom2gurdian + " ~ " + nom3gurdian + " ~ " + accountyype + " ~ " + minor1acccname + " ~ " + paymtdesc
+                        Dim additional_info_final As String = fund + " ~ " + schemecode + " ~ " + plancode + " ~ " + optioncode + " ~ " + folio + " ~ " + amount + " ~ i_Agent ~ " + subbroker + " ~ " + bankacno + " ~ " + navDtStr + " ~  ~  ~ i_Bankacno ~ " + holdername + " ~ " + holder2name + " ~ " + pan1 + " ~ " + pan2 + " ~ " + pan3 + " ~ " + nom1name + " ~ " + nom1relation + " ~ " + nom2name + " ~ " + nom2relation + " ~ " + bankaccholdername + " ~ " + holderdob + " ~ " + holder2dob + " ~ " + holdergurdian + " ~ " + euin + " ~ " + euinvalid + " ~ " + euindeclare + " ~ " + holder2gurdian + " ~ " + nom1gurdian + " ~ " + nom2gurdian + " ~ " + nom3gurdian + " ~ " + accountyype + " ~ " + minor1acccname + " ~ " + paymtdesc
 
                         Dim ipaddress As String = Request.ServerVariables("HTTP_X_FORWARDED_FOR")
                         If ipaddress = "" Or ipaddress Is Nothing Then ipaddress = Request.ServerVariables("REMOTE_ADDR")
