@@ -20,7 +20,7 @@ Public Class EnachResponse1
             divFailure.Style.Add("display", "none")
             Trnmsg = Request("msg").ToString
             WriteLog_WithRef_webhook("11", Trnmsg, Trnmsg, Now.Date.ToString, "", "")
-            If Trnmsg.Split("|")(14) <> "" Then
+            If Trnmsg.Split("|")(14) <> "" AndAlso New SHASample().IsGenuineEnachResponse(Trnmsg) Then
                 strMsg = Trnmsg.Split("|")(14)
             End If
             If Trnmsg.Split("|")(1) <> "" Then

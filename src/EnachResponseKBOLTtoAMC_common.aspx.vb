@@ -32,7 +32,7 @@ Partial Class EnachResponse_Common
 
             Dim invdistflag As String = ""
 
-            If Not msg.Split("|")(14) = "" Then
+            If Not msg.Split("|")(14) = "" AndAlso New SHASample().IsGenuineEnachResponse(msg) Then
                 ihno = msg.Split("|")(14)
             End If
             If Not msg.Split("|")(1) = "" Then

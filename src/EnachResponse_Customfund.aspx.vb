@@ -30,7 +30,7 @@ Public Class EnachResponse_Customfund
             If ResponceComonBit.Split("|")(0) = "ELVONEXB" Then
                 TrCode = "176"
             End If
-            If ResponceComonBit.Split("|")(14) <> "" Then
+            If ResponceComonBit.Split("|")(14) <> "" AndAlso New SHASample().IsGenuineEnachResponse(ResponceComonBit) Then
                 TrProceCode = ResponceComonBit.Split("|")(14) 'Response Message Code
             End If
             '------------Success/Failure valu get start-----------

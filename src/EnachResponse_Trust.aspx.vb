@@ -33,7 +33,7 @@ Public Class EnachResponse_Trust
                 trtype = "185"
             End If
 
-            If rspval.Split("|"c)(14) <> "" Then
+            If rspval.Split("|"c)(14) <> "" AndAlso New SHASample().IsGenuineEnachResponse(rspval) Then
                 str = rspval.Split("|"c)(14)
             End If
 

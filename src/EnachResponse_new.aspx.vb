@@ -25,7 +25,7 @@ Public Class EnachResponse_new
             divFailure.Style.Add("display", "none")
             msg_Req = Request("msg").ToString
             WriteLog_WithRef_webhook("11", msg_Req, msg_Req, Now.Date.ToString, "", "")
-            If msg_Req.Split("|")(14) <> "" Then
+            If msg_Req.Split("|")(14) <> "" AndAlso New SHASample().IsGenuineEnachResponse(msg_Req) Then
                 UniqueRefNo = msg_Req.Split("|")(14)
             End If
 

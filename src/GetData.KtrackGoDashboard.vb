@@ -120,9 +120,12 @@ Partial Public Class GetData
                     dtConsentResponse.Columns.Add("response_Code")
                     dtConsentResponse.Columns.Add("response_optinStatus")
 
-                    messageJsonReturn = WhatsappMessageSend(Reqno, mobno, msgtype, source, tmpltname, locale, policy, invdistflg, entdt, ihno, amt, apiheader, fund, trtype, folio, scheme, toscheme, untamtflag, umrno, bankname, urn) 'Send Message via message gateway
+                    ' Only a number whose consent reads TRUE is sent the message; any other gets the
+                    ' consent table below without a send.
+                    Dim optedIn As Boolean = Rawdata.Root("status") <> "failure" AndAlso Rawdata.Root("data")("wa_optin").ToString().ToUpper() = "TRUE"
+                    If optedIn Then messageJsonReturn = WhatsappMessageSend(Reqno, mobno, msgtype, source, tmpltname, locale, policy, invdistflg, entdt, ihno, amt, apiheader, fund, trtype, folio, scheme, toscheme, untamtflag, umrno, bankname, urn) 'Send Message via message gateway
 
-                    If messageJsonReturn <> "" Or messageJsonReturn <> Nothing Then
+                    If messageJsonReturn <> "" Or messageJsonReturn <> Nothing Or Not optedIn Then
                         drConsent = dtConsentResponse.NewRow
 
                         drConsent("response_Status") = Rawdata.Root("status")

@@ -40,7 +40,6 @@ Partial Public Class GetData
 
             P = Pln.Split(New Char() {CChar(",")})
 
-            For index As Integer = 0 To Count - 1
                 Dim enc = New EncodingDecoding()
                 Dim ds As New DataSet
                 Dim dsAB As New DataSet
@@ -58,6 +57,7 @@ Partial Public Class GetData
                     Refn = Convert.ToInt32(dsAB.Tables(0).Rows(0)("RefNo").ToString())
                 End If
 
+            For index As Integer = 0 To Count - 1
                 da = New SqlDataAdapter("KTRACK_InsertAcst_kboltGo", con)
                 da.SelectCommand.CommandType = CommandType.StoredProcedure
                 da.SelectCommand.CommandTimeout = 1000
@@ -83,6 +83,7 @@ Partial Public Class GetData
                 da.SelectCommand.Parameters.Add("@i_soatype", SqlDbType.VarChar, 30).Value = Soatype
                 da.SelectCommand.CommandTimeout = 1000
                 da.Fill(ds)
+            Next
 
                 Dim acstobj As New AcstWebReference.AccountStatementService
                 Dim statementobj As New WelraVex.Service
@@ -127,7 +128,6 @@ Partial Public Class GetData
                 Else
                     b = acstobj.PrintAccountStatement(Fund & "", Acno, Refn, fdate, 1, Userid & "", Branch & "", 6, "N", echoMobileNo)
                 End If
-            Next
 
             Return b
 
@@ -137,7 +137,7 @@ Partial Public Class GetData
                                "&Idproofsubmitted=" & IdproofSubmitted & "&Source=" & Source & "&Macid=" & Macid & "&Macip=" & Macip & "&Branch=" & Branch & "&Language=" & Language & "&Soatype=" & Soatype
 
             WriteLog_WithRef(ReqNo, ex.Message, ex.Source, Date.Now.ToString(), "KTRACK_InsertAcst_kboltGo", MethodParameterValues)
-            Return GetErrorcode(100, ReqNo & "Error occured while processing the Request")
+            Return Nothing
         Finally
 
         End Try

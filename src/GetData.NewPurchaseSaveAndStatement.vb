@@ -160,7 +160,7 @@ Partial Public Class GetData
     ''' <summary>
     ''' Builds one account statement: gets a reference number, logs the request under it, then asks
     ''' the fund's statement service for the document bytes. Result is whatever that service
-    ''' returns.
+    ''' returns, or Nothing when a step fails.
     ''' </summary>
     Public Function getAccountstatement_Byacno(ByVal Fund As String, ByVal i_acno As String, ByVal i_scheme As String, ByVal i_plan As String, ByVal i_option As String, ByVal i_userid As String, ByVal i_frmDt As String, ByVal i_toDt As String, ByVal i_remarks As String, ByVal i_Detail As String, ByVal i_Refno As String, ByVal i_RequestedBy As String, ByVal I_IdProof As String, ByVal i_idproofSubmitted As String, ByVal i_Source As String, ByVal i_MacId As String, ByVal i_MacIp As String, ByVal i_branch As String, ByVal i_language As String, ByVal i_soatype As String) As [Byte]()
         Try
@@ -301,7 +301,7 @@ Partial Public Class GetData
             Return Result
         Catch ex As Exception
             WriteLog(ex.Message, ex.Source, DateTime.Now.ToString, "SaveProifilePic ", i_userid)
-            Return GetErrorcode(100, "Error occured while processing the Request")
+            Return Nothing
         Finally
 
         End Try

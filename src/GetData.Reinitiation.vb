@@ -53,6 +53,7 @@ Partial Public Class GetData
                 ' the link when the lookup has no row.
                 trtype = ds.Tables(1).Rows(0)("trtype")
                 PAN = Convert.ToString(ds.Tables(1).Rows(0)("PAN"))
+                txn_no = ihno
                 If trtype.ToUpper = "P" Then
 
                     qparam = (ConfigurationManager.AppSettings("ProceedUrl_taltevia") & "?Mob=") + encdec.Encode(trtype) + "&qparam=" + encdec.Encode(Convert.ToString(ds.Tables(1).Rows(0)("REFNO"))) + "&InvDistFlag=" + encdec.Encode("M")
@@ -84,7 +85,7 @@ Partial Public Class GetData
                 ' Types other than P, S, R, ISIP, STP and SWP reach here with qparam still
                 ' Nothing. Reqno goes in as the entered-by value. Failures inside are returned as
                 ' a DataSet, not thrown, so ds is still returned.
-                Distributor_AuthorisationMails(ds, fund, Nothing, qparam, Otp, trtype, Invdistflag, txn_no, PAN, Reqno, Nothing, "")
+                Distributor_AuthorisationMails(ds, fund, Convert.ToString(ds.Tables(1).Rows(0)("acno")), qparam, Otp, trtype, Invdistflag, txn_no, PAN, Reqno, Nothing, "")
 
             End If
 

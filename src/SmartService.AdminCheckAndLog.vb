@@ -177,7 +177,7 @@ Partial Public Class SmartService
     ''' <summary>
     ''' Gives one "method : name : value" entry per parameter, joined with no separator. The names
     ''' keep the space after each comma. Example: "M", "a, b", {"x", Nothing} gives "M : a : xM :  b
-    ''' : ".
+    ''' : ". The admin password and a zip password are logged as asterisks.
     ''' </summary>
     Public Shared Function Preparereqrespstring(ByVal methodname As String, ByVal paramvalAry As System.Array, ByVal paramtext As String) As String
         Dim FinalString As String
@@ -200,6 +200,8 @@ Partial Public Class SmartService
                 ' empty values both log as empty.
                 If paramvalAry(cnt) = Nothing Then
                     tempstring = ""
+                ElseIf {"ADMINPASSWORD", "ZIPPWD"}.Contains(arPrm(cnt).Trim().ToUpper()) Then
+                    tempstring = "********"
                 Else
                     tempstring = paramvalAry(cnt).ToString()
                 End If

@@ -218,7 +218,7 @@ Partial Public Class SmartService
 
     Public Function PrisavoKyc_Encrypt(Str As String) As String Implements ISmartService.PrisavoKyc_Encrypt
         Dim serv As New PrisavoKycService.PrisavoKYCServiceClient
-        Dim EncStr As String = serv.Encrypt(Str, "RMF", "<password>", "<user-id>")
+        Dim EncStr As String = serv.Encrypt(Str, "RMF", ConfigurationManager.AppSettings("PrisavoKycPassword"), ConfigurationManager.AppSettings("PrisavoKycUserId"))
         EncStr = System.Web.HttpUtility.UrlEncode(EncStr)
         Return EncStr
     End Function

@@ -227,8 +227,8 @@ Partial Public Class SmartService
     Public Function SOAMailBackReport(ByVal Adminusername As String, ByVal Adminpassword As String, ByVal IMEI As String, ByVal OS As String, ByVal APKVer As String, ByVal UserId As String, ByVal Fund As String, ByVal StDt As String, ByVal EndDt As String, ByVal RepType As String, ByVal ARN As String, ByVal Pan As String, ByVal Freq As String, ByVal Zippwd As String, ByVal Acno As String) As String Implements ISmartService.SOAMailBackReport
 
         Try
-            ' All fifteen arguments, Zippwd included, go into the logged request string and the
-            ' validation input.
+            ' All fifteen arguments go into the validation input and the logged request string,
+            ' where the passwords are masked.
             Dim value() As String = {Adminusername, Adminpassword, IMEI, OS, APKVer, UserId, Fund, StDt, EndDt, RepType, ARN, Pan, Freq, Zippwd, Acno}
             Dim key As String = "Adminusername, Adminpassword, IMEI, OS, APKVer, UserId, Fund, StDt, EndDt, RepType, ARN, Pan, Freq, Zippwd, Acno"
 

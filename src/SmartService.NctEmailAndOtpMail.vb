@@ -128,7 +128,7 @@ Partial Public Class SmartService
                             status = kraResult.Tables(0).Rows(0)("Status").ToString()
                             obj.KRAstatusSave(kra, status, obj1.Decode(i_pan))
                         End If
-                    ElseIf encDataset.Tables(0).Rows(0)("Error_Code").ToString() <> "0" Then
+                    ElseIf encDataset.Tables.Count > 0 AndAlso encDataset.Tables(0).Rows(0)("Error_Code").ToString() <> "0" Then
                         serialize = New JavaScriptSerializer
                         response = serialize.Serialize(ToDictionary(encDataset))
                         respDataset = obj.SmartService_InserLogRequest(Me.Fundparam, "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")

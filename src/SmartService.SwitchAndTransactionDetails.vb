@@ -65,13 +65,11 @@ Partial Public Class SmartService
                         encDataset = obj.Savetransaction_Swt(obj1.Decode(i_Fund), obj1.Decode(i_Scheme), obj1.Decode(i_Plan), obj1.Decode(i_Option), obj1.Decode(i_Acno), obj1.Decode(i_RedFlg), obj1.Decode(i_UntAmtFlg), obj1.Decode(i_UntAmtValue), obj1.Decode(i_Userid), obj1.Decode(i_Tpin), obj1.Decode(i_Mstatus), "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", obj1.Decode(i_oldihno), obj1.Decode(i_InvDistFlag), obj1.Decode(i_Tfund), obj1.Decode(i_Tscheme), obj1.Decode(i_Tplan), obj1.Decode(i_Toption), obj1.Decode(i_Tacno), obj1.Decode(i_Agent), obj1.Decode(i_Mapinid), obj1.Decode(i_entby), obj1.Decode(ARNCode), obj1.Decode(EUINFlag), obj1.Decode(Subbroker), obj1.Decode(SubbrokerArn), obj1.Decode(EuinCode), obj1.Decode(EuinValid), obj1.Decode(o_ErrNo), obj1.Decode(IMEINO), obj1.Decode(Scheduleddt), obj1.Decode(CustomFund))
                     ElseIf trantype = "R" Then
                         encDataset = obj.Savetransaction_red(obj1.Decode(i_Fund), obj1.Decode(i_Scheme), obj1.Decode(i_Plan), obj1.Decode(i_Option), obj1.Decode(i_Acno), obj1.Decode(i_RedFlg), obj1.Decode(i_UntAmtFlg), obj1.Decode(i_UntAmtValue), obj1.Decode(i_Userid), obj1.Decode(i_Tpin), obj1.Decode(i_Mstatus), "", "", "", "", "", obj1.Decode(IMEINO), "", "", "", "", "", "", "", "", "", "", obj1.Decode(i_oldihno), obj1.Decode(i_InvDistFlag), obj1.Decode(o_ErrNo), obj1.Decode(Scheduleddt), obj1.Decode(CustomFund))
-                        ' A missing second table or row throws here, and the catch reports it as
-                        ' error 115.
-                        refno = encDataset.Tables(1).Rows(0)("REFNO").ToString()
+                        If encDataset.Tables.Count > 1 Then refno = encDataset.Tables(1).Rows(0)("REFNO").ToString()
 
                     ElseIf trantype = "P" Then
                         encDataset = obj.KTrack_Mob_PurSaveTempTran(obj1.Decode(i_Fund), obj1.Decode(i_Scheme), obj1.Decode(i_Plan), obj1.Decode(i_Option), obj1.Decode(i_Acno), obj1.Decode(i_RedFlg), obj1.Decode(i_UntAmtFlg), obj1.Decode(i_UntAmtValue), obj1.Decode(i_Userid), obj1.Decode(i_InvDistFlag), obj1.Decode(i_Tfund), obj1.Decode(i_Tscheme), obj1.Decode(i_Tplan), obj1.Decode(i_Toption), obj1.Decode(i_Tacno), obj1.Decode(i_Agent), obj1.Decode(i_Mapinid), obj1.Decode(ARNCode), obj1.Decode(EUINFlag), obj1.Decode(Subbroker), obj1.Decode(SubbrokerArn), obj1.Decode(EuinCode), obj1.Decode(EuinValid), obj1.Decode(Otp), obj1.Decode(trtype), obj1.Decode(PanNo), "DCB", obj1.Decode(ARNCode), obj1.Decode(Desci), obj1.Decode(Bankid), obj1.Decode(investorName), obj1.Decode(PanNo), obj1.Decode(IMEINO))
-                        refno = encDataset.Tables(1).Rows(0)("ID").ToString()
+                        If encDataset.Tables.Count > 1 Then refno = encDataset.Tables(1).Rows(0)("ID").ToString()
 
                     End If
 

@@ -1,8 +1,9 @@
 ' Stands in for the e-mandate (e-NACH) gateway: takes the signed request "msg" the registration pages
 ' post (merchant|reference|mandate details|...|return URL|checksum) and answers a page that posts the
 ' response "msg" back to the request's return URL: merchant and reference echoed, field 14 the status
-' (0300 registered, 0399 failed), 15 the UMRN, 24 the reason. Every answer is failed unless
-' "?next=success" was called just before; that call makes the next answer a success.
+' (0300 registered, 0399 failed), 15 the UMRN, 24 the reason, 25 the checksum of the rest (an
+' HMAC-SHA256, hex, keyed with the merchant's key in App_Data/merchant-keys.txt). Every answer is
+' failed unless "?next=success" was called just before; that call makes the next answer a success.
 Imports System.Web
 
 Public Class EnachGateway
@@ -34,6 +35,7 @@ Public Class EnachGateway
         answer(14) = If(success, "0300", "0399")
         If success Then answer(15) = "VNTA" & DateTime.Now.ToString("yyMMdd") & request(1).PadLeft(8, "0"c)
         answer(24) = If(success, "Mandate registered", "Mandate registration declined by the bank")
+        answer(25) = PaymentGateway.CheckSum(answer(0), String.Join("|", answer.Take(25)))
         context.Response.ContentType = "text/html"
         context.Response.Write("<html><body onload=""document.forms[0].submit()""><form method=""post"" action=""" &
                                HttpUtility.HtmlAttributeEncode(request(request.Length - 2)) & """><input type=""hidden"" name=""msg"" value=""" &

@@ -59,10 +59,7 @@ Public Class PaymentGateway
                 "01", parts(7), parts(8), parts(9), parts(10), "NA", Now.ToString("dd-MM-yyyy HH:mm:ss"), If(paid, "0300", "0399"), "NA"}
             fields.AddRange(parts.Skip(14).Take(7))
             fields.AddRange({If(paid, "NA", "ERR"), If(paid, "Transaction successful", "Payment not received")})
-            Dim key = File.ReadAllLines(HttpRuntime.AppDomainAppPath & "App_Data/merchant-keys.txt").Select(Function(l) l.Split("|"c)).FirstOrDefault(Function(k) k.Length = 2 AndAlso k(0) = parts(0))
-            Using hmac As New HMACSHA256(Encoding.UTF8.GetBytes(If(key Is Nothing, "", key(1))))
-                fields.Add(BitConverter.ToString(hmac.ComputeHash(Encoding.UTF8.GetBytes(String.Join("|", fields)))).Replace("-", ""))
-            End Using
+            fields.Add(CheckSum(parts(0), String.Join("|", fields)))
             PostBack(context, parts(parts.Length - 2), String.Join("|", fields))
             Return
         End If
@@ -77,6 +74,14 @@ Public Class PaymentGateway
         End SyncLock
         PostBack(context, returnUrl, answer)
     End Sub
+
+    ' HMAC-SHA256 (hex) of an answer keyed with the merchant's key (App_Data/merchant-keys.txt).
+    Friend Shared Function CheckSum(ByVal merchant As String, ByVal answer As String) As String
+        Dim key = File.ReadAllLines(HttpRuntime.AppDomainAppPath & "App_Data/merchant-keys.txt").Select(Function(l) l.Split("|"c)).FirstOrDefault(Function(k) k.Length = 2 AndAlso k(0) = merchant)
+        Using hmac As New HMACSHA256(Encoding.UTF8.GetBytes(If(key Is Nothing, "", key(1))))
+            Return BitConverter.ToString(hmac.ComputeHash(Encoding.UTF8.GetBytes(answer))).Replace("-", "")
+        End Using
+    End Function
 
     Private Shared Sub PostBack(ByVal context As HttpContext, ByVal returnUrl As String, ByVal answer As String)
         context.Response.Write("<html><body><form id=""pg"" method=""post"" action=""" & HttpUtility.HtmlAttributeEncode(returnUrl) & """>" &

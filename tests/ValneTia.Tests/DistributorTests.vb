@@ -46,6 +46,9 @@ Public Class DistributorTests
         Dim before As Integer = StandInRows("SELECT 1 FROM dist_report_requests").Rows.Count
         Dim soa = CallService("SOAMailBackReport", Admin().Concat({"UserId", "sunrise.admin", "Fund", "117", "StDt", "2026-04-01", "EndDt", "2026-11-30", "RepType", "D", "ARN", "ARN-12345", "Pan", "", "Freq", "", "Zippwd", "z1", "Acno", ""}).ToArray())
         Assert.Equal("0", Cell(soa, "Dtinformation", "Error_Code"))
+        Dim logged As String = StandInRows("SELECT Request FROM smartservice_log WHERE Request LIKE 'SOAMailBackReport%' ORDER BY KMR_Slno DESC LIMIT 1").Rows(0)(0).ToString()
+        Assert.Contains("Adminpassword : ********", logged)
+        Assert.Contains("Zippwd : ********", logged)
         Dim request = CallService("GetDistMailbackRequest", {"Adminusername", AdminUser, "Adminpassword", AdminPassword, "ReportNumber", "MFSD201", "Fund", "117", "FromDate", "01/04/2026", "ToDate", "30/11/2026", "ReqBy", "D", "Agent", "ARN-12345", "ZipPwd", "z1", "Userid", "sunrise.admin", "EmailID", "desk@sunrise-invest.example", "LogInFlag", "N", "Reporttype", "D"})
         Assert.Equal((before + 2).ToString(), Cell(request, "DtData", "Refno"))
         Dim brokerage = CallService("GetBrokerageDetails", Admin().Concat({"Fund", "117", "ReqBy", "D", "Agent", "ARN-12345"}).ToArray())

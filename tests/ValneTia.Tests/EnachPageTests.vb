@@ -98,6 +98,13 @@ Public Class EnachPageTests
         p.PostBack()
         Assert.Contains("<span id=""lblRefNo"">9003</span> failed: <span id=""lblError"">Mandate registration declined by the bank</span>", p.Html)
         Assert.True(IsDBNull(StandInRows("SELECT en_umrn FROM enach_mandates WHERE en_ihno = 9003").Rows(0)(0)))
+        ' An answer that reads registered but does not bear the gateway's checksum registers nothing.
+        Dim forged As String = "TRUSTMFB|9003" & String.Concat(Enumerable.Repeat("|NA", 12)) & "|0300|VNTAFORGED" & String.Concat(Enumerable.Repeat("|NA", 8)) & "|Mandate registered|NA"
+        For Each page In {"EnachResponse_Trust.aspx", "EnachResponse1.aspx", "EnachResponse_Customfund.aspx", "EnachResponseKBOLTtoAMC_common.aspx", "EnachResponse_new.aspx"}
+            p.Html = "<form action=""" & page & """><input type=""hidden"" name=""msg"" value=""" & forged & """ /></form>"
+            Assert.Contains("<div id=""divFailure"" style=""display:true;"">", p.PostBack())
+        Next
+        Assert.True(IsDBNull(StandInRows("SELECT en_umrn FROM enach_mandates WHERE en_ihno = 9003").Rows(0)(0)))
         p.Open(Link("EnachRegd_Trust.aspx", "refno", "9003"))
         p.Html = ToGateway(p, True).Replace("EnachResponse_Trust.aspx", "EnachResponse1.aspx")
         p.PostBack()

@@ -35,6 +35,8 @@ Public Class KycTests
         Assert.Equal("KYC REGISTERED", Cell(KraCheck("ChkpanexistsinKRA_bkp02092021", "ravi.kumar", "ABCPK1234F"), "DtData", "StatusText"))
         Dim dist = CallService("DIST_ChkpanexistsinKRA_bkp02092021", Admin().Concat({"i_pan", "ABCPI5678K", "fund", "117", "userid", "ARN-67890"}).ToArray())
         Assert.Equal("KYC VALIDATED", Cell(dist, "DtData", "StatusText"))
+        Dim unknown = CallService("DIST_ChkpanexistsinKRA_bkp02092021", Admin().Concat({"i_pan", "ZZZPZ9999Z", "fund", "117", "userid", "ARN-67890"}).ToArray())
+        Assert.Equal("NOT REGISTERED", Cell(unknown, "DtData", "StatusText"))
     End Sub
 
     <Fact>

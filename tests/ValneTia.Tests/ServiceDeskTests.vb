@@ -76,6 +76,11 @@ Public Class ServiceDeskTests
         Dim sent = Ask("Ktarck_CheckWhatsappMessage", {"mobNo", "9876500002"}.Concat(message).ToArray())
         Assert.Equal("success", Cell(sent, "DtMessageResponse", "response_Status"))
         Assert.Contains("919876500002 add_purchase_msg", Cell(sent, "DtMessageResponse", "response_Message"))
+        ' Opt flags saved for a number whose consent the gateway does not hold: nothing is sent to it.
+        StandInRows("INSERT OR REPLACE INTO whatsapp_optins (Mobile, Opt, NetcoreOpt) VALUES ('919876500099', 'Y', 'Y')")
+        Assert.Equal("false", Cell(Ask("Ktarck_CheckWhatsappMessage", {"mobNo", "9876500099"}.Concat(message).ToArray()), "DtConsentResponse", "response_optinStatus"))
+        Dim queued As Integer = CInt(Text.RegularExpressions.Regex.Match(Cell(sent, "DtMessageResponse", "response_Message"), "Message (\d+)").Groups(1).Value)
+        Assert.Contains("Message " & (queued + 1) & " queued", Cell(Ask("Ktarck_CheckWhatsappMessage", {"mobNo", "9876500002"}.Concat(message).ToArray()), "DtMessageResponse", "response_Message"))
 
         Ask("WhatsAppOptsave", "Mobile", "9876500002", "Opt", "N", "UserId", "meena.iyer", "Customfund", "")
         Assert.Equal("Whatsapp is not opted", Cell(Ask("Ktarck_CheckWhatsappMessage", {"mobNo", "9876500002"}.Concat(message).ToArray()), "DtMessageResponse", "response_Message"))

@@ -59,6 +59,15 @@ Public Class StatementTests
         Assert.Contains("2026-06-15 Purchase: 5000.00 at NAV 49.8778, 100.2450 units", text)
         Assert.DoesNotContain("SIP", text)
         Assert.Contains("Closing balance 100.2450 units", text)
+
+        ' The older operation: two schemes asked at once come in one statement.
+        link = Cell(CallService("InsertAcst_Ktrackgo", Admin().Concat({"Fund", "117", "Acno", "1170001001", "Sch", "EQ,LF", "Pln", "DR,DR", "Opt", "GR", "Userid", "ravi.kumar", "Fromdate", "04/01/2026", "Todate", "11/30/2026", "Remarks", "", "Detailed", "N", "Refno", "", "Requestedby", "I", "IdProof", "", "IdproofSubmitted", "", "Source", "KTRACKGO", "Macid", "", "Macip", "", "Branch", "WEB", "Language", "EN", "SoaType", "N", "MailBack", "N", "MailId", ""}).ToArray()), "DtData", "Fdata")
+        text = PdfText(IO.Path.Combine(IO.Path.GetDirectoryName(pdf), link.Substring(link.LastIndexOf("/") + 1)))
+        Assert.Contains("Taltevia Equity Fund - Direct Growth", text)
+        Assert.Contains("Taltevia Liquid Fund - Direct Growth", text)
+        ' A statement that cannot be printed (its start date is no date) is not found.
+        Dim notPrinted = CallService("GetAccountStatement_ByACno", Admin().Concat({"Fund", "117", "ACno", "1170001001", "Scheme", "EQ", "Plan", "DR", "Option", "GR", "Userid", "ravi.kumar", "FrmDt", "bad", "ToDt", "30/11/2026", "Remarks", "", "Detail", "N", "Refno", "", "RequestedBy", "I", "IdProof", "", "IDproofSubmitted", "", "Source", "", "MacId", "", "MacIp", "", "Branch", "WEB", "Language", "EN", "SOAtype", "N"}).ToArray())
+        Assert.Equal("File Not Found", Cell(notPrinted, "Table1", "Error_Message"))
     End Sub
 
     <Fact>

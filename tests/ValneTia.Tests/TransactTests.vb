@@ -109,7 +109,7 @@ Public Class TransactTests
         Assert.Equal(2, mails.Length)
         Assert.Contains("To: meena.iyer@example.com", mails(0))
         Assert.Contains("To: care@kaveriwealth.example", mails(1))
-        Assert.Equal(1, StandInRows("SELECT * FROM sms_log WHERE MobileNo = '9876500002' AND TrType = 'P'").Rows.Count)
+        Assert.Equal(1, StandInRows("SELECT * FROM sms_log WHERE MobileNo = '9876500002' AND TrType = 'P' AND Folio = '1170001002' AND TrNo = '2'").Rows.Count)
         Assert.Equal("1", Cell(Ask("Ktrack_ReinitiateTransaction", "Fund", "117", "Trtype", "P", "Ihno", "1", "Invdistflag", "M", "Customfund", "117"), "Table", "Error_Code"))
     End Sub
 

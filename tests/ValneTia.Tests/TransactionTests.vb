@@ -35,6 +35,11 @@ Public Class TransactionTests
 
         Dim tooMuch = Call2("SentpurchasemailRed", "i_Fund", "117", "i_Scheme", "TS", "i_Plan", "RG", "i_Acno", "1170001002", "i_RedFlg", "P", "i_UntAmtFlg", "A", "i_UntAmtValue", "900000", "i_InvDistFlag", "I", "trtype", "R", "PanNo", "ABCPI5678K", "Desci", "x~I")
         Assert.Equal("1", Cell(tooMuch, "Dtinformation", "Error_Code"))
+        ' A save that fails outright answers its own error, not a missing table.
+        For Each operation In {"SentpurchasemailRed", "SentpurchasemailRed_SaveRedSwt"}
+            Dim failed = Call2(operation, "i_Fund", "999", "i_Scheme", "TS", "i_Plan", "RG", "i_Acno", "1170001002", "i_RedFlg", "P", "i_UntAmtFlg", "A", "i_UntAmtValue", "100", "i_InvDistFlag", "I", "trtype", "R", "PanNo", "ABCPI5678K", "Desci", "x~I", "o_ErrNo", "0")
+            Assert.Equal("100", Cell(failed, "Dtinformation", "Error_Code"))
+        Next
     End Sub
 
     <Fact>
