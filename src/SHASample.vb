@@ -13,6 +13,13 @@ Public Class SHASample
         End Using
     End Function
 
+    ''' <summary>Whether a gateway answer (pipe-joined, its checksum the last field) bears the checksum
+    ''' of the rest under this key.</summary>
+    Public Function VerifyCheckSum(ByVal message As String, ByVal key As String) As Boolean
+        Dim last As Integer = message.LastIndexOf("|"c)
+        Return last > 0 AndAlso message.Substring(last + 1) = GenerateCheckSum(message.Substring(0, last), key)
+    End Function
+
     ''' <summary>
     ''' Whether an e-mandate gateway answer (pipe-joined, its checksum the last field) bears the
     ''' checksum of the rest under the key of the merchant it names first: the trust or custom-fund
@@ -23,8 +30,7 @@ Public Class SHASample
         Dim merchant As String = message.Split("|"c)(0)
         Dim key As String = If(merchant = settings("TrustMerId_Live"), settings("TrustChecksum_Live"),
                                If(merchant = settings("customMerId_Live"), settings("customChecksum_Live"), settings("EnachCheckSum_117")))
-        Dim last As Integer = message.LastIndexOf("|"c)
-        Return last > 0 AndAlso message.Substring(last + 1) = GenerateCheckSum(message.Substring(0, last), key)
+        Return VerifyCheckSum(message, key)
     End Function
 
 End Class

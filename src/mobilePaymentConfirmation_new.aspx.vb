@@ -36,7 +36,7 @@ Public Class mobilePaymentConfirmation_new
         Dim fund As String = answer(19)
         Dim merchant As DataSet = RunProcedure("Ktrack_getMerchantDet_V17", False, "@Fund", fund)
         Dim genuine As Boolean = merchant.Tables(0).Rows.Count > 0 AndAlso
-            answer(25) = New SHASample().GenerateCheckSum(msg.Substring(0, msg.LastIndexOf("|"c)), merchant.Tables(0).Rows(0)("Mchksumid").ToString())
+            New SHASample().VerifyCheckSum(msg, merchant.Tables(0).Rows(0)("Mchksumid").ToString())
         lblTrnxrefNo.Text = answer(1)
         lblTrnxErMsg.Text = If(genuine, answer(24), "The payment gateway's answer does not bear its checksum")
         Try
