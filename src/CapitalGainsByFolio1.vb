@@ -20,7 +20,7 @@ Public Class CapitalGainsByFolio1
             Dim constr As String
             constr = System.Configuration.ConfigurationManager.AppSettings(fundcode).ToString()
             strconstring = Me.TamperProofStringDecode(constr, "KBCONSTR")
-            Dim con As New System.Data.SqlClient.SqlConnection(strconstring)
+            Using con As New System.Data.SqlClient.SqlConnection(strconstring)
             Dim sqlCom As New System.Data.SqlClient.SqlCommand()
             sqlCom.Connection = con
             sqlCom.CommandText = "getEmailID"
@@ -34,6 +34,7 @@ Public Class CapitalGainsByFolio1
             sda.SelectCommand = sqlCom
             sda.Fill(objDataSet)
             Return objDataSet
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
@@ -48,7 +49,7 @@ Public Class CapitalGainsByFolio1
             Dim constr As String
             constr = ConfigurationManager.AppSettings(strfund).ToString()
             strconstring = Me.TamperProofStringDecode(constr, "KBCONSTR")
-            Dim con As New System.Data.SqlClient.SqlConnection(strconstring)
+            Using con As New System.Data.SqlClient.SqlConnection(strconstring)
             Dim sqlCom As New System.Data.SqlClient.SqlCommand()
             sqlCom.Connection = con
             sqlCom.CommandText = "AcstRefnoGeneration"
@@ -68,6 +69,7 @@ Public Class CapitalGainsByFolio1
             sda.SelectCommand = sqlCom
             sda.Fill(objDataSet)
             Return objDataSet
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
@@ -87,7 +89,7 @@ Public Class CapitalGainsByFolio1
                 constr = ConfigurationManager.AppSettings("rmfsecondary").ToString()
             End If
             strconstring = Me.TamperProofStringDecode(constr, "KBCONSTR")
-            Dim con As New System.Data.SqlClient.SqlConnection(strconstring)
+            Using con As New System.Data.SqlClient.SqlConnection(strconstring)
             Dim sqlCom As New System.Data.SqlClient.SqlCommand()
             sqlCom.Connection = con
             sqlCom.CommandText = "Karvymfs_RetrieveSchemeDetails"
@@ -110,6 +112,7 @@ Public Class CapitalGainsByFolio1
             sda.SelectCommand = sqlCom
             sda.Fill(objDataSet)
             Return objDataSet
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
@@ -154,7 +157,7 @@ Public Class CapitalGainsByFolio1
             Dim getresidcon As String
             getresidcon = ConfigurationManager.AppSettings(strfund).ToString()
             strconstring = Me.TamperProofStringDecode(getresidcon, "KBCONSTR")
-            Dim getresidcomm As New System.Data.SqlClient.SqlConnection(strconstring)
+            Using getresidcomm As New System.Data.SqlClient.SqlConnection(strconstring)
             Dim getresidcmdcomm As New System.Data.SqlClient.SqlCommand()
 
             getresidcmdcomm.Connection = getresidcomm
@@ -249,11 +252,12 @@ Public Class CapitalGainsByFolio1
             getresiddataadp.SelectCommand = getresidcmdcomm
             getresiddataadp.Fill(objDataSet)
             Return objDataSet
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
     End Function
-    Public Function SendMail(ByVal fullpath As String, ByVal fundname As String, ByVal folio As String, <System.Runtime.InteropServices.Out()> ByVal booError As Boolean, ByRef emailid As String, <System.Runtime.InteropServices.Out()> ByVal endtime As String) As DataSet
+    Public Function SendMail(ByVal fullpath As String, ByVal fundname As String, ByVal folio As String, <System.Runtime.InteropServices.Out()> ByRef booError As Boolean, ByRef emailid As String, <System.Runtime.InteropServices.Out()> ByRef endtime As String) As DataSet
         Dim serverport As String
         Dim sendusing As String
         Dim smtpauthenticate As String
@@ -390,7 +394,7 @@ Public Class CapitalGainsByFolio1
             booError = True
         End Try
     End Function
-    Public Function getinvetacdtls(ByVal Fund As String, ByVal Folio As String, <System.Runtime.InteropServices.Out()> ByVal booError As Boolean) As DataSet
+    Public Function getinvetacdtls(ByVal Fund As String, ByVal Folio As String, <System.Runtime.InteropServices.Out()> ByRef booError As Boolean) As DataSet
         Dim ds As New DataSet
         Dim conStr As String
         Dim decodecon As String
@@ -441,7 +445,7 @@ Public Class CapitalGainsByFolio1
         Try
             decodecon = System.Configuration.ConfigurationManager.AppSettings("MFDWEB").ToString
             conStr = Me.TamperProofStringDecode(decodecon, "KBCONSTR")
-            Dim con1 As New System.Data.SqlClient.SqlConnection(conStr)
+            Using con1 As New System.Data.SqlClient.SqlConnection(conStr)
             Dim com1 As New System.Data.SqlClient.SqlCommand()
 
             com1.Connection = con1
@@ -466,6 +470,7 @@ Public Class CapitalGainsByFolio1
 
 
             Return result
+            End Using
         Catch ex As Exception
             Throw ex
         End Try

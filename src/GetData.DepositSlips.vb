@@ -235,6 +235,8 @@ Partial Public Class GetData
 
             Dim xlapp As New Excel.Application
             Dim xlwkbooksaxis, xlwkbookshdfc As Excel.Workbook
+            Dim pdf_file_path_final As String
+            Try
             xlapp.Visible = True
             ' Workbooks.Add with a file path opens a new workbook based on that file. In this new
             ' Excel instance, workbook 1 is Axis and workbook 2 is HDFC.
@@ -251,14 +253,16 @@ Partial Public Class GetData
             Next
             ' refno becomes part of the file name. A value with invalid file-name characters
             ' throws here and returns the error row.
-            Dim pdf_file_path_final As String = DepositSlipFilePath(Trim(fund) & refno & val & ".xls")
+            pdf_file_path_final = DepositSlipFilePath(Trim(fund) & refno & val & ".xls")
             ' SaveCopyAs writes the merged file without changing workbook 1's own path. The
             ' Close(0) calls below then discard both workbooks without prompting.
             xlapp.Workbooks(1).SaveCopyAs(pdf_file_path_final)
-
-            xlwkbooksaxis.Close(0)
-            xlwkbookshdfc.Close(0)
-            xlapp.Quit()
+            Finally
+                ' Also when a step above throws, so that no Excel instance is left running.
+                If xlwkbooksaxis IsNot Nothing Then xlwkbooksaxis.Close(0)
+                If xlwkbookshdfc IsNot Nothing Then xlwkbookshdfc.Close(0)
+                xlapp.Quit()
+            End Try
 
             ' Removes the two single-report files so only the merged file stays in the folder.
             If System.IO.File.Exists(pdf_file_pathaxis) Then

@@ -195,10 +195,9 @@ Partial Public Class GetData
                 AMC_FLAG = Dstraninfo.Tables(1).Rows(0)("AMOUNT_UNITS")
             End If
             If Dstraninfo.Tables(1).Columns.Contains("dd_Amt") = True Then
-                ' The string is converted to a number for the comparison. An empty or non-numeric
-                ' dd_Amt therefore throws, while zero or a negative value keeps the earlier
-                ' Amount.
-                If Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_Amt")) > 0 Then
+                ' The string is read as a number for the comparison. An empty (null) or non-numeric
+                ' dd_Amt counts as zero: it, like a negative value, keeps the earlier Amount.
+                If Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_Amt"))) > 0 Then
                     amt = Dstraninfo.Tables(1).Rows(0)("dd_Amt")
                 End If
             End If
@@ -209,7 +208,7 @@ Partial Public Class GetData
             If Dstraninfo.Tables(1).Columns.Contains("dd_sipamount") = True Then
                 ' Any positive SIP amount relabels the type as "New Purchase With SIP", whatever
                 ' the original code was. A numeric 1500 is stored as "1500.00".
-                If Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_sipamount")) > 0 Then
+                If Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_sipamount"))) > 0 Then
                     sipamt = String.Format("{0:0.00}", Dstraninfo.Tables(1).Rows(0)("dd_sipamount"))
                     trtype = "New Purchase With SIP"
                 End If
@@ -389,12 +388,13 @@ Partial Public Class GetData
             urlobj.To = agentemail
 
             urlobj.bcc = ConfigurationManager.AppSettings("TalteviaBccMailids")
-            ' With ENACH payment a subject is set only when trtype is exactly "ISIP". Any other
-            ' ENACH type is sent without a subject.
+            ' With ENACH payment the subject names the payment mode only when trtype is exactly
+            ' "ISIP". Any other ENACH type gets the subject of the other payment modes.
             If ModeofPayment = "ENACH" Then
                 If trtype = "ISIP" Then
                     urlobj.subject = "Authorisation required for Distributor Initiated " & ModeofPayment & " SIP Transaction – Ref " & scanrefno
-
+                Else
+                    urlobj.subject = "Authorisation required for Distributor Initiated " & trtype & " Transaction – Ref " & scanrefno
                 End If
 
             Else

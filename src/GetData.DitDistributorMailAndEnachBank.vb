@@ -108,10 +108,10 @@ Partial Public Class GetData
 
             ' A positive dd_sipamount overrides the mapped TrType, so the subject reads "New
             ' Purchase With SIP" even for a NEW code. The amount is formatted to two decimals, for
-            ' example 1500 becomes "1500.00". CDbl throws on an empty or non-numeric value.
+            ' example 1500 becomes "1500.00". An empty (null) value counts as zero.
             Dim Cols_dd_sipamount = Dstraninfo.Tables(1).Columns.Contains("dd_sipamount")
             If (Cols_dd_sipamount = True) Then
-                If CDbl(Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("dd_sipamount"))) > 0 Then
+                If Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("dd_sipamount"))) > 0 Then
                     dd_SIPAmount = String.Format("{0:0.00}", Dstraninfo.Tables(1).Rows(0).Item("dd_sipamount"))
                     trtype = "New Purchase With SIP"
                 End If

@@ -238,7 +238,7 @@ Partial Public Class GetData
             End If
             ' Only a positive dd_Amt replaces Amount. Zero leaves the Amount value in place.
             If Dstraninfo.Tables(1).Columns.Contains("dd_Amt") = True Then
-                If Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_Amt")) > 0 Then
+                If Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_Amt"))) > 0 Then
                     Amt = Dstraninfo.Tables(1).Rows(0)("dd_Amt")
                 End If
             End If
@@ -246,7 +246,7 @@ Partial Public Class GetData
                 trtype = "New Purchase"
             End If
             If Dstraninfo.Tables(1).Columns.Contains("dd_sipamount") = True Then
-                If Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_sipamount")) > 0 Then
+                If Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_sipamount"))) > 0 Then
                     ' A numeric 1500 formats as "1500.00".
                     DDSipAmt = (String.Format("{0:0.00}", Dstraninfo.Tables(1).Rows(0)("dd_sipamount")))
                     trtype = "New Purchase With SIP"

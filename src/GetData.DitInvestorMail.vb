@@ -295,15 +295,14 @@ Partial Public Class GetData
                 AmtUnits = Dstraninfo.Tables(1).Rows(0).Item("AMOUNT_UNITS")
             End If
             If Dstraninfo.Tables(1).Columns.Contains("dd_Amt") Then
-                ' Comparing the text with 0 converts it to a number. An empty value (DBNull
-                ' becomes "") or non-numeric text throws into the Catch. Only a positive amount
-                ' replaces the Amount column.
-                If Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("dd_Amt")) > 0 Then
+                ' The text is read as a number. An empty value (DBNull becomes "") counts as
+                ' zero. Only a positive amount replaces the Amount column.
+                If Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("dd_Amt"))) > 0 Then
                     tramount = Dstraninfo.Tables(1).Rows(0).Item("dd_Amt")
                 End If
             End If
             If Dstraninfo.Tables(1).Columns.Contains("dd_Units") Then
-                If Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("dd_Units")) > 0 Then
+                If Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("dd_Units"))) > 0 Then
                     dd_Units = Dstraninfo.Tables(1).Rows(0).Item("dd_Units")
                 End If
             End If
@@ -312,7 +311,7 @@ Partial Public Class GetData
                 trtype = "New Purchase"
             End If
             If Dstraninfo.Tables(1).Columns.Contains("dd_sipamount") Then
-                If Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("dd_sipamount")) > 0 Then
+                If Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0).Item("dd_sipamount"))) > 0 Then
                     ' This check runs after the NEW mapping and replaces any trtype. A positive
                     ' SIP amount therefore always gives "New Purchase With SIP", and the SIP
                     ' sentence shows this amount. A numeric 1500 formats as "1500.00".
@@ -576,16 +575,17 @@ Partial Public Class GetData
             objMessage.From = MIMEText
             Dim mailarn As String = ""
             If dsinvdetails.Tables(1).Columns.Contains("cm_email") Then
-                mailarn = dsinvdetails.Tables(1).Rows(0).Item("cm_email")
+                mailarn = dsinvdetails.Tables(1).Rows(0).Item("cm_email").ToString()
             End If
             objMessage.To = invemail
             objMessage.bcc = ConfigurationManager.AppSettings("TalteviaBccMailids")
-            ' With ENACH, a subject is set only for ISIP, and it names the payment mode. For every
-            ' other payment mode the subject names trtype.
+            ' With ENACH, the subject for ISIP names the payment mode. For every other ENACH type
+            ' and every other payment mode the subject names trtype.
             If ModeofPayment = "ENACH" Then
                 If trtype = "ISIP" Then
                     objMessage.subject = "Authorisation required for Distributor Initiated " + ModeofPayment + " SIP Transaction – Ref " + Trxnref
-
+                Else
+                    objMessage.subject = "Authorisation required for Distributor Initiated " + trtype + " Transaction – Ref " + Trxnref
                 End If
             Else
                 objMessage.subject = "Authorisation required for Distributor Initiated " + trtype + " Transaction – Ref " + Trxnref

@@ -107,10 +107,10 @@ Partial Public Class GetData
                 trantype = "New Purchase With SIP"
             End If
 
-            ' A positive SIP amount switches the type to SIP even when TrType said NEW. The cell
-            ' text is converted to a number for the comparison, so it must be numeric.
+            ' A positive SIP amount switches the type to SIP even when TrType said NEW. An empty
+            ' (null) cell counts as zero.
             If Dstraninfo.Tables(1).Columns.Contains("dd_sipamount") Then
-                If System.Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_sipamount")) > 0.0 Then
+                If Val(System.Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_sipamount"))) > 0.0 Then
                     SIPAmount = String.Format("{0:0.00}", Dstraninfo.Tables(1).Rows(0)("dd_sipamount"))
                     trantype = "New Purchase With SIP"
                 End If

@@ -201,10 +201,9 @@ Partial Public Class GetData
                 Units = Dstraninfo.Tables(1).Rows(0)("AMOUNT_UNITS")
             End If
             If (Dstraninfo.Tables(1).Columns.Contains("dd_Amt") = True) Then
-                ' The text is converted to a number for this comparison, so an empty or
-                ' non-numeric value throws and ends the method in the Catch. Zero or a negative
-                ' value keeps the Amount read before.
-                If (Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_Amt")) > 0) Then
+                ' The text is read as a number for this comparison; an empty (null) value counts
+                ' as zero. Zero or a negative value keeps the Amount read before.
+                If (Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_Amt"))) > 0) Then
                     Amount = Dstraninfo.Tables(1).Rows(0)("dd_Amt")
                 End If
             End If
@@ -212,7 +211,7 @@ Partial Public Class GetData
             If (Dstraninfo.Tables(1).Columns.Contains("dd_Units") = True) Then
                 ' Same numeric test as for dd_Amt; a Units column read further down replaces this
                 ' value whenever it exists.
-                If (Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_Units")) > 0) Then
+                If (Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_Units"))) > 0) Then
                     dd_units = Dstraninfo.Tables(1).Rows(0)("dd_Units")
                 End If
             End If
@@ -221,7 +220,7 @@ Partial Public Class GetData
                 TransType = "New Purchase"
             End If
             If (Dstraninfo.Tables(1).Columns.Contains("dd_sipamount") = True) Then
-                If (Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_sipamount")) > 0) Then
+                If (Val(Convert.ToString(Dstraninfo.Tables(1).Rows(0)("dd_sipamount"))) > 0) Then
                     sipamt = String.Format("{0:0.00}", Dstraninfo.Tables(1).Rows(0)("dd_sipamount"))
                     ' Any row with a positive SIP amount becomes New Purchase With SIP, whatever
                     ' trtype held, and the body then shows sipamt instead of Amount. When the
@@ -515,16 +514,18 @@ Partial Public Class GetData
 
             Dim ccaddr As String = ""
             If (dsinvdetails.Tables(1).Columns.Contains("cm_email") = True) Then
-                ccaddr = dsinvdetails.Tables(1).Rows(0)("cm_email")
+                ccaddr = dsinvdetails.Tables(1).Rows(0)("cm_email").ToString()
             End If
             mail.To = invmail
             mail.bcc = ConfigurationManager.AppSettings("TalteviaBccMailids")
 
             ' For ENACH payments the subject naming the payment mode and SIP is set only for ISIP.
-            ' Every other payment mode uses the generic subject for all types.
+            ' Every other type and payment mode uses the generic subject.
             If (inwordbankname = "ENACH") Then
                 If (TransType = "ISIP") Then
                     mail.subject = "Authorisation required for Distributor Initiated Reinitiate " + inwordbankname + " SIP Transaction – Ref " + PayRefNo
+                Else
+                    mail.subject = "Authorisation required for Distributor Initiated Reinitiate " + TransType + " Transaction – Ref " + PayRefNo
                 End If
             Else
                 mail.subject = "Authorisation required for Distributor Initiated Reinitiate " + TransType + " Transaction – Ref " + PayRefNo

@@ -100,8 +100,8 @@ Partial Public Class GetData
                 End If
             End If
 
-            ' Both columns must exist in the first result table. If either is missing, no branch
-            ' returns and the function ends with Nothing instead of a DataSet.
+            ' Both columns must exist in the first result table. If either is missing, the lookup's
+            ' own answer (its error code) is returned.
             If DScheckResponse.Tables(0).Columns.Contains("opt") = True And DScheckResponse.Tables(0).Columns.Contains("Netcoreopt") = True Then
 
                 ' Both flags must be exactly "Y", case-sensitive, on the first row. An empty first
@@ -196,6 +196,8 @@ Partial Public Class GetData
                     Return dsOptin
                 End If
 
+            Else
+                Return DScheckResponse
             End If
 
 

@@ -115,8 +115,8 @@ Public Class RequestPage_1
 
             End If
 
-            ' Trimmed but case-sensitive, so only an exact "T" reaches the redirect.
-            If TXT_requesttype.Text.Trim() = "T" Then
+            ' Trimmed and case-insensitive, as for the request above.
+            If TXT_requesttype.Text.Trim().ToUpper() = "T" Then
 
                 If flag Then
 

@@ -201,7 +201,7 @@ Partial Public Class SmartService
                     Dim sSavePath As String = Path.GetFullPath(pFilePath & pFileName)
 
                     If sSavePath.StartsWith(sBaseDir, StringComparison.OrdinalIgnoreCase) AndAlso sSavePath.Length > sBaseDir.Length AndAlso Array.IndexOf(Ktrackupload.blockedExts, Path.GetExtension(sSavePath.TrimEnd("."c, " "c)).ToLowerInvariant()) < 0 Then
-                        fs = New FileStream(sSavePath, FileMode.OpenOrCreate, FileAccess.ReadWrite)
+                        fs = New FileStream(sSavePath, FileMode.Create, FileAccess.ReadWrite)
 
                         Using fs
                             fs.Write(pFileBytes, 0, pFileBytes.Length)

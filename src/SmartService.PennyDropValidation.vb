@@ -125,6 +125,11 @@ Partial Public Class SmartService
                                         WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), responseFromServer, Date.Now.ToString(), methodname, responsestring)
                                         Return responseFromServer
                                     End If
+                                Else
+                                    ' A reply of another shape is no token: it is logged and returned as it came.
+                                    respDataset = obj.SmartService_InserLogRequest(obj1.Decode(Fundparam), "", responsestring, dsreq.Tables(0).Rows(0)("KMR_Slno").ToString(), "RES", "N")
+                                    WriteLog(respDataset.Tables(0).Rows(0)("KMR_Slno").ToString(), responseFromServer, Date.Now.ToString(), methodname, responsestring)
+                                    Return responseFromServer
                                 End If
                             End If
                         Else

@@ -236,7 +236,7 @@ Public Class mobilePaymentConfirmation
             adpdet.SelectCommand.Parameters.Add("@AppRefNo", SqlDbType.VarChar, 25).Value = tpsl_bank_cd
             adpdet.SelectCommand.Parameters.Add("@IHNo", SqlDbType.VarChar, 25).Value = ""
             adpdet.SelectCommand.Parameters.Add("@Branch", SqlDbType.VarChar, 10).Value = "WB99"
-            adpdet.SelectCommand.Parameters.Add("@SubmissionString", SqlDbType.VarChar, 100).Value = res
+            adpdet.SelectCommand.Parameters.Add("@SubmissionString", SqlDbType.VarChar).Value = res
             adpdet.SelectCommand.Parameters.Add("@SubmissionDateTime", SqlDbType.DateTime).Value = Session("SubmissionDate")
             adpdet.SelectCommand.Parameters.Add("@SubmissionIPAddress", SqlDbType.VarChar, 20).Value = ""
             adpdet.SelectCommand.CommandTimeout = 1000

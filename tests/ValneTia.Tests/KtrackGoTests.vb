@@ -104,6 +104,9 @@ Public Class KtrackGoTests
         Assert.Equal(True, CallServiceAsIs("UploadToTempFolder", "pFileBytes", Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("upload J82")), "pFileName", "t82.txt"))
         Dim uploaded As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "src", "Uploadedfile", "t82.txt")
         Assert.Equal("upload J82", IO.File.ReadAllText(uploaded))
+        ' A shorter file under the same name replaces it whole.
+        CallServiceAsIs("UploadToTempFolder", "pFileBytes", Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("J82")), "pFileName", "t82.txt")
+        Assert.Equal("J82", IO.File.ReadAllText(uploaded))
     End Sub
 
 End Class

@@ -28,6 +28,8 @@ Public Class PaymentPageTests
         Assert.Contains("<div id=""divSucess"" style=""display:none"">", p.Html)
         Assert.Equal("Payment pending", PurchaseStatus("PUR5166"))
         Assert.Equal("Fail", CStr(StandInRows("SELECT Kind FROM payment_log ORDER BY Slno DESC LIMIT 1").Rows(0)(0)))
+        ' The gateway's whole answer is logged, up to its last field.
+        Assert.Matches("\|rqst_token=[0-9a-f]{32}$", CStr(StandInRows("SELECT Text FROM payment_log WHERE Kind = 'Response' ORDER BY Slno DESC LIMIT 1").Rows(0)(0)))
         ' The page's BillDesk-style "msg" (its Pay button posts it), answered on mobilePaymentConfirmation_new.aspx.
         Dim msg As String = PageClient.Attribute(Text.RegularExpressions.Regex.Match(p.Open(link), "<input name=""msg""[^>]*>").Value, "value")
         Assert.StartsWith("PRAVELOMF|GFDRGR", msg)
@@ -70,7 +72,7 @@ Public Class PaymentPageTests
 
         For Each page As String In {"RequestPage.aspx", "TechPayRequest.aspx"}
             p.Open(page)
-            p.PostBack("BTN_Submit", "Submit")  ' the kit's request, posted to the gateway
+            p.PostBack("BTN_Submit", "Submit", "TXT_requesttype", "t")  ' the kit's request (its type keyed in lower case), posted to the gateway
             p.PostBack()
             p.PostBack()                        ' the answer, through ResponsePage on to mobilePaymentConfirmation
             Assert.Contains("/mobilePaymentConfirmation.aspx?msg=txn_status%3d0399", p.Url)
