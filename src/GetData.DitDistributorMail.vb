@@ -390,12 +390,8 @@ Partial Public Class GetData
             urlobj.bcc = ConfigurationManager.AppSettings("TalteviaBccMailids")
             ' With ENACH payment the subject names the payment mode only when trtype is exactly
             ' "ISIP". Any other ENACH type gets the subject of the other payment modes.
-            If ModeofPayment = "ENACH" Then
-                If trtype = "ISIP" Then
-                    urlobj.subject = "Authorisation required for Distributor Initiated " & ModeofPayment & " SIP Transaction – Ref " & scanrefno
-                Else
-                    urlobj.subject = "Authorisation required for Distributor Initiated " & trtype & " Transaction – Ref " & scanrefno
-                End If
+            If ModeofPayment = "ENACH" And trtype = "ISIP" Then
+                urlobj.subject = "Authorisation required for Distributor Initiated " & ModeofPayment & " SIP Transaction – Ref " & scanrefno
 
             Else
                 ' By this point trtype may be a display label such as "Additional Purchase" or

@@ -581,12 +581,8 @@ Partial Public Class GetData
             objMessage.bcc = ConfigurationManager.AppSettings("TalteviaBccMailids")
             ' With ENACH, the subject for ISIP names the payment mode. For every other ENACH type
             ' and every other payment mode the subject names trtype.
-            If ModeofPayment = "ENACH" Then
-                If trtype = "ISIP" Then
-                    objMessage.subject = "Authorisation required for Distributor Initiated " + ModeofPayment + " SIP Transaction – Ref " + Trxnref
-                Else
-                    objMessage.subject = "Authorisation required for Distributor Initiated " + trtype + " Transaction – Ref " + Trxnref
-                End If
+            If ModeofPayment = "ENACH" And trtype = "ISIP" Then
+                objMessage.subject = "Authorisation required for Distributor Initiated " + ModeofPayment + " SIP Transaction – Ref " + Trxnref
             Else
                 objMessage.subject = "Authorisation required for Distributor Initiated " + trtype + " Transaction – Ref " + Trxnref
 

@@ -521,12 +521,8 @@ Partial Public Class GetData
 
             ' For ENACH payments the subject naming the payment mode and SIP is set only for ISIP.
             ' Every other type and payment mode uses the generic subject.
-            If (inwordbankname = "ENACH") Then
-                If (TransType = "ISIP") Then
-                    mail.subject = "Authorisation required for Distributor Initiated Reinitiate " + inwordbankname + " SIP Transaction – Ref " + PayRefNo
-                Else
-                    mail.subject = "Authorisation required for Distributor Initiated Reinitiate " + TransType + " Transaction – Ref " + PayRefNo
-                End If
+            If (inwordbankname = "ENACH" And TransType = "ISIP") Then
+                mail.subject = "Authorisation required for Distributor Initiated Reinitiate " + inwordbankname + " SIP Transaction – Ref " + PayRefNo
             Else
                 mail.subject = "Authorisation required for Distributor Initiated Reinitiate " + TransType + " Transaction – Ref " + PayRefNo
             End If
